@@ -1,0 +1,4 @@
+Partial Class Clinic_Billdetails
+    Inherits System.Windows.Forms.Form
+
+End Class

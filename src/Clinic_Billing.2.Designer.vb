@@ -1,0 +1,54 @@
+Partial Class Clinic_Billing
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents DgwTests As System.Windows.Forms.DataGridView
+    Friend WithEvents TxtTests As System.Windows.Forms.TextBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents TxtBalance As System.Windows.Forms.TextBox
+    Friend WithEvents cEmail As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents cMobile As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents cName As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents cID As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridView1 As System.Windows.Forms.DataGridView
+    Friend WithEvents cLocation As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents TxtBill As System.Windows.Forms.TextBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents PrintDocument3 As System.Drawing.Printing.PrintDocument
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents btnBooking As System.Windows.Forms.Button
+    Friend WithEvents lblBillNo As System.Windows.Forms.Label
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents pnlEdit As System.Windows.Forms.Panel
+    Friend WithEvents btnSaveCus As System.Windows.Forms.Button
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents chkTestRequest As System.Windows.Forms.CheckBox
+    Friend WithEvents GrpHistory As System.Windows.Forms.GroupBox
+    Friend WithEvents GrdHistory As System.Windows.Forms.DataGridView
+    Friend WithEvents cBillNo As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents cuDate As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ChkPrint As System.Windows.Forms.CheckBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents GTotal As System.Windows.Forms.TextBox
+    Friend WithEvents lblIP As System.Windows.Forms.Label
+    Friend WithEvents txtIP As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents txtAdv As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents TxtDiscount As System.Windows.Forms.TextBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents TxtTotal As System.Windows.Forms.TextBox
+    Friend WithEvents btnSaveBill As System.Windows.Forms.Button
+    Friend WithEvents DGW1 As System.Windows.Forms.DataGridView
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents female As System.Windows.Forms.RadioButton
+    Friend WithEvents male As System.Windows.Forms.RadioButton
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents CusMonth As System.Windows.Forms.TextBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Passwd As System.Windows.Forms.TextBox
+    Friend WithEvents CusTitle As System.Windows.Forms.ComboBox
+    Friend WithEvents customer_id As System.Windows.Forms.Label
+    Friend WithEvents mobile_num As System.Windows.Forms.Label
+End Class
