@@ -166,11 +166,11 @@ Partial Public Class Clinic_Billdetails
     End Sub
 
     ''' <summary>
-    ''' Every non-empty change of the text reloads the whole bill, so typing a number reloads after
-    ''' each digit; Enter runs the same sequence again.
+    ''' The bill loads once the text holds a full six-digit bill number, so partial numbers typed on
+    ''' the way are not looked up; Enter runs the same sequence again.
     ''' </summary>
     Private Sub TxtBill_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TxtBill.TextChanged
-        If Len(TxtBill.Text) > 0 Then
+        If Len(TxtBill.Text) > 5 Then
             clear()
             Dim loadCustomer As Boolean
             Dim loadTest As Boolean
@@ -444,4 +444,70 @@ Partial Public Class Clinic_Billdetails
         updateBalance()
 
     End Sub
+
+    ''' <summary>
+    ''' The payments are the Payment column of DgPAY; their sum is shown as the advance.
+    ''' </summary>
+    Private Sub updateBalance()
+        Dim Paid, Discount, Total As Decimal
+        For i As Integer = 0 To DgPAY.Rows.Count - 1
+            If IsNumeric(DgPAY.Rows(i).Cells(1).Value) Then Paid += CDec(DgPAY.Rows(i).Cells(1).Value)
+        Next
+        If IsNumeric(TxtDiscount.Text) Then Discount = CDec(TxtDiscount.Text)
+        If IsNumeric(TxtTotal.Text) Then Total = CDec(TxtTotal.Text)
+        txtAdv.Text = FormatNumber(Paid, 2)
+        Gtotal.Text = FormatNumber(Total - Discount, 2)
+        TxtBalance.Text = FormatNumber(Total - Discount - Paid, 2)
+    End Sub
+
+    ''' <summary>
+    ''' Empties the bill on screen before another one is loaded.
+    ''' </summary>
+    Private Sub clear()
+        ActBillNumber = ""
+        LblCid.Text = ""
+        LblName.Text = ""
+        LblAge.Text = ""
+        LblPhone.Text = ""
+        lblMail.Text = ""
+        lblLoc.Text = ""
+        lblPassword.Text = ""
+        LblDate.Text = ""
+        LblOldBalance.Visible = False
+        lblOBalance.Visible = False
+        cbodr.Text = ""
+        txtNotes.Text = ""
+        DGW1.Rows.Clear()
+        DgPAY.Rows.Clear()
+        TxtDiscount.Text = "0.00"
+        updateTotal()
+    End Sub
+
+    ''' <summary>
+    ''' Lists the bill's receipts in DgPAY (one row per date) and recomputes the totals.
+    ''' </summary>
+    Private Function LoadPaymentDetails(ByVal Bill As String) As Boolean
+        Dim loadpay As Boolean = False
+        ActBillNumber = Bill
+        DgPAY.Rows.Clear()
+        Query = "SELECT `Date`, `Recieved` FROM `" & mdiform.ClientID & "`.`clinic_billreceipt` WHERE `BillNo` = @BillNo order by `Date`"
+        Try
+            cn.Open()
+            Dim command As MySqlCommand = New MySqlCommand(Query, cn)
+            command.Parameters.AddWithValue("@BillNo", Bill)
+            read = command.ExecuteReader
+            While read.Read
+                DgPAY.Rows.Add(Format(read("Date"), "dd-MM-yyyy"), FormatNumber(read("Recieved"), 2))
+                loadpay = True
+            End While
+            cn.Close()
+        Catch myerror As MySqlException
+            MessageBox.Show("Cannot connect to database: " & myerror.Message, _
+           "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+        Finally
+            cn.Dispose()
+        End Try
+        updateTotal()
+        Return loadpay
+    End Function
 End Class

@@ -413,7 +413,7 @@ Partial Public Class Clinic_Billdetails
     End Sub
     Public Function GetTestName(ByVal Testcode As String) As String
         Dim Name As String = ""
-        Query = "SELECT `Name` FROM `" & mdiform.ClientID & "`.`clinic_billreceipt` where `TestID`=@TestID limit 1"
+        Query = "SELECT `Name` FROM `" & mdiform.ClientID & "`.`clinicitems` where `ID`=@TestID limit 1"
         Try
             cn.Open()
             Dim cmd As New MySqlCommand(Query, cn)
@@ -438,5 +438,241 @@ Partial Public Class Clinic_Billdetails
         End Try
         Return Name
     End Function
+
+    Private Sub AddTests(ByVal ID As String)
+        Query = "SELECT * FROM `" & mdiform.ClientID & "`.`clinicitems` WHERE `ID` = @ID ;"
+        Try
+            cn.Open()
+            Dim cmd As New MySqlCommand(Query, cn)
+            cmd.Parameters.AddWithValue("@ID", ID)
+            read = cmd.ExecuteReader
+            If read.Read Then
+                ' Columns: 0 ID, 1 serial number, 2 name, 3 rate.
+                DGW1.Rows.Add(Trim(read("ID")), DGW1.Rows.Count + 1, Trim(read("Name")), FormatNumber(read("Rate")))
+                DGW1.CurrentCell = DGW1.Rows(DGW1.Rows.Count - 1).Cells(3)
+            End If
+            cn.Close()
+        Catch myerror As MySqlException
+            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+        Finally
+            cn.Dispose()
+        End Try
+    End Sub
+
+    Private Sub UpdateBillStatus(ByVal BillNumber As String, ByVal Status As String)
+        Query = "UPDATE `" & mdiform.ClientID & "`.`clinic_bill` SET `Status` = @Status WHERE `BillNo` = @BillNo;"
+        Try
+            cn.Open()
+            Dim cmd As New MySqlCommand(Query, cn)
+            cmd.Parameters.AddWithValue("@Status", Status)
+            cmd.Parameters.AddWithValue("@BillNo", BillNumber)
+            cmd.ExecuteNonQuery()
+            cn.Close()
+        Catch myerror As MySqlException
+            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+        Finally
+            cn.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Shows the patient of a bill that is not saved yet; the patient's referrer becomes the doctor.
+    ''' </summary>
+    Private Sub loadNewCustomerData(ByVal CID As String)
+        Query = "SELECT * FROM `" & mdiform.ClientID & "`.`customer` WHERE `cID` = @CID"
+        Try
+            cn.Open()
+            Dim cmd As New MySqlCommand(Query, cn)
+            cmd.Parameters.AddWithValue("@CID", CID)
+            read = cmd.ExecuteReader
+            If read.Read Then
+                Dim AgeString As String = ""
+                If Val(Trim(read("AGE"))) <> 0 Then AgeString = Trim(read("AGE")) & "Yrs"
+                If Trim(read("Month")) <> "" Then AgeString = AgeString & " " & Trim(read("Month"))
+                If Trim(read("Sex")) = "True" Then LblAge.Text = AgeString & "/Male" Else LblAge.Text = AgeString & "/Female"
+                LblCid.Text = Trim(read("cID"))
+                lblPassword.Text = Mid(Trim(read("Password")), 1, 4)
+                LblPhone.Text = Trim(read("Phone"))
+                lblMail.Text = Trim(read("Email"))
+                LblName.Text = Trim(read("Title")) & Trim(read("NAME"))
+                txtIP.Text = Trim(read("WhatsApp"))
+                lblLoc.Text = Trim(read("Location"))
+                cbodr.Text = Trim(read("Referrer"))
+            End If
+            cn.Close()
+        Catch myerror As MySqlException
+            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+        Finally
+            cn.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The members of a test group as its comma list, "G" marking a nested group; "" when none.
+    ''' </summary>
+    Public Function GetTestsFromGroup(ByVal GroupID As String) As String
+        GetTestsFromGroup = ""
+        Query = "SELECT `Tests` FROM `" & mdiform.ClientID & "`.`testgroup` WHERE `ID` = @ID"
+        Try
+            cn.Open()
+            Dim cmd As New MySqlCommand(Query, cn)
+            cmd.Parameters.AddWithValue("@ID", GroupID)
+            read = cmd.ExecuteReader
+            If read.Read Then GetTestsFromGroup = Trim(read("Tests"))
+            cn.Close()
+        Catch myerror As MySqlException
+            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+        Finally
+            cn.Dispose()
+        End Try
+    End Function
+
+    Private Sub BtnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.Click
+        ' Changed items or discount rewrite the bill's item rows (zero-rate rows, which the screen
+        ' never shows, stay) and its amount, discount and notes before the payments are saved.
+        If TestChanged Or DiscountChanged Then
+            Try
+                cn.Open()
+                Dim cmd As New MySqlCommand("DELETE FROM `" & mdiform.ClientID & "`.`clinic_bill_items` WHERE `BillNo` = @BillNo and `Rate` <> '0'", cn)
+                cmd.Parameters.AddWithValue("@BillNo", TxtBill.Text)
+                cmd.ExecuteNonQuery()
+                For i As Integer = 0 To DGW1.Rows.Count - 1
+                    cmd = New MySqlCommand("INSERT INTO `" & mdiform.ClientID & "`.`clinic_bill_items`(`BillNo`,`ItemID`,`Name`,`Rate`,`Section`) VALUES(@BillNo,@ItemID,@Name,@Rate,(SELECT `Section` FROM `" & mdiform.ClientID & "`.`clinicitems` WHERE `ID` = @ItemID))", cn)
+                    cmd.Parameters.AddWithValue("@BillNo", TxtBill.Text)
+                    cmd.Parameters.AddWithValue("@ItemID", DGW1.Rows(i).Cells(0).Value)
+                    cmd.Parameters.AddWithValue("@Name", DGW1.Rows(i).Cells(2).Value)
+                    cmd.Parameters.AddWithValue("@Rate", CDec(DGW1.Rows(i).Cells(3).Value))
+                    cmd.ExecuteNonQuery()
+                Next
+                cmd = New MySqlCommand("UPDATE `" & mdiform.ClientID & "`.`clinic_bill` SET `Amount` = @Amount, `Discount` = @Discount, `Notes` = @Notes WHERE `BillNo` = @BillNo", cn)
+                cmd.Parameters.AddWithValue("@Amount", CDec(TxtTotal.Text))
+                cmd.Parameters.AddWithValue("@Discount", CDec(TxtDiscount.Text))
+                cmd.Parameters.AddWithValue("@Notes", txtNotes.Text)
+                cmd.Parameters.AddWithValue("@BillNo", TxtBill.Text)
+                cmd.ExecuteNonQuery()
+                TestChanged = False
+                DiscountChanged = False
+                cn.Close()
+            Catch myerror As MySqlException
+                MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+            Finally
+                cn.Dispose()
+            End Try
+        End If
+        SaveBillPayments(TxtBill.Text)
+    End Sub
+
+    Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
+        PrintBill()
+    End Sub
+
+    Private Sub BtnNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnNext.Click
+        TxtBill.Text = Val(TxtBill.Text) + 1
+    End Sub
+
+    Private Sub BtnPre_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnPre.Click
+        TxtBill.Text = Val(TxtBill.Text) - 1
+    End Sub
+
+    Private Sub btnTRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTRemove.Click
+        If MsgBox("Do you want to Cancel the Bill " & TxtBill.Text & " ?", MsgBoxStyle.YesNo, "Cancel Bill") = MsgBoxResult.Yes Then
+            ' Status "-1" marks a cancelled bill, locked as loadCustomerData locks one.
+            UpdateBillStatus(TxtBill.Text, "-1")
+            mdiform.BillStatus = "-1"
+            CancelledBill = True
+            BtnSave.Enabled = False
+            btnTR.Enabled = False
+            btnTRemove.Enabled = False
+        End If
+    End Sub
+
+    Private Sub btnEditCustomer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEditCustomer.Click
+        ' The patient opens locked in Clinic Billing; its Edit Customer button unlocks the fields.
+        If LblCid.Text <> "" Then
+            Clinic_Billing.Show()
+            Clinic_Billing.BringToFront()
+            Clinic_Billing.loadData("CiD", LblCid.Text)
+            Clinic_Billing.LoadHistory()
+            Clinic_Billing.BtnSave.Text = "&Edit Customer"
+        End If
+    End Sub
+
+    Private Sub BtnBarcode_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnBarcode.Click
+        Dim a
+        a = InputBox("How many Stickers needed to print?", "Print Sample Barcode", "0")
+        ' A count of 6 or more, or "0", prints no stickers.
+        If Not Trim(a) = "0" And Val(a) < 6 Then PrintBarcode(Val(a))
+    End Sub
+
+    Private Sub DGW1_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGW1.CellEndEdit
+        TestChanged = True
+        DGW1_CellLeave(sender, e)
+    End Sub
+
+    Private Sub DGW1_CellLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGW1.CellLeave
+        ' Rates are shown with two decimals and the totals rebuilt, so a hand-edited rate counts.
+        If e.ColumnIndex = 3 And e.RowIndex < DGW1.RowCount Then
+            If IsNumeric(DGW1.Rows(e.RowIndex).Cells(3).Value) Then DGW1.Rows(e.RowIndex).Cells(3).Value = FormatNumber(CDbl(DGW1.Rows(e.RowIndex).Cells(3).Value), 2) Else DGW1.Rows(e.RowIndex).Cells(3).Value = "0.00"
+        End If
+        updateTotal()
+    End Sub
+
+    Private Sub DGW1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DGW1.KeyDown
+        If e.KeyCode = Keys.Delete And DGW1.Rows.Count > 0 Then
+            DGW1.Rows.Remove(DGW1.CurrentRow)
+            ' Renumber the serial column so it stays 1..n.
+            For i = 0 To DGW1.Rows.Count - 1
+                DGW1.Rows(i).Cells(1).Value = i + 1
+            Next
+            If DGW1.Rows.Count = 0 Then
+                TxtTests.Left = 72
+                TxtTests.Top = 276
+            Else
+                ReposTestText(DGW1.Rows(DGW1.Rows.Count - 1).Index)
+            End If
+            updateTotal()
+            TestChanged = True
+        ElseIf (e.KeyCode = Keys.Enter Or e.KeyCode = Keys.Down) And DGW1.Rows.Count > 0 Then
+            If DGW1.CurrentRow.Index = DGW1.Rows.Count - 1 Then TxtTests.Focus()
+        End If
+    End Sub
+
+    Private Sub DgPAY_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DgPAY.CellEndEdit
+        ' A payment shows two decimals; an emptied or non-numeric one counts as 0.00.
+        If e.ColumnIndex = 1 Then
+            If IsNumeric(DgPAY.Rows(e.RowIndex).Cells(1).Value) Then DgPAY.Rows(e.RowIndex).Cells(1).Value = FormatNumber(CDbl(DgPAY.Rows(e.RowIndex).Cells(1).Value), 2) Else DgPAY.Rows(e.RowIndex).Cells(1).Value = "0.00"
+        End If
+        PaymentChanged = True
+        updateBalance()
+    End Sub
+
+    Private Sub DgPAY_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DgPAY.KeyDown
+        updateBalance()
+    End Sub
+
+    Private Sub TxtDiscount_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtDiscount.Enter, TxtDiscount.MouseClick
+        TxtDiscount.SelectAll()
+    End Sub
+
+    Private Sub TxtDiscount_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtDiscount.KeyPress
+        ' P turns the number typed so far into that percentage of the total, rounded down to tens.
+        If CStr(e.KeyChar) = "P" Or CStr(e.KeyChar) = "p" Then
+            TxtDiscount.Text = Math.Floor(Val(TxtTotal.Text.Replace(",", "")) * Val(TxtDiscount.Text) / 100 / 10) * 10
+            DgPAY.Focus()
+        End If
+        If Not Char.IsDigit(e.KeyChar) And Not Char.IsControl(e.KeyChar) Then
+            e.Handled = True
+        End If
+    End Sub
+
+    Private Sub TxtDiscount_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TxtDiscount.TextChanged, TxtTotal.TextChanged
+        If sender Is TxtDiscount Then DiscountChanged = True
+        updateBalance()
+    End Sub
+
+    Private Sub TxtDiscount_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtDiscount.Leave, TxtTotal.Leave, TxtBalance.Leave
+        ' The box left is shown with two decimals.
+        If IsNumeric(sender.Text) Then sender.Text = FormatNumber(CDbl(sender.Text), 2)
+    End Sub
 
 End Class

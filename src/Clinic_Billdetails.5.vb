@@ -125,7 +125,7 @@ Partial Public Class Clinic_Billdetails
 
     End Sub
 
-    Private Sub PrnLaser_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PrnLaser.CheckedChanged
+    Private Sub PrnLaser_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PrnLaser.CheckedChanged, ChkCbc.CheckedChanged
 
     End Sub
 
@@ -298,6 +298,74 @@ Partial Public Class Clinic_Billdetails
         PrintDocument2.Print()
 
 
+    End Sub
+
+    ''' <summary>
+    ''' The laser bill on the bill printer, A5 or A4 by BillPaperSize. Only DoubleRates "no" prints
+    ''' the normal layout; any other value prints the double-rate one.
+    ''' </summary>
+    Private Sub PrintNew()
+        Dim Doc As Printing.PrintDocument = PrintLaserBill
+        If mdiform.DoubleRates <> "no" Then Doc = PrintBillDoubleRate
+        Try
+            StartTest = 0
+            RepTest = 1
+            If ActBillNumber <> "" Then
+                Doc.PrinterSettings.PrinterName = mdiform.BillPrinter
+                Doc.DefaultPageSettings.Landscape = mdiform.BillLandScape
+                If mdiform.BillPaperSize = "a5" Then
+                    Doc.DefaultPageSettings.PaperSize = New Printing.PaperSize("custom", 580, 830)
+                Else
+                    Doc.DefaultPageSettings.PaperSize = New Printing.PaperSize("custom", 830, 1170)
+                End If
+                Doc.Print()
+            End If
+        Catch ex As Exception
+            MsgBox("The Selected Printer " & mdiform.BillPrinter & " Not Find" & vbCrLf & vbCrLf & "Please go to Tools > Application Settings > Bill Printer" & vbCrLf & vbCrLf & "Select your Printer Name", MsgBoxStyle.Critical)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Writes the bill as printer text (ESC/P, 52 columns) to xFileName and sends it raw to the
+    ''' bill printer.
+    ''' </summary>
+    Public Sub PrintRawData()
+        xPrinterName = mdiform.BillPrinter
+        xFileName = Path.Combine(Application.StartupPath, "ClinicBill.txt")
+        Dim w As New StreamWriter(xFileName)
+        w.WriteLine(Chr(27) & Chr(106) & Chr(216) & Chr(27))
+        w.WriteLine("")
+        w.WriteLine("")
+        ' ESC E ... ESC F print the bill number emphasised.
+        w.WriteLine("BillNo    : " & Chr(27) & "E" & ActBillNumber.PadRight(15) & Chr(27) & "F" & LblDate.Text)
+        w.WriteLine("Patient   : " & LblName.Text & " (" & LblAge.Text & ")")
+        w.WriteLine("Ref By Dr.: " & cbodr.Text)
+        w.WriteLine(StrDup(52, "-"))
+        w.WriteLine("Sl.No Test Name                             Amount")
+        w.WriteLine(StrDup(52, "-"))
+        For i As Integer = 0 To DGW1.Rows.Count - 1
+            w.WriteLine(Str(DGW1.Rows(i).Cells(1).Value).PadRight(7) & CStr(DGW1.Rows(i).Cells(2).Value).PadRight(43 - Len(DGW1.Rows(i).Cells(3).Value)) & DGW1.Rows(i).Cells(3).Value)
+        Next
+        ' The list is padded to 10 rows so the totals keep their place.
+        For i As Integer = DGW1.Rows.Count To 9
+            w.WriteLine("")
+        Next
+        w.WriteLine(StrDup(52, "-"))
+        If Val(TxtDiscount.Text) > 0 Then
+            w.WriteLine(Chr(27) & "E" & "     Total: " & TxtTotal.Text.PadLeft(10) & "        Grand Total: " & Gtotal.Text.PadLeft(8) & Chr(27) & "F")
+            w.WriteLine(Chr(27) & "E" & "  Discount: " & TxtDiscount.Text.PadLeft(10) & "               Paid: " & txtAdv.Text.PadLeft(8) & Chr(27) & "F")
+        Else
+            w.WriteLine(Chr(27) & "E" & "                                    Total: " & TxtTotal.Text.PadLeft(8) & Chr(27) & "F")
+            w.WriteLine(Chr(27) & "E" & "                                     Paid: " & txtAdv.Text.PadLeft(8) & Chr(27) & "F")
+        End If
+        If TxtBalance.Text <> "0.00" Then w.WriteLine(Chr(27) & "E" & "                                  Balance: " & TxtBalance.Text.PadLeft(8) & Chr(27) & "F")
+        w.WriteLine(StrDup(52, "-"))
+        ' Blank lines feed the paper on past the bill.
+        For i As Integer = 1 To 20
+            w.WriteLine("")
+        Next
+        w.Close()
+        RawPrinter.SendToPrinter("Bill " & ActBillNumber, File.ReadAllText(xFileName), xPrinterName)
     End Sub
 
     ''' <summary>

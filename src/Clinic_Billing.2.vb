@@ -2,7 +2,7 @@ Imports MySql.Data.MySqlClient
 Partial Public Class Clinic_Billing
     Inherits System.Windows.Forms.Form
 
-    Private Sub BtnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.Click
         Dim Action As String = ""
         ' The button caption holds the mode. While it reads Edit, the first click only unlocks the
         ' fields and returns without saving.
@@ -273,7 +273,7 @@ Partial Public Class Clinic_Billing
 
     End Function
 
-    Private Sub CusName_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub CusName_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CusName.KeyUp
         ' Name suggestions appear only outside edit mode, so typing in the name field while
         ' editing does not open the search grid.
         If Not CustomerEdit Then
@@ -285,7 +285,7 @@ Partial Public Class Clinic_Billing
         End If
     End Sub
 
-    Private Sub GroupBox2_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles GroupBox2.MouseDown
+    Private Sub GroupBox2_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles GroupBox2.MouseDown, Me.MouseDown, Me.MouseClick
         DataGridView1.Hide()
     End Sub
 
@@ -469,7 +469,7 @@ Partial Public Class Clinic_Billing
         Me.Close()
     End Sub
 
-    Private Sub CusApp_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub CusApp_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtIP.KeyDown
         If e.KeyCode = Keys.Enter Then
             CusEmail.Focus()
         End If
@@ -548,7 +548,7 @@ Partial Public Class Clinic_Billing
 
     End Sub
 
-    Private Sub TxtSample_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtSample_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtAdv.KeyPress
         If Not Char.IsDigit(e.KeyChar) And Not Char.IsControl(e.KeyChar) Then
             e.Handled = True
         End If
@@ -560,7 +560,7 @@ Partial Public Class Clinic_Billing
         End If
     End Sub
 
-    Private Sub CusADD_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub CusADD_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cusAdd.KeyPress
         If Char.IsLetter(e.KeyChar) Then
             ' Letters are uppercased only as they are typed. Pasted text is not changed by this
             ' handler.
@@ -645,5 +645,213 @@ Partial Public Class Clinic_Billing
         ' edits in column 3.
         updateTotal()
         updateBalance()
+    End Sub
+
+    Private Sub Clinic_Billing_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Me.MdiParent = mdiform
+        Me.Left = 0
+        Me.Top = 0
+        cbodr.AutoCompleteCustomSource = mdiform.AutoDr
+        cusAdd.AutoCompleteCustomSource = mdiform.AutoLoc
+        ' The laser choice is kept in My.Settings by FormClosing; the other boxes follow the settings.
+        PrnLaser.Checked = My.Settings.LaserPrint
+        ChkPrint.Checked = (mdiform.AutoPrint = "yes")
+        ' DuplicateBill "yes" leaves chkBill unchecked, so the bill prints twice.
+        chkBill.Checked = Not (mdiform.DuplicateBill = "yes")
+        chkTestRequest.Checked = (mdiform.PrintTestRequest = "yes")
+        DgwTests.Visible = False
+        LoadNextCIDNumber()
+    End Sub
+
+    Private Sub Clinic_Billing_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        My.Settings.LaserPrint = PrnLaser.CheckState
+        My.Settings.Save()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the next patient ID (highest cID + 1, 500001 for none) and the next clinic bill number
+    ''' (100001 for none). Nothing is reserved.
+    ''' </summary>
+    Private Sub LoadNextCIDNumber()
+        Try
+            cn.Open()
+            Dim cm As New MySqlCommand("SELECT ifnull(max(`CID`)+1,500001) FROM `" & mdiform.ClientID & "`.`customer`", cn)
+            CusID.Text = cm.ExecuteScalar().ToString
+            cm = New MySqlCommand("SELECT ifnull(max(`BillNo`)+1,100001) FROM `" & mdiform.ClientID & "`.`clinic_bill`", cn)
+            lblBillNo.Text = cm.ExecuteScalar().ToString
+            cn.Close()
+        Catch ex As MySqlException
+            MessageBox.Show("Cannot connect to database: " & ex.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+        Finally
+            cn.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Empties the patient fields and unlocks them for a new patient.
+    ''' </summary>
+    Private Sub clear()
+        OldUser = False
+        TestsToRequest = ""
+        CusTitle.Enabled = True
+        CusAge.Enabled = True
+        CusMonth.Enabled = True
+        male.Enabled = True
+        female.Enabled = True
+        CusMob.Enabled = True
+        CusEmail.Enabled = True
+        cusAdd.Enabled = True
+        cbodr.Enabled = True
+        txtIP.Enabled = True
+
+        txtIP.Text = ""
+        CusID.Text = ""
+        CusTitle.SelectedIndex = 0
+        CusTitle.Text = ""
+        CusName.Text = ""
+        CusAge.Text = ""
+        CusMonth.Text = ""
+        male.Checked = True
+        CusMob.Text = ""
+        CusEmail.Text = ""
+        cusAdd.Text = ""
+        cbodr.Text = ""
+        GrdHistory.Rows.Clear()
+        BtnSave.Enabled = True
+        BtnSave.Text = "&Save Customer"
+        DataGridView1.Visible = False
+        Passwd.Text = ""
+        CusName.Focus()
+    End Sub
+
+    Function IdExist(ByVal cid As String) As Boolean
+        IdExist = False
+        Query = "SELECT `cID` FROM `" & mdiform.ClientID & "`.`customer` WHERE `cID` = @cid"
+        Try
+            cn.Open()
+            Dim SQLcommand As New MySqlCommand(Query, cn)
+            SQLcommand.Parameters.AddWithValue("@cid", cid)
+            read = SQLcommand.ExecuteReader
+            IdExist = read.HasRows
+            cn.Close()
+        Catch myerror As MySqlException
+            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+        Finally
+            cn.Dispose()
+        End Try
+    End Function
+
+    Function IsValidEmailFormat() As Boolean
+        Return System.Text.RegularExpressions.Regex.IsMatch(CusEmail.Text, "^[\w\.\-]+@[\w\-]+(\.[\w\-]+)+$")
+    End Function
+
+    ''' <summary>
+    ''' Lists the patients matching the box's text under that box (cID, name with age, mobile,
+    ''' e-mail, location) and hides the list when nothing matches.
+    ''' </summary>
+    Private Sub searchname(ByVal but As TextBox)
+        KeySender = but
+        ' @pre matches at the start of the field, @any anywhere in it. "complete" also searches
+        ' e-mail and location, showIpOp "yes" adds Whatsapp, and only "complete" and "minimal" are
+        ' not limited to 100 rows.
+        Dim Fields As String = "cID like @pre OR NAME like @any OR Phone like @pre"
+        If mdiform.showIpOp = "yes" Then Fields = Fields & " OR Whatsapp like @any"
+        If mdiform.PatientSearch = "complete" Then Fields = Fields & " OR Email like @pre OR Location like @pre"
+        Query = "SELECT * FROM `" & mdiform.ClientID & "`.`customer` WHERE (" & Fields & ") order by `CID` desc"
+        If mdiform.PatientSearch <> "complete" And mdiform.PatientSearch <> "minimal" Then Query = Query & " limit 100"
+        Try
+            cn.Open()
+            Dim cm As New MySqlCommand(Query, cn)
+            cm.Parameters.AddWithValue("@pre", but.Text & "%")
+            cm.Parameters.AddWithValue("@any", "%" & but.Text & "%")
+            read = cm.ExecuteReader
+            If read.HasRows Then
+                DataGridView1.Top = but.Bottom
+                DataGridView1.Left = but.Left
+                DataGridView1.Rows.Clear()
+                While read.Read
+                    Dim Age As String = ""
+                    If Val(read("AGE")) <> 0 Then Age = Trim(read("AGE"))
+                    If Trim(read("Month")) <> "" Then Age = Trim(Age & " " & Trim(read("Month")))
+                    raw = New String() {CStr(read("cID")), read("NAME") & " (" & Age & ")", read("Phone"), read("Email"), read("Location")}
+                    DataGridView1.Rows.Add(raw)
+                End While
+                If DataGridView1.Rows.Count * 22 < 290 Then DataGridView1.Height = (DataGridView1.Rows.Count + 1) * 22
+                DataGridView1.Visible = True
+                DataGridView1.BringToFront()
+            Else
+                DataGridView1.Visible = False
+            End If
+            cn.Close()
+        Catch myerror As MySqlException
+            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+        Finally
+            cn.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Fills the patient fields from the customer row whose Field equals Value and locks them, as a
+    ''' successful save does.
+    ''' </summary>
+    Friend Sub loadData(ByVal Field As String, ByVal Value As String)
+        Query = "SELECT * FROM `" & mdiform.ClientID & "`.`customer` WHERE `" & Field & "` = @value"
+        Try
+            cn.Open()
+            Dim cm As New MySqlCommand(Query, cn)
+            cm.Parameters.AddWithValue("@value", Value)
+            read = cm.ExecuteReader
+            If read.Read Then
+                CusID.Text = Trim(read("cID"))
+                CusTitle.Text = Trim(read("Title"))
+                CusName.Text = Trim(read("NAME"))
+                If Val(read("AGE")) <> 0 Then CusAge.Text = Trim(read("AGE")) Else CusAge.Text = ""
+                CusMonth.Text = Trim(read("Month"))
+                ' Sex holds the text of male.Checked, "True" or "False".
+                If Trim(read("Sex")) = "True" Then male.Checked = True Else female.Checked = True
+                CusMob.Text = Trim(read("Phone"))
+                CusEmail.Text = Trim(read("Email"))
+                cusAdd.Text = Trim(read("Location"))
+                txtIP.Text = Trim(read("Whatsapp"))
+                Passwd.Text = Trim(read("Password"))
+                cbodr.Text = Trim(read("Referrer"))
+                OldUser = True
+                CusTitle.Enabled = False
+                CusAge.Enabled = False
+                CusMonth.Enabled = False
+                male.Enabled = False
+                female.Enabled = False
+                CusMob.Enabled = False
+                CusEmail.Enabled = False
+                cusAdd.Enabled = False
+            End If
+            cn.Close()
+        Catch myerror As MySqlException
+            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+        Finally
+            cn.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Lists the patient's clinic bills, newest first. Column 0 holds the bill number.
+    ''' </summary>
+    Friend Sub LoadHistory()
+        GrdHistory.Rows.Clear()
+        Query = "SELECT `BillNo`, `Date` FROM `" & mdiform.ClientID & "`.`clinic_bill` WHERE `cID` = @cid order by `BillNo` desc"
+        Try
+            cn.Open()
+            Dim cm As New MySqlCommand(Query, cn)
+            cm.Parameters.AddWithValue("@cid", CusID.Text)
+            read = cm.ExecuteReader
+            While read.Read
+                GrdHistory.Rows.Add(CStr(read("BillNo")), Format(read("Date"), "dd-MMM-yyyy hh:mm tt"))
+            End While
+            cn.Close()
+        Catch myerror As MySqlException
+            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+        Finally
+            cn.Dispose()
+        End Try
     End Sub
 End Class

@@ -299,11 +299,11 @@ Partial Public Class Clinic_Billing
         End If
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GrpHistory.Enter, DgwTests.LostFocus, txtIP.TextChanged
 
 
     End Sub
-    Private Sub DgPAY_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)
+    Private Sub DgPAY_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellContentClick
 
     End Sub
 
@@ -377,6 +377,23 @@ Partial Public Class Clinic_Billing
 
     Private Sub TxtBalance_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtBalance.Leave
         If IsNumeric(TxtBalance.Text) Then TxtBalance.Text = FormatNumber(CDbl(TxtBalance.Text), 2)
+    End Sub
+
+    Private Sub txtAdv_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtAdv.KeyDown
+        If e.KeyCode = Keys.Enter Then
+            btnSaveBill.Focus()
+        ElseIf e.KeyCode = Keys.Up Then
+            TxtDiscount.Focus()
+        End If
+    End Sub
+
+    Private Sub txtAdv_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtAdv.Leave
+        If IsNumeric(txtAdv.Text) Then txtAdv.Text = FormatNumber(CDbl(txtAdv.Text), 2)
+    End Sub
+
+    Private Sub txtAdv_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtAdv.TextChanged
+        ' updateBalance reads the paid amount as a number, so a box left empty while typing waits.
+        If IsNumeric(txtAdv.Text) Then updateBalance()
     End Sub
 
     Private Sub DGW1_CellLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGW1.CellLeave
@@ -560,5 +577,79 @@ Partial Public Class Clinic_Billing
 
     End Sub
 
+    ''' <summary>
+    ''' Saves the screen as a new clinic bill: the bill row, one item row per grid line and the
+    ''' first receipt. A bill with nothing left to pay is stored as paid ("1"), otherwise "0".
+    ''' </summary>
+    Private Sub SaveBILL(ByVal Mode As String)
+        Dim Status As String = "0"
+        If TxtBalance.Text = "0.00" Then Status = "1"
+        TestsToRequest = ""
+        Try
+            cn.Open()
+            Dim cmd As New MySqlCommand("SELECT ifnull(max(`BillNo`)+1,100001) FROM `" & mdiform.ClientID & "`.`clinic_bill`", cn)
+            NewBillNo = cmd.ExecuteScalar().ToString
+
+            cmd = New MySqlCommand("INSERT INTO `" & mdiform.ClientID & "`.`clinic_bill`(`BillNo`,`cID`,`Date`,`Doctor`,`Amount`,`Discount`,`Status`,`Executive`,`Notes`) VALUES(@BillNo,@cID,@Date,@Doctor,@Amount,@Discount,@Status,@Executive,@Notes)", cn)
+            cmd.Parameters.AddWithValue("@BillNo", NewBillNo)
+            cmd.Parameters.AddWithValue("@cID", CusID.Text)
+            cmd.Parameters.AddWithValue("@Date", Now)
+            cmd.Parameters.AddWithValue("@Doctor", cbodr.Text)
+            cmd.Parameters.AddWithValue("@Amount", CDec(TxtTotal.Text))
+            cmd.Parameters.AddWithValue("@Discount", CDec(TxtDiscount.Text))
+            cmd.Parameters.AddWithValue("@Status", Status)
+            cmd.Parameters.AddWithValue("@Executive", mdiform.TechID)
+            cmd.Parameters.AddWithValue("@Notes", "" & DiscountReason)
+            cmd.ExecuteNonQuery()
+
+            For i As Integer = 0 To DGW1.Rows.Count - 1
+                ' The section comes from the item master, so statements can split scan and x-ray.
+                cmd = New MySqlCommand("INSERT INTO `" & mdiform.ClientID & "`.`clinic_bill_items`(`BillNo`,`ItemID`,`Name`,`Rate`,`Section`) VALUES(@BillNo,@ItemID,@Name,@Rate,(SELECT `Section` FROM `" & mdiform.ClientID & "`.`clinicitems` WHERE `ID` = @ItemID))", cn)
+                cmd.Parameters.AddWithValue("@BillNo", NewBillNo)
+                cmd.Parameters.AddWithValue("@ItemID", DGW1.Rows(i).Cells(0).Value)
+                cmd.Parameters.AddWithValue("@Name", DGW1.Rows(i).Cells(2).Value)
+                cmd.Parameters.AddWithValue("@Rate", CDec(DGW1.Rows(i).Cells(3).Value))
+                cmd.ExecuteNonQuery()
+                If TestsToRequest = "" Then TestsToRequest = DGW1.Rows(i).Cells(2).Value & "^T" Else TestsToRequest = TestsToRequest & "|" & DGW1.Rows(i).Cells(2).Value & "^T"
+            Next
+
+            cmd = New MySqlCommand("INSERT INTO `" & mdiform.ClientID & "`.`clinic_billreceipt`(`Date`,`Tech`,`cID`,`Amount`,`Discount`,`Recieved`,`Balance`,`BillNo`) VALUES(@Date,@Tech,@cID,@Amount,@Discount,@Recieved,@Balance,@BillNo)", cn)
+            cmd.Parameters.AddWithValue("@Date", Format(Now, "yyyy-MM-dd"))
+            cmd.Parameters.AddWithValue("@Tech", mdiform.TechID)
+            cmd.Parameters.AddWithValue("@cID", CusID.Text)
+            cmd.Parameters.AddWithValue("@Amount", CDec(TxtTotal.Text))
+            cmd.Parameters.AddWithValue("@Discount", CDec(TxtDiscount.Text))
+            cmd.Parameters.AddWithValue("@Recieved", CDec(txtAdv.Text))
+            cmd.Parameters.AddWithValue("@Balance", CDec(TxtBalance.Text))
+            cmd.Parameters.AddWithValue("@BillNo", NewBillNo)
+            cmd.ExecuteNonQuery()
+            ActBillNumber = NewBillNo
+            cn.Close()
+        Catch myerror As MySqlException
+            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+        Finally
+            cn.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Sends sCount sample stickers (TSPL) of the new bill to the barcode printer.
+    ''' </summary>
+    Private Sub PrintBarcode(ByVal sCount As Integer)
+        Dim Sex As String = "Female"
+        If male.Checked Then Sex = "Male"
+        Dim sSample As New System.Text.StringBuilder()
+        sSample.AppendLine("SIZE 2, 1.03")
+        sSample.AppendLine("DIRECTION 1")
+        sSample.AppendLine("CLS")
+        sSample.AppendLine("TEXT 15,50,""3"",0,1,1,""" & CusTitle.Text & CusName.Text & """")
+        sSample.AppendLine("TEXT 15,80,""2"",0,1,1,""" & Trim(CusAge.Text & "Yrs " & CusMonth.Text) & "/" & Sex & """")
+        sSample.AppendLine("BARCODE 40,105,""128"",60,0,0,3.6,1,""" & Trim(TxtBill.Text) & """")
+        sSample.AppendLine("TEXT 15,180,""3"",0,1,1,""SID : " & Trim(TxtBill.Text) & """")
+        sSample.AppendLine("PRINT" & Str(sCount))
+        If sCount > 0 Then
+            RawPrinter.SendToPrinter("zebra printing", sSample.ToString(), mdiform.BcodePrinter)
+        End If
+    End Sub
 
 End Class

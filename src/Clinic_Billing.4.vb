@@ -121,6 +121,22 @@ Partial Public Class Clinic_Billing
         WriteRawDataToTxtFile(False)
     End Sub
 
+    ''' <summary>
+    ''' Writes the bill's printer text to xFileName, then opens that file (Preview) or sends it raw
+    ''' to xPrinterName.
+    ''' </summary>
+    Private Sub WriteRawDataToTxtFile(ByVal Preview As Boolean)
+        xFileName = Path.Combine(Application.StartupPath, "ClinicBill.txt")
+        Dim xFileWriter As New StreamWriter(xFileName)
+        WriteIntoTextFile(xFileWriter, 0, DGW1.Rows.Count - 1)
+        xFileWriter.Close()
+        If Preview Then
+            Process.Start(xFileName)
+        Else
+            RawPrinter.SendToPrinter("Bill " & ActBillNumber, File.ReadAllText(xFileName), xPrinterName)
+        End If
+    End Sub
+
 
     Protected Sub WriteIntoTextFile(ByRef xFileWriter As StreamWriter, ByVal FirstIndex As Integer, ByVal LastIndex As Integer)
         ' Printer control sequence, written before any bill text.
@@ -259,7 +275,7 @@ Partial Public Class Clinic_Billing
     End Function
 
 
-    Private Sub DGW1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DGW1.KeyUp
+    Private Sub DGW1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DGW1.KeyUp, DgwTests.KeyUp
     End Sub
 
     Private Sub DGW1_CellContentClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGW1.CellContentClick

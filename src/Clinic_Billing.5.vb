@@ -12,7 +12,7 @@ Partial Public Class Clinic_Billing
     ''' print units of 1/100 inch, so 300 is about 3 inches from the left. Nothing is drawn when
     ''' ActBillNumber is empty.
     ''' </summary>
-    Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
 
 
         Dim strSex, strAge, strAges, strMonth As String
@@ -177,7 +177,7 @@ Partial Public Class Clinic_Billing
 
     End Sub
 
-    Private Sub BtnQuote_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnQuote_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnQuote.Click
         PrintDocument2.PrinterSettings.PrinterName = mdiform.BillPrinter
         Dim I As Integer
         For I = 0 To PrintDocument2.PrinterSettings.PaperSizes.Count - 1
@@ -199,7 +199,7 @@ Partial Public Class Clinic_Billing
     ''' Draws the registration slip: the same header without the bill number or test grid. Nothing
     ''' is drawn when the name is empty.
     ''' </summary>
-    Private Sub PrintDocument2_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub PrintDocument2_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument2.PrintPage
         Dim strSex, strAge, strAges, strMonth As String
         Dim nfontHeight As Single
         Dim nPos As Single

@@ -121,11 +121,11 @@ Partial Public Class Clinic_Billing
 
     End Sub
 
-    Private Sub cusAdd_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cusAdd_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cusAdd.GotFocus
         cusAdd.SelectAll()
     End Sub
 
-    Private Sub cusAdd_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub cusAdd_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cusAdd.KeyDown
         If e.KeyCode = Keys.Enter Then
             cbodr.Focus()
 
@@ -133,16 +133,16 @@ Partial Public Class Clinic_Billing
             CusEmail.Focus()
         End If
     End Sub
-    Private Sub cusAdd_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub cusAdd_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cusAdd.KeyUp
     End Sub
-    Private Sub cusAdd_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cusAdd_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cusAdd.TextChanged
     End Sub
 
-    Private Sub cbodr_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cbodr_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbodr.GotFocus
         cbodr.SelectAll()
     End Sub
 
-    Private Sub cbodr_KeyDown1(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub cbodr_KeyDown1(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cbodr.KeyDown
         If e.KeyCode = Keys.Enter Then
             ' "." is a shortcut for "SELF". It is converted on Enter before moving on.
             If cbodr.Text = "." Then
@@ -157,15 +157,15 @@ Partial Public Class Clinic_Billing
 
         End If
     End Sub
-    Private Sub cbodr_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub cbodr_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cbodr.KeyPress
     End Sub
-    Private Sub cbodr_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
-    End Sub
-
-    Private Sub CusAge_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cbodr_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbodr.TextChanged
     End Sub
 
-    Private Sub PrnLaser_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CusAge_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CusAge.TextChanged
+    End Sub
+
+    Private Sub PrnLaser_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PrnLaser.CheckedChanged
     End Sub
 
     Private Sub CusTitle_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CusTitle.SelectedIndexChanged
@@ -177,7 +177,7 @@ Partial Public Class Clinic_Billing
         End If
     End Sub
 
-    Private Sub PrintDocument4_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub PrintDocument4_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument4.PrintPage
 
         If ActBillNumber <> "" Then
             Dim xx, W As Single

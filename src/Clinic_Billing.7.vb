@@ -40,7 +40,7 @@ Partial Public Class Clinic_Billing
         End Try
     End Sub
 
-    Private Sub PrintLaserBill_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub PrintLaserBill_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintLaserBill.PrintPage
         Dim LM As Integer = mdiform.BillLeftMargin
         Dim CusSex$ = "", ThisAge$ = "", intMth$ = "", a As Single, b As Integer, c As Integer
         ' With no bill number the page is left blank.
@@ -238,6 +238,109 @@ Partial Public Class Clinic_Billing
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' The wide bill with Rate, Discount and Amount columns. A clinic item has one rate, so Rate
+    ''' and Amount both come from the rate column and the per-item discount is 0.00.
+    ''' </summary>
+    Private Sub PrintBillDoubleRate_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintBillDoubleRate.PrintPage
+        If ActBillNumber <> "" Then
+            Dim X As Single
+            Dim y, TotHt, count, i As Integer
+            Dim AgeSex As String = Trim(CusAge.Text)
+            If AgeSex <> "" Then AgeSex = AgeSex & "Yrs"
+            If Trim(CusMonth.Text) <> "" Then AgeSex = AgeSex & " " & Trim(CusMonth.Text)
+            If male.Checked Then AgeSex = AgeSex & "/Male" Else AgeSex = AgeSex & "/Female"
+
+            X = e.PageBounds.Width / 2 - (e.Graphics.MeasureString(mdiform.LabName, hFont)).Width / 2
+            e.Graphics.DrawString(mdiform.LabName, hFont, Brushes.Black, X, tMargin)
+            X = e.PageBounds.Width / 2 - (e.Graphics.MeasureString(mdiform.LabAddress, pFont)).Width / 2
+            e.Graphics.DrawString(mdiform.LabAddress, pFont, Brushes.Black, X, tMargin + 25)
+            X = e.PageBounds.Width / 2 - (e.Graphics.MeasureString(mdiform.LabTel, pFont)).Width / 2
+            e.Graphics.DrawString(mdiform.LabTel, pFont, Brushes.Black, X, tMargin + 45)
+
+            e.Graphics.DrawRectangle(Pens.Black, 40, tMargin + 70, 730, 450)
+            e.Graphics.DrawString("ID NO ", pFont, Brushes.Black, 60, tMargin + 80)
+            e.Graphics.DrawString(mdiform.PName, pFont, Brushes.Black, 60, tMargin + 100)
+            e.Graphics.DrawString("Ref. Dr.", pFont, Brushes.Black, 60, tMargin + 120)
+            e.Graphics.DrawString(":  " + ActBillNumber, bFont, Brushes.Black, 140, tMargin + 80)
+            e.Graphics.DrawString(":  " + CusName.Text, bFont, Brushes.Black, 140, tMargin + 100)
+            e.Graphics.DrawString(":  " + cbodr.Text, pFont, Brushes.Black, 140, tMargin + 120)
+            e.Graphics.DrawString("Date & Time", pFont, Brushes.Black, 480, tMargin + 80)
+            e.Graphics.DrawString(":  " + Format(Now, "dd-MMM-yyyy hh:mm tt"), pFont, Brushes.Black, 580, tMargin + 80)
+            e.Graphics.DrawString(mdiform.AgeSex, pFont, Brushes.Black, 480, tMargin + 100)
+            e.Graphics.DrawString(":  " + AgeSex, pFont, Brushes.Black, 580, tMargin + 100)
+            e.Graphics.DrawString("PID NO", pFont, Brushes.Black, 480, tMargin + 120)
+            e.Graphics.DrawString(":  " + CusID.Text, pFont, Brushes.Black, 580, tMargin + 120)
+
+            e.Graphics.DrawLine(Pens.Black, 40, tMargin + 140, 770, tMargin + 140)
+            e.Graphics.DrawString(mdiform.SIDNo, bFont, Brushes.Black, 55, tMargin + 145)
+            e.Graphics.DrawLine(Pens.Black, 100, tMargin + 140, 100, 460)
+            e.Graphics.DrawString(mdiform.TestName, bFont, Brushes.Black, 120, tMargin + 145)
+            e.Graphics.DrawLine(Pens.Black, 510, tMargin + 140, 510, 460)
+            e.Graphics.DrawString("Rate", bFont, Brushes.Black, 520, tMargin + 145)
+            e.Graphics.DrawLine(Pens.Black, 590, tMargin + 140, 590, 460)
+            e.Graphics.DrawString(mdiform.Discount, bFont, Brushes.Black, 600, tMargin + 145)
+            e.Graphics.DrawLine(Pens.Black, 680, tMargin + 140, 680, 460)
+            e.Graphics.DrawString(mdiform.Amount, bFont, Brushes.Black, 690, tMargin + 145)
+            e.Graphics.DrawLine(Pens.Black, 40, tMargin + 170, 770, tMargin + 170)
+
+            X = e.PageBounds.Width / 2 - (e.Graphics.MeasureString(mdiform.LabTime, bFont)).Width / 2
+            e.Graphics.DrawString(mdiform.LabTime, bFont, Brushes.Black, X, 540)
+            y = tMargin + 160
+            If DGW1.RowCount < 6 Then
+                TotHt = 25
+            ElseIf DGW1.RowCount > 6 And DGW1.RowCount < 10 Then
+                TotHt = 18
+            Else
+                TotHt = 15
+            End If
+
+            count = 0
+            For i = StartTest To DGW1.RowCount - 1
+                count += 1
+                y = y + TotHt
+                e.Graphics.DrawString(DGW1.Rows(i).Cells(1).Value, pFont, Brushes.Black, 60, y)
+                e.Graphics.DrawString(DGW1.Rows(i).Cells(2).Value, pFont, Brushes.Black, 130, y)
+                e.Graphics.DrawString(DGW1.Rows(i).Cells(3).Value, pFont, Brushes.Black, 760 - (e.Graphics.MeasureString(DGW1.Rows(i).Cells(3).Value, pFont)).Width, y)
+                e.Graphics.DrawString("0.00", pFont, Brushes.Black, 670 - (e.Graphics.MeasureString("0.00", pFont)).Width, y)
+                e.Graphics.DrawString(DGW1.Rows(i).Cells(3).Value, pFont, Brushes.Black, 580 - (e.Graphics.MeasureString(DGW1.Rows(i).Cells(3).Value, pFont)).Width, y)
+                ' 17 rows go on a page; the rest continue on the next one.
+                If count > 16 Then
+                    count = 0
+                    StartTest = i + 1
+                    e.HasMorePages = True
+                    Exit For
+                End If
+            Next
+
+            e.Graphics.DrawLine(Pens.Black, 40, 460, 770, 460)
+            y = 470
+            e.Graphics.DrawString(mdiform.Total, bFont, Brushes.Black, 430, y)
+            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtTotal.Text, pFont)).Width, y)
+            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, 580 - (e.Graphics.MeasureString(TxtTotal.Text, pFont)).Width, y)
+            e.Graphics.DrawString("0.00", bFont, Brushes.Black, 670 - (e.Graphics.MeasureString("0.00", pFont)).Width, y)
+            If Val(TxtDiscount.Text) > 0 Then
+                e.Graphics.DrawString("Special Discount", bFont, Brushes.Black, 540, y + 20)
+                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtDiscount.Text, pFont)).Width, y + 20)
+                e.Graphics.DrawString(mdiform.GTotal, bFont, Brushes.Black, 430, y + 40)
+                e.Graphics.DrawString(GTotal.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(GTotal.Text, pFont)).Width, y + 40)
+                e.Graphics.DrawString(mdiform.Advance, bFont, Brushes.Black, 150, y + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, 360 - (e.Graphics.MeasureString(txtAdv.Text, pFont)).Width, y + 20)
+                e.Graphics.DrawString(mdiform.Balance, bFont, Brushes.Black, 150, y + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 360 - (e.Graphics.MeasureString(TxtBalance.Text, pFont)).Width, y + 40)
+                e.Graphics.DrawLine(Pens.Black, 260, 460, 260, 540)
+                e.Graphics.DrawLine(Pens.Black, 380, 460, 380, 540)
+            Else
+                e.Graphics.DrawString(mdiform.Advance, bFont, Brushes.Black, 430, y + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(txtAdv.Text, pFont)).Width, y + 20)
+                e.Graphics.DrawString(mdiform.Balance, bFont, Brushes.Black, 430, y + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtBalance.Text, pFont)).Width, y + 40)
+            End If
+            If mdiform.PrintTechInBill.ToLower = "yes" Then e.Graphics.DrawString(mdiform.Technician, sFont, Brushes.Black, 40, y + 55)
+            e.Graphics.PageUnit = GraphicsUnit.Inch
+        End If
+    End Sub
     'RAW for POS70/80
 #End Region
 
@@ -249,7 +352,7 @@ Partial Public Class Clinic_Billing
         End Function
 
         <DllImport("winspool.drv", CharSet:=CharSet.Unicode, CallingConvention:=CallingConvention.StdCall)> _
-        Private Shared Function StartDocPrinter(ByVal hPrinter As IntPtr, ByVal Level As Int32, ByRef pDocInfo As DOCINFO) As Int64
+        Private Shared Function StartDocPrinter(ByVal hPrinter As IntPtr, ByVal Level As Int32, ByRef pDocInfo As Clinic_Billdetails.RawPrinter.DOCINFO) As Int64
         End Function
 
         <DllImport("winspool.drv", ExactSpelling:=True, CharSet:=CharSet.Unicode, CallingConvention:=CallingConvention.StdCall)> _
@@ -275,7 +378,7 @@ Partial Public Class Clinic_Billing
 
         Public Shared Sub SendToPrinter(ByVal printerJobName As String, ByVal rawStringToSendToThePrinter As String, ByVal printerNameAsDescribedByPrintManager As String)
             Dim hPrinter As IntPtr = New IntPtr
-            Dim di As DOCINFO = New DOCINFO()
+            Dim di As New Clinic_Billdetails.RawPrinter.DOCINFO()
             Dim dwBytesWritten As Int32 = 0
             di.DocumentName = printerJobName
             di.DataType = Nothing

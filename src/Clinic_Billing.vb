@@ -67,7 +67,7 @@ Partial Public Class Clinic_Billing
     ''' The connection string is built once, when this form is created. A later change to mdiform's
     ''' server address or port only affects forms opened after that change.
     ''' </summary>
-    Dim cn As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=DB_PASSWORD;database=Labsoft")
+    Dim cn As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD;database=Labsoft")
     Dim read As MySqlDataReader
     Public NewSample, CustomerID, PackageID, ReportID As String
     Private TestsToRequest As String

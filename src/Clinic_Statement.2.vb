@@ -9,7 +9,7 @@ Partial Public Class Clinic_Statement
 #Region "Variable Declaration"
 
     Private Query2 As String
-    Private cn2 As MySqlConnection
+    Private cn2 As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD;database=Labsoft")
     Private read2 As MySqlDataReader
     ' For view 
 
@@ -185,7 +185,7 @@ Partial Public Class Clinic_Statement
     ''' Changing the report type reloads the grid at once for most types. DEPARTMENT is not handled
     ''' here and loads only through View.
     ''' </summary>
-    Private Sub cboType_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub cboType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboType.SelectedIndexChanged
         If cboType.Text = "DAILY STATEMENT" Then
             Panel2.Visible = False
             cboParty.Visible = False
@@ -218,7 +218,7 @@ Partial Public Class Clinic_Statement
     ''' <summary>
     ''' View repeats the type switch, and is the only path that loads DEPARTMENT.
     ''' </summary>
-    Private Sub BtnView_Click(sender As Object, e As EventArgs)
+    Private Sub BtnView_Click(sender As Object, e As EventArgs) Handles BtnView.Click
         If cboType.Text = "DAILY STATEMENT" Then
             Panel2.Visible = False
             LoadDailySTT()

@@ -160,7 +160,7 @@ Partial Public Class Clinic_Statement
         End If
         MsgBox("File Saved to - " & My.Computer.FileSystem.SpecialDirectories.Desktop, vbOKOnly)
     End Sub
-    Private Sub BtnExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnExport.Click
         Call PDFStatment()
         ' Log code 128 marks an export; the technician name is cut to its first 10 characters.
         mdiform.UpdateLog(Mid(mdiform.Technician, 1, 10), mdiform.TechID, 128)
@@ -190,7 +190,7 @@ Partial Public Class Clinic_Statement
             vSpace = vSpace + " "
         Next i
     End Function
-    Private Sub BtnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnPrint.Click
         x = 0
         PrintDocument1.Print()
         ' Log code 126 marks a print.
@@ -212,7 +212,7 @@ Partial Public Class Clinic_Statement
         End Try
     End Function
 
-    Private Sub chkDetailed_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkDetailed_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkDetailed.CheckedChanged
         ' Re-running the view keeps the grid in step with the detail checkbox.
         BtnView.PerformClick()
     End Sub

@@ -18,7 +18,7 @@ Partial Public Class Clinic_Statement
     ''' Each call prints one page. It resumes at row x and leaves in x the row to start from on the
     ''' next call.
     ''' </summary>
-    Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
 
         PageNumber += 1
         ' Every row first adds 18 before it is drawn, so the first row sits at 58. At 40 + 18n >=
@@ -127,7 +127,7 @@ Partial Public Class Clinic_Statement
 
     End Sub
 
-    Private Sub DataGridView1_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs)
+    Private Sub DataGridView1_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellDoubleClick
         ' Val gives 0 for non-numeric text, so only column 1 cells holding a positive number
         ' react.
         If (DataGridView1.CurrentCell.ColumnIndex = 1) And Val(DataGridView1.CurrentCell.Value) > 0 _
@@ -144,7 +144,7 @@ Partial Public Class Clinic_Statement
         End If
     End Sub
 
-    Private Sub btnXL_Click(sender As Object, e As EventArgs)
+    Private Sub btnXL_Click(sender As Object, e As EventArgs) Handles btnXL.Click
 
         Dim excelPackage As New OfficeOpenXml.ExcelPackage
 
@@ -276,7 +276,7 @@ Partial Public Class Clinic_Statement
     End Sub
 
 
-    Private Sub btnOpBalance_Click(sender As Object, e As EventArgs)
+    Private Sub btnOpBalance_Click(sender As Object, e As EventArgs) Handles btnOpBalance.Click
         ' This is always the first day of the From month, and the month is not zero-padded, so
         ' March gives year-3-01. The same key is used for both insert and update.
         Dim Bdate As String = DtpFromDate.Value.Year & "-" & DtpFromDate.Value.Month & "-01"
@@ -336,7 +336,7 @@ Partial Public Class Clinic_Statement
     End Sub
 
 
-    Private Sub btnCount_Click(sender As Object, e As EventArgs)
+    Private Sub btnCount_Click(sender As Object, e As EventArgs) Handles btnCount.Click
         Dim form = NoteCount
         ' Restores the note counter if it was minimized; Show alone would leave it minimized.
         form.WindowState = FormWindowState.Normal

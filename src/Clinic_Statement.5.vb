@@ -162,7 +162,7 @@ Partial Public Class Clinic_Statement
                 cn.Open()
                 ' Closes the shared reader from an earlier run. A MySQL connection allows only one
                 ' open reader at a time.
-                read.Close()
+                If read IsNot Nothing Then read.Close()
 
                 If cboParty.Text <> "" Then
                     Query = "SELECT Date(`Date`) as `Date`,`TNO`, `CID`," +
@@ -267,7 +267,7 @@ Partial Public Class Clinic_Statement
         ElseIf RdoNotVisitted.Checked = True Then
             Try
                 cn.Open()
-                read.Close()
+                If read IsNot Nothing Then read.Close()
 
 
                 If cboParty.Text <> "" Then

@@ -7,7 +7,7 @@ Partial Public Class Clinic_Statement
     ''' reader on cn is still open, and a MySQL connection allows only one open reader at a time.
     ''' </summary>
     Dim Query1 As String
-    Dim cn1 As MySqlConnection
+    Dim cn1 As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD;database=Labsoft")
 
 
     Dim read1 As MySqlDataReader
@@ -271,7 +271,7 @@ Partial Public Class Clinic_Statement
     ''' A party change only reloads for the doctor-wise report, and only once a party has been
     ''' chosen.
     ''' </summary>
-    Private Sub cboParty_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub cboParty_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cboParty.SelectedIndexChanged
         If cboType.Text = "DOCTOR WISE STATEMENT" Then
             If cboParty.Text <> "" Then
                 loaddata()
@@ -320,7 +320,7 @@ Partial Public Class Clinic_Statement
         End If
     End Sub
 
-    Private Sub RdoVisitted_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub RdoVisitted_Click(sender As System.Object, e As System.EventArgs) Handles RdoVisitted.Click
         If cboType.Text = "DOCTOR WISE STATEMENT" Then
             If cboParty.Text <> "" Then
                 loaddata()
@@ -330,7 +330,7 @@ Partial Public Class Clinic_Statement
         End If
     End Sub
 
-    Private Sub RdoAll_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub RdoAll_Click(sender As System.Object, e As System.EventArgs) Handles RdoAll.Click
         If cboType.Text = "DOCTOR WISE STATEMENT" Then
             If cboParty.Text <> "" Then
                 loaddata()
@@ -340,7 +340,7 @@ Partial Public Class Clinic_Statement
         End If
     End Sub
 
-    Private Sub RdoNotVisitted_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub RdoNotVisitted_Click(sender As System.Object, e As System.EventArgs) Handles RdoNotVisitted.Click
         If cboType.Text = "DOCTOR WISE STATEMENT" Then
             If cboParty.Text <> "" Then
                 loaddata()

@@ -1,7 +1,7 @@
 Partial Public Class Clinic_Statement
     Inherits System.Windows.Forms.Form
 
-    Private Sub btnclear_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnclear_Click(sender As System.Object, e As System.EventArgs) Handles btnclear.Click
 
         ' This removes the clinic choices themselves, so the list stays empty until it is loaded
         ' again.
@@ -15,7 +15,7 @@ Partial Public Class Clinic_Statement
 
     End Sub
 
-    Private Sub TxtOpBalance_TextChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub TxtOpBalance_TextChanged(sender As System.Object, e As System.EventArgs) Handles TxtOpBalance.TextChanged
 
     End Sub
 End Class

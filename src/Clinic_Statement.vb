@@ -9,7 +9,7 @@ Partial Public Class Clinic_Statement
     Friend WithEvents DtpToDate As System.Windows.Forms.DateTimePicker
 
     Private Query As String
-    Dim cn As MySqlConnection
+    Dim cn As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD;database=Labsoft")
     Dim read As MySqlDataReader
     Dim raw() As String
     Private Sub LoadCancelled()
@@ -51,7 +51,7 @@ Partial Public Class Clinic_Statement
                     If chkDetailed.Checked = False Then
                         ' Balance is Amount - Discount - Received, for example 500 - 50 - 300 =
                         ' 150.
-                        raw = New String() {Format(read.Item("Date"), "dd-MMM-yyyy"), read.Item("Amount"), read.Item("Discount"), read.Item("Received"), read.Item("Amount") - read.Item("Discount") - read.Item("Received")}
+                        raw = New String() {Format(read.Item("Date"), "dd-MMM-yyyy"), read.Item("BillNo"), "", "", read.Item("Amount"), read.Item("Discount"), read.Item("Received"), read.Item("Amount") - read.Item("Discount") - read.Item("Received")}
                     Else
                         raw = New String() {Format(read.Item("Date"), "dd-MMM-yyyy"), read.Item("BillNo"), read.Item("Name"), read.Item("Doctor"), read.Item("Amount"), read.Item("Discount"), read.Item("Received"), read.Item("Amount") - read.Item("Discount") - read.Item("Received")}
                     End If
@@ -90,7 +90,7 @@ Partial Public Class Clinic_Statement
         Dim cmd As MySqlCommand
         Try
             cn.Open()
-            read.Close()
+            If read IsNot Nothing Then read.Close()
             Query = "SELECT date(`Date`) as `rDate`,`BillNo`,`Amount`,`Discount`,`Recieved`,`Balance`, (Select date(`Date`) from labsoft.clinic_bill where `clinic_billreceipt`.`billNo`= `clinic_bill`.`billNo`) as `bDate`,"
             Query += " (Select `Doctor` from labsoft.clinic_bill where `clinic_billreceipt`.`billNo`= `clinic_bill`.`billNo`) as `Doctor`, (Select `Name` from labsoft.Customer "
             ' The patient name is found through the bill's Cid, because the receipt is joined to
@@ -144,7 +144,7 @@ Partial Public Class Clinic_Statement
         cboParty.Items.Clear()
         Try
             cn.Open()
-            read.Close()
+            If read IsNot Nothing Then read.Close()
             Query = "SELECT `Name`,`ID` FROM labsoft.cdoctors;"
             Dim cmd As New MySqlCommand(Query, cn)
             read = cmd.ExecuteReader

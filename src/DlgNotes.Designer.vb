@@ -30,6 +30,7 @@ Partial Class DlgNotes
         '
         'btnOK
         '
+        Me.btnOK.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.btnOK.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnOK.Location = New System.Drawing.Point(568, 231)
         Me.btnOK.Name = "btnOK"

@@ -1,7 +1,7 @@
 Partial Public Class FrmBill
     Inherits System.Windows.Forms.Form
 
-    Private Sub btnTR_Click(sender As Object, e As EventArgs)
+    Private Sub btnTR_Click(sender As Object, e As EventArgs) Handles btnTR.Click
         ' Builds "name^G" or "name^T" entries joined by "|"; both print handlers split on those
         ' two characters, so a test or group name containing "|" or "^" breaks the layout.
         TestsToRequest = ""
@@ -90,13 +90,13 @@ Partial Public Class FrmBill
         End If
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs)
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         mdiform.SMSType = "THANKS"
         SMSStatus.SMSBillNo = TxtBill.Text
         SMSStatus.Show()
     End Sub
 
-    Private Sub btnExportPDF_Click(sender As Object, e As EventArgs)
+    Private Sub btnExportPDF_Click(sender As Object, e As EventArgs) Handles btnExportPDF.Click
         If DGW1.RowCount > 0 Then
             TOrder = 0
             ' A bill number longer than five characters is treated as an existing bill and saved
@@ -118,7 +118,7 @@ Partial Public Class FrmBill
     End Sub
 
     Private Sub PrintBar_PrintPage(ByVal sender As Object, _
-          ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+          ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintBar.PrintPage
 
         e.Graphics.DrawString(LblName.Text, bFont, Brushes.Black, 10, 10)
         e.Graphics.DrawString(LblAge.Text, pFont, Brushes.Black, 10, 25)
@@ -133,13 +133,13 @@ Partial Public Class FrmBill
         e.Graphics.DrawString(Mid(LblDate.Text, 1, 6), sFont, Brushes.Black, 120, 80)
     End Sub
 
-    Private Sub PrnLaser_Click(sender As Object, e As EventArgs)
+    Private Sub PrnLaser_Click(sender As Object, e As EventArgs) Handles PrnLaser.Click
         ' Stores the check state so the printer choice is kept for the next session.
         My.Settings.LaserPrint = PrnLaser.CheckState
         My.Settings.Save()
     End Sub
 
-    Private Sub PrintTR_PrintPage(sender As Object, e As Drawing.Printing.PrintPageEventArgs)
+    Private Sub PrintTR_PrintPage(sender As Object, e As Drawing.Printing.PrintPageEventArgs) Handles PrintTR.PrintPage
         Dim Lpos As Integer, Cx, TWidth, TStartPos As Single
         Lpos = mdiform.BillLeftMargin
         If mdiform.BillHeader = "yes" Then
@@ -206,7 +206,7 @@ Partial Public Class FrmBill
 
     End Sub
 
-    Private Sub PrintTrThermal_PrintPage(sender As Object, e As Drawing.Printing.PrintPageEventArgs)
+    Private Sub PrintTrThermal_PrintPage(sender As Object, e As Drawing.Printing.PrintPageEventArgs) Handles PrintTrThermal.PrintPage
         Dim Cx, Spc As Single
         ' tMargin is reset here because the field is shared with the laser layout and is advanced
         ' step by step below.
@@ -271,5 +271,57 @@ Partial Public Class FrmBill
 
         e.Graphics.PageUnit = GraphicsUnit.Inch
 
+    End Sub
+
+    ''' <summary>
+    ''' Prints the laser bill (the double-rate one when DoubleRates is not "no") to a PDF file named
+    ''' after the patient and the bill, in PDFFolder, or on the Desktop when that is "desktop" or
+    ''' does not exist, as the report's PrintToPDF does.
+    ''' </summary>
+    Private Sub PrintNewToFile()
+        StartTest = 0
+        RepTest = 1
+        Dim Doc As Printing.PrintDocument = PrintLaserBill
+        If mdiform.DoubleRates <> "no" Then Doc = PrintBillDoubleRate
+        Dim Folder As String = mdiform.PDFFolder
+        If Folder Is Nothing OrElse Folder.ToLower = "desktop" OrElse Not System.IO.Directory.Exists(Folder) Then Folder = My.Computer.FileSystem.SpecialDirectories.Desktop
+        Dim filefullpath As String = Folder & "\" & LblName.Text.Replace("/", "").Replace("\", "") & "_" & ActBillNumber & ".pdf"
+        If Printing.PrinterSettings.InstalledPrinters.Cast(Of String)().Contains("Microsoft Print to PDF") Then
+            Doc.PrinterSettings.PrinterName = "Microsoft Print to PDF"
+        Else
+            Doc.PrinterSettings.PrinterName = mdiform.BillPrinter
+        End If
+        Doc.DefaultPageSettings.Landscape = mdiform.BillLandScape
+        If mdiform.BillPaperSize = "a5" Then
+            Doc.DefaultPageSettings.PaperSize = New Printing.PaperSize("custom", 580, 830)
+        Else
+            Doc.DefaultPageSettings.PaperSize = New Printing.PaperSize("custom", 830, 1170)
+        End If
+        Doc.PrinterSettings.PrintToFile = True
+        Doc.PrinterSettings.PrintFileName = filefullpath
+        Doc.Print()
+        Doc.PrinterSettings.PrintToFile = False
+        MsgBox("PDF File Saved to " & filefullpath & " !!!", MsgBoxStyle.Information, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' The test request as plain text, one line per test or group, for a dot-matrix bill printer.
+    ''' </summary>
+    Public Sub PrintRawData()
+        Dim sText As New System.Text.StringBuilder()
+        sText.AppendLine("TEST REQUEST FORM")
+        sText.AppendLine(mdiform.BillNo & " : " & TxtBill.Text & "    " & LblDate.Text)
+        sText.AppendLine(mdiform.PName & " : " & LblName.Text & " (" & LblAge.Text & ")")
+        sText.AppendLine(mdiform.RefBy & " : " & cbodr.Text)
+        sText.AppendLine(New String("-"c, 52))
+        For Each ThisTest In TestsToRequest.Split("|")
+            If ThisTest.Split("^")(1) = "G" Then
+                sText.AppendLine(ThisTest.Split("^")(0))
+            Else
+                sText.AppendLine("   " & ThisTest.Split("^")(0))
+            End If
+        Next
+        sText.AppendLine(New String("-"c, 52))
+        RawPrinter.SendToPrinter("Test Request", sText.ToString(), mdiform.BillPrinter)
     End Sub
 End Class

@@ -3,7 +3,7 @@ Partial Public Class FrmBill
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub PrintThermalBill_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub PrintThermalBill_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintThermalBill.PrintPage
         If ActBillNumber <> "" Then
             ' The receipt always starts at the top. The full-page handler instead uses whatever
             ' value tMargin already holds.
@@ -141,7 +141,7 @@ Partial Public Class FrmBill
 
     End Sub
 
-    Private Sub PrintBillDoubleRate_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub PrintBillDoubleRate_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintBillDoubleRate.PrintPage
         If ActBillNumber <> "" Then
             Dim X As Single
             ' Centres on the physical page width. LabName is not split on "|" here, so it prints

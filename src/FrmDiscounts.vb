@@ -45,12 +45,12 @@ Public Class FrmDiscounts
         End Try
     End Sub
     Private Sub LoadRates()
-        ' Rows and columns are both cleared and the grid rebound, so the next fill builds the
+        ' Rows and columns are both cleared and the grid unbound, so the next fill builds the
         ' columns again from the SELECT.
         DT.Clear()
         da = Nothing
         DT.Columns.Clear()
-        DGW1.DataSource = DT
+        DGW1.DataSource = Nothing
         Query = "SELECT `ID`, `Doctor`,`TestName` as `Test Name`, `Rate`, `TestCode` FROM `" & mdiform.ClientID & "`.`Discounts` where `Doctor`=@Doctor Order by `Test Name` asc;"
         Try
             cn.Open()
@@ -232,8 +232,6 @@ Public Class FrmDiscounts
             For c = 0 To DGW1.Rows.Count - 1
                 If Not IsDBNull(DGW1.Rows(c).Cells(4).Value) Then
                     If Trim(TestName) = DGW1.Rows(c).Cells(4).Value Then FindDuplicateList = True
-                Else
-                    FindDuplicateList = False
                 End If
             Next
         End If
@@ -246,6 +244,8 @@ Public Class FrmDiscounts
     Private Sub BtnSave_Click(sender As System.Object, e As System.EventArgs) Handles BtnSave.Click
         Try
             DGW1.EndEdit()
+            ' A row left in edit (the grid's current row) keeps its change from da.Update until this ends it.
+            BindingContext(DT).EndCurrentEdit()
             For Each drow As DataRow In DT.Rows
                 For Each dcol As DataColumn In DT.Columns
                     If drow.IsNull(dcol) Then

@@ -6,8 +6,8 @@ Partial Public Class FrmMultiTests
         Try
             cn.Open()
             For Each Row As Object In DGW1.Rows
-                ' Cell 9 holds the test code. Rows whose code maps to an empty string are skipped,
-                ' and the query filters on the raw cell value, not on str.
+                ' Cell 9 holds the test ID. Rows whose ID maps to no analyser code are skipped,
+                ' and the query filters on that code.
                 Dim str As String = mdiform.GetTestCode(Row.Cells(9).value)
                 If str <> "" Then
                     Query = "SELECT `Value` FROM " & mdiform.ClientID & ".analyzer  where BillNo = @BillNo  and `TestCode`=@TestCode Order By `ID` Desc ;"
@@ -15,7 +15,7 @@ Partial Public Class FrmMultiTests
                     ' Convert.ToString turns Nothing or DBNull into an empty string, so an empty
                     ' bill cell matches no bill rather than throwing.
                     cmd.Parameters.AddWithValue("@BillNo", Convert.ToString(Row.Cells(10).value))
-                    cmd.Parameters.AddWithValue("@TestCode", Convert.ToString(Row.Cells(9).value))
+                    cmd.Parameters.AddWithValue("@TestCode", str)
                     read = cmd.ExecuteReader
                     If read.HasRows Then
                         ' Rows come newest first, so the latest non-blank Value wins and a blank

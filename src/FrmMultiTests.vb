@@ -41,7 +41,7 @@ Partial Public Class FrmMultiTests
     ''' Built once per form instance from the main window's address and port, so those must be set
     ''' before this form is created; later changes reach only forms opened afterwards.
     ''' </summary>
-    Dim cn As New MySqlConnection("server=" & (mdiform.IPAddress) & ";Port=" & (mdiform.MySQLPort) & ";user id=laboratory;password=YOUR_PASSWORD;database=labsoft_out")
+    Dim cn As New MySqlConnection("server=" & (mdiform.IPAddress) & ";Port=" & (mdiform.MySQLPort) & ";user id=laboratory;password=YOUR_DB_PASSWORD;database=labsoft_out")
     Dim read As MySqlDataReader
     Dim raw() As String
     Dim Query1 As String
@@ -50,7 +50,7 @@ Partial Public Class FrmMultiTests
     ''' A MySqlConnection allows one open data reader at a time, so this second connection lets
     ''' read1 run while read is still open on cn.
     ''' </summary>
-    Dim cn1 As New MySqlConnection("server=" & (mdiform.IPAddress) & ";Port=" & (mdiform.MySQLPort) & ";user id=laboratory;password=YOUR_PASSWORD;database=labsoft_out")
+    Dim cn1 As New MySqlConnection("server=" & (mdiform.IPAddress) & ";Port=" & (mdiform.MySQLPort) & ";user id=laboratory;password=YOUR_DB_PASSWORD;database=labsoft_out")
     Dim read1 As MySqlDataReader
     Dim TestsLoaded As Boolean
     Dim LocEmail As String

@@ -25,7 +25,7 @@ Partial Public Class FrmStatements
     ''' Matches cboType.Text exactly and case-sensitively; any text not listed loads nothing and
     ''' leaves the grid as it was.
     ''' </summary>
-    Private Sub BtnView_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnView_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnView.Click
         If cboType.Text = "DAILY STATEMENT" Then
             Call LoadDailySTT()
         ElseIf cboType.Text = "CANCELLED BILLS" Then
@@ -225,7 +225,7 @@ Partial Public Class FrmStatements
     End Sub
 #End Region
 
-    Private Sub BtnExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnExport.Click
         PDFStatment()
     End Sub
 
@@ -256,7 +256,7 @@ Partial Public Class FrmStatements
         Return Temp
     End Function
 
-    Private Sub BtnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnPrint.Click
         ' The field x is cleared before every print job.
         x = 0
         PrintDocument1.Print()
@@ -277,7 +277,7 @@ Partial Public Class FrmStatements
         End Try
     End Function
 
-    Private Sub chkDetailed_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkDetailed_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkDetailed.CheckedChanged
         ' Reloads the current statement type with the new checkbox state.
         BtnView.PerformClick()
     End Sub

@@ -8,7 +8,7 @@ Partial Public Class FrmStatements
     Friend WithEvents cboParty As System.Windows.Forms.ComboBox
 
     Dim Query As String
-    Dim cn As MySqlConnection
+    Dim cn As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD;database=Labsoft")
     Dim read As MySqlDataReader
     Dim raw As String()
     Private Sub LoadAgentWise()
@@ -30,7 +30,7 @@ Partial Public Class FrmStatements
             cn.Open()
             ' A MySQL connection allows only one open reader at a time, so the shared reader is
             ' closed before a new one is opened.
-            read.Close()
+            If read IsNot Nothing Then read.Close()
             ' The query returns one row per bill because it groups by receipt bill number.
             ' Received is the sum of all receipts for the bill, and Balance is amount - discount -
             ' that sum. For example, amount 1000, discount 100 and receipts 300 and 200 give

@@ -19,7 +19,7 @@ Public Class FrmUsers
         DT.Clear()
         da = Nothing
         DT.Columns.Clear()
-        DGW1.DataSource = DT
+        DGW1.DataSource = Nothing
 
         Query = "SELECT * FROM `" + mdiform.ClientID + "`.`Login` ;"
         Try
@@ -136,6 +136,8 @@ Public Class FrmUsers
     Private Sub BtnSave_Click(sender As System.Object, e As System.EventArgs) Handles BtnSave.Click
         Try
             DGW1.EndEdit()
+            ' A row left in edit (the grid's current row) keeps its change from da.Update until this ends it.
+            BindingContext(DT).EndCurrentEdit()
             Dim row As DataRow
             Dim col As DataColumn
             For Each row In DT.Rows

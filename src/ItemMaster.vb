@@ -2,7 +2,7 @@ Imports MySql.Data.MySqlClient
 Public Class ItemMaster
     Dim Query As String
     Dim cn As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" &
-                             mdiform.MySQLPort & ";user id=laboratory;password=YOUR_PASSWORD;database=Obratec")
+                             mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD;database=Obratec")
     Dim read As MySqlDataReader
     Dim da As MySqlDataAdapter
     Dim DT As New DataTable
@@ -18,7 +18,7 @@ Public Class ItemMaster
         DT.Clear()
         da = Nothing
         DT.Columns.Clear()
-        DGW2.DataSource = DT
+        DGW2.DataSource = Nothing
         Query = "SELECT * FROM `" & mdiform.ClientID & "`.`clinicItems` order by `Name` Asc;"
         Try
             cn.Open()
@@ -126,7 +126,7 @@ Public Class ItemMaster
         DT.Clear()
         da = Nothing
         DT.Columns.Clear()
-        DGW2.DataSource = DT
+        DGW2.DataSource = Nothing
         Query = "SELECT * FROM `" & mdiform.ClientID & "`.`clinicItems` where `Name` like @Search  order by `Name` Asc;"
         Try
             cn.Open()
@@ -189,6 +189,8 @@ Public Class ItemMaster
         Try
             ' Commits the cell still being edited into DT, or da.Update would not send it.
             DGW2.EndEdit()
+            ' A row left in edit (the grid's current row) keeps its change from da.Update until this ends it.
+            BindingContext(DT).EndCurrentEdit()
             ' Null fields become "" for string columns and 0 for all others before the update is
             ' sent.
             For Each row As Data.DataRow In DT.Rows

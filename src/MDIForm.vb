@@ -184,6 +184,9 @@ Partial Public Class mdiform
     Public SMSPassword As String
     Public SMSSenderID As String
     Public SMSUpload As String
+    Public UploadURL As String
+    Public SMSGateway As String
+
     Public PrintTestRequest As String
     Public AutoSendSMS As String
     Public Reminder As Integer
@@ -286,6 +289,8 @@ Partial Public Class mdiform
     ''' </summary>
     Private WebUpdateThread As Thread
     Dim showbill As String
+    ''' <summary>True while LAB / CLINIC shows the clinic's day list and menus.</summary>
+    Dim ClinicView As Boolean
     ''' <summary>
     ''' Both collections are Nothing until they are created, so code that fills them has to run
     ''' after they are assigned.

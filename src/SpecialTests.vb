@@ -2,9 +2,9 @@ Imports MySql.Data.MySqlClient
 
 Public Class SpecialTests
     Dim Query As String
-    Dim cn As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=<password>")
+    Dim cn As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD")
     Dim Query1 As String
-    Dim cn1 As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=<password>")
+    Dim cn1 As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD")
     Dim read As MySqlDataReader
     Dim da As MySqlDataAdapter
     Dim DT As New DataTable
@@ -21,7 +21,7 @@ Public Class SpecialTests
         DT.Clear()
         da = Nothing
         DT.Columns.Clear()
-        DGW1.DataSource = DT
+        DGW1.DataSource = Nothing
 
         ' The schema name comes from ClientID and is joined into the text because identifiers
         ' cannot be passed as parameters.
@@ -64,6 +64,8 @@ Public Class SpecialTests
             ' Commits the cell still being edited into DT; without it the last typed value would
             ' not be saved.
             DGW1.EndEdit() 'end edit datagridview value
+            ' A row left in edit (the grid's current row) keeps its change from da.Update until this ends it.
+            BindingContext(DT).EndCurrentEdit()
 
             'this loop replaces all NULLs with string.empty value:
 

@@ -178,7 +178,7 @@ Partial Public Class customer1
         End If
     End Sub
 
-    Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Me.Close()
     End Sub
 
@@ -296,6 +296,10 @@ Partial Public Class customer1
         End If
     End Function
 
+    Private Function IsValidEmailFormat() As Boolean
+        Return System.Text.RegularExpressions.Regex.IsMatch(Trim(CusEmail.Text), "^[^@\s]+@[^@\s]+\.[^@\s]+$")
+    End Function
+
     Private Sub CusName_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CusName.KeyUp
 
         If CustomerEdit = False Then
@@ -369,7 +373,7 @@ Partial Public Class customer1
 
     End Sub
 
-    Private Sub CusApp_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub CusApp_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CusMob.KeyDown
 
         If e.KeyCode = Keys.Enter Then
             CusEmail.Focus()
@@ -377,7 +381,7 @@ Partial Public Class customer1
 
     End Sub
 
-    Private Sub CusApp_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub CusApp_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles CusMob.KeyPress
 
         If Char.IsDigit(e.KeyChar) = False And Char.IsControl(e.KeyChar) = False Then
             e.Handled = True
@@ -385,7 +389,7 @@ Partial Public Class customer1
 
     End Sub
 
-    Private Sub CboDr_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub CboDr_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cbodr.KeyDown
 
         If e.KeyCode = Keys.Enter Then
 
@@ -458,14 +462,14 @@ Partial Public Class customer1
 
     End Sub
 
-    Private Sub TxtSample_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TxtSample_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles CusAge.KeyPress
         If Char.IsDigit(e.KeyChar) = False And Char.IsControl(e.KeyChar) = False Then
             e.Handled = True
         End If
 
     End Sub
 
-    Private Sub CusADD_KeyDown1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub CusADD_KeyDown1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cusAdd.KeyDown
 
         If e.KeyCode = Keys.Enter Then
             cbodr.Focus()
@@ -473,7 +477,7 @@ Partial Public Class customer1
 
     End Sub
 
-    Private Sub CusADD_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub CusADD_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cusAdd.KeyPress
 
         If Char.IsLetter(e.KeyChar) Then
             e.KeyChar = Char.ToUpper(e.KeyChar)
@@ -611,6 +615,143 @@ Partial Public Class customer1
             cn.Dispose()
         End Try
 
+    End Sub
+
+    Private Sub CusName_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CusName.KeyDown
+        If e.KeyCode = Keys.Return Then
+            DataGridView1.Visible = False
+            CusAge.Focus()
+        ElseIf e.KeyCode = Keys.Up Then
+            CusTitle.Focus()
+        ElseIf DataGridView1.Visible = True Then
+            If e.KeyCode = Keys.Down Then
+                KeySender = CusName
+                NextKey = CusAge
+                DataGridView1.Select()
+                DataGridView1.Rows(0).Selected = True
+            ElseIf e.KeyCode = Keys.Escape Then
+                DataGridView1.Visible = False
+                CusName.Text = ""
+            End If
+        End If
+    End Sub
+
+    Private Sub CusAge_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CusAge.KeyDown
+        If e.KeyCode = Keys.Enter Then
+            CusMonth.Focus()
+        ElseIf e.KeyCode = Keys.Up Then
+            CusName.Focus()
+        End If
+    End Sub
+
+    Private Sub CusEmail_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CusEmail.KeyDown
+        If e.KeyCode = Keys.Enter Then
+            cusAdd.Focus()
+        ElseIf e.KeyCode = Keys.Up Then
+            CusMob.Focus()
+        End If
+    End Sub
+
+    Private Sub txtIP_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtIP.KeyDown
+        If e.KeyCode = Keys.Enter Then CusAge.Focus()
+    End Sub
+
+    Private Sub CusTitle_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CusTitle.SelectedIndexChanged
+        If CusTitle.Text = "Mr." Or CusTitle.Text = "Master." Then
+            male.Checked = True
+        ElseIf CusTitle.Text = "Mrs." Or CusTitle.Text = "Miss." Then
+            female.Checked = True
+        End If
+    End Sub
+
+    Private Sub cusAdd_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cusAdd.GotFocus
+        cusAdd.SelectAll()
+    End Sub
+
+    Private Sub cbodr_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbodr.GotFocus
+        cbodr.SelectAll()
+    End Sub
+
+    Private Sub customer1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown, Me.MouseClick
+        DataGridView1.Hide()
+    End Sub
+
+    Private Sub DgwTests_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles DgwTests.LostFocus
+        DgwTests.Visible = False
+    End Sub
+
+    Private Sub btnSaveCus_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveCus.Click
+        BtnSave.PerformClick()
+    End Sub
+
+    Private Sub btnBooking_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBooking.Click
+        ' An unsaved patient is saved first; the booking opens only once the patient is saved.
+        If BtnSave.Text <> "&Edit Customer" Then BtnSave.PerformClick()
+        If BtnSave.Text = "&Edit Customer" Then
+            Dim f As frmDrBooking = frmDrBooking
+            f.CusID.Text = CusID.Text
+            f.CusName.Text = CusName.Text
+            f.txtTel.Text = CusMob.Text
+            f.WindowState = FormWindowState.Normal
+            f.Show()
+            f.BringToFront()
+        End If
+    End Sub
+
+    Private Sub BtnPrescription_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnPrescription.Click
+        Try
+            PrintPresc.PrinterSettings.PrinterName = mdiform.BillPrinter
+            PrintPresc.Print()
+        Catch ex As Exception
+            MsgBox("The Selected Printer " & mdiform.BillPrinter & " Not Find" & vbCrLf & vbCrLf & "Please go to Tools > Application Settings > Bill Printer" & vbCrLf & vbCrLf & "Select your Printer Name", MsgBoxStyle.Critical)
+        End Try
+    End Sub
+
+    Private Sub PrnLaser_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrnLaser.Click
+        ' Kept for the next session, as Bill Details keeps it.
+        My.Settings.LaserPrint = PrnLaser.CheckState
+        My.Settings.Save()
+    End Sub
+
+    ' Cash (txtAdv) and Bank/UPI (txtCard) are the amount paid: editing either recomputes the
+    ' balance, as the discount box does.
+    Private Sub txtAdv_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtAdv.KeyDown
+        If e.KeyCode = Keys.Enter Then
+            txtCard.Focus()
+        ElseIf e.KeyCode = Keys.Up Then
+            TxtDiscount.Focus()
+        End If
+    End Sub
+
+    Private Sub txtAdv_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtAdv.KeyPress
+        If Not (Char.IsDigit(e.KeyChar)) And Not (Char.IsControl(e.KeyChar)) Then
+            e.Handled = True
+        End If
+    End Sub
+
+    Private Sub txtAdv_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtAdv.Leave, txtCard.Leave
+        Dim box As TextBox = sender
+        If IsNumeric(box.Text) Then
+            box.Text = FormatNumber(CDbl(box.Text), 2)
+        Else
+            box.Text = "0.00"
+        End If
+    End Sub
+
+    Private Sub txtAdv_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtAdv.MouseClick, txtCard.MouseClick
+        CType(sender, TextBox).SelectAll()
+    End Sub
+
+    Private Sub txtAdv_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtAdv.TextChanged, txtCard.TextChanged
+        If IsNumeric(txtAdv.Text) And IsNumeric(txtCard.Text) Then updateBalance()
+    End Sub
+
+    Private Sub txtCard_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtCard.KeyDown
+        If e.KeyCode = Keys.Enter Then
+            btnSaveBill.Focus()
+        ElseIf e.KeyCode = Keys.Up Then
+            txtAdv.Focus()
+        End If
     End Sub
 
 End Class

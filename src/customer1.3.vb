@@ -340,4 +340,184 @@ Partial Public Class customer1
         updateBalance()
     End Sub
 
+    Private Sub btnSaveBill_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveBill.Click
+        If Trim(cbodr.Text) = "" Then
+            MsgBox("Please Select Referred Doctor Name")
+            cbodr.BackColor = Color.Red
+            cbodr.Focus()
+            Exit Sub
+        End If
+        ' Any positive discount needs a reason; it is stored as the bill's notes.
+        If Val(TxtDiscount.Text.Replace(",", "")) > 0 Then
+            If DiscountReason = "" Then
+                DiscountReason = InputBox("You Must Enter The Reason for Discount", "Enter Discount Reasons")
+                If DiscountReason = "" Then Exit Sub
+            End If
+        Else
+            DiscountReason = ""
+        End If
+        ' An unsaved (or edited) patient is saved first; if that is refused nothing else happens.
+        If BtnSave.Text = "&Save Customer" Then
+            BtnSave.PerformClick()
+            If BtnSave.Text = "&Save Customer" Then Exit Sub
+        End If
+        If DGW1.RowCount = 0 Then
+            MsgBox("No Tests Selected")
+            TxtTests.Focus()
+            Exit Sub
+        End If
+
+        TOrder = 0
+        SaveBILL("NewBill")
+
+        If (mdiform.LicExpired = "0" And mdiform.Features = "3") Or (mdiform.LicExpired = "0" And mdiform.Features = "4") Then
+            If mdiform.BarcodePrinting = "yes" Then
+                Dim a
+                a = InputBox("How many Stickers needed to print?", "Print Sample Barcode", "0")
+                If Not Trim(a) = "0" And Val(a) < 6 Then PrintBarcode(Val(a))
+            End If
+        End If
+        If ChkPrint.Checked = True Then
+            If chkBill.Checked = False Then
+                PrintBill()
+                PrintBill()
+            Else
+                PrintBill()
+            End If
+            If Me.chkTestRequest.Checked = True Then
+                PrintTestRequest()
+            End If
+        End If
+        If mdiform.AutoSendSMS = "yes" Then
+            If Not CusMob.Text = "" Then
+                mdiform.SMSType = "THANKS"
+                SMSStatus.SMSBillNo = ActBillNumber
+                SMSStatus.Show()
+            End If
+        End If
+
+        DGW1.Rows.Clear()
+        TxtTests.Left = 102
+        TxtTests.Top = 245
+        txtAdv.Text = "0.00"
+        txtCard.Text = "0.00"
+        TxtBill.Text = ""
+        TxtTotal.Text = "0.00"
+        tMRate.Text = "0.00"
+        TxtDiscount.Text = "0.00"
+        GTotal.Text = "0.00"
+        TxtBalance.Text = "0.00"
+        DiscountReason = ""
+        clear()
+        LoadNextCIDNumber()
+        mdiform.PopulateTree()
+    End Sub
+
+    ''' <summary>
+    ''' Saves the bill on screen under the next bill number: the Bill row (status 1 when nothing is
+    ''' left to pay, else 0), the payment in BillReceipt and the Tests rows. The number goes to
+    ''' NewBillNo, ActBillNumber and TxtBill, which the prints read. Only "NewBill" is saved here.
+    ''' </summary>
+    Private Sub SaveBILL(ByVal BillNo As String)
+        Dim Status As String = "0"
+        If Val(TxtBalance.Text.Replace(",", "")) <= 0 Then Status = "1"
+        Try
+            cn.Open()
+            Dim cm As New MySqlCommand("SELECT ifnull(max(`BillNo`)+1,100001) as `NextBill` FROM `" & mdiform.ClientID & "`.`Bill`", cn)
+            NewBillNo = cm.ExecuteScalar().ToString
+            Query = "INSERT INTO `" & mdiform.ClientID & "`.`Bill`(`BillNo`,`cID`,`Date`,`RepDate`,`Doctor`,`Tech`,`Amount`,`Discount`,`Status`,`Notes`)"
+            Query &= "VALUES(@BillNo,@cID,@Date,@Date,@Doctor,@Tech,@Amount,@Discount,@Status,@Notes);"
+            cm = New MySqlCommand(Query, cn)
+            cm.Parameters.AddWithValue("@BillNo", NewBillNo)
+            cm.Parameters.AddWithValue("@cID", CusID.Text)
+            cm.Parameters.AddWithValue("@Date", Format(Now, "yyyy/MM/dd HH:mm:ss"))
+            cm.Parameters.AddWithValue("@Doctor", cbodr.Text)
+            cm.Parameters.AddWithValue("@Tech", If(mdiform.TechID, ""))
+            cm.Parameters.AddWithValue("@Amount", Str(Convert.ToDecimal(TxtTotal.Text)))
+            cm.Parameters.AddWithValue("@Discount", Str(Convert.ToDecimal(TxtDiscount.Text)))
+            cm.Parameters.AddWithValue("@Status", Status)
+            cm.Parameters.AddWithValue("@Notes", DiscountReason)
+            cm.ExecuteNonQuery()
+
+            Query = "INSERT INTO `" & mdiform.ClientID & "`.`BillReceipt`(`Date`,`Tech`,`cID`,`Amount`,`Discount`,`Recieved`,`Card`,`Balance`,`BillNo`)"
+            Query &= "VALUES(@Date,@Tech,@cID,@Amount,@Discount,@Recieved,@Card,@Balance,@BillNo);"
+            cm = New MySqlCommand(Query, cn)
+            cm.Parameters.AddWithValue("@Date", Format(Now, "yyyy-MM-dd"))
+            cm.Parameters.AddWithValue("@Tech", If(mdiform.TechID, ""))
+            cm.Parameters.AddWithValue("@cID", CusID.Text)
+            cm.Parameters.AddWithValue("@Amount", Str(Convert.ToDecimal(TxtTotal.Text)))
+            cm.Parameters.AddWithValue("@Discount", Str(Convert.ToDecimal(TxtDiscount.Text)))
+            cm.Parameters.AddWithValue("@Recieved", Str(Convert.ToDecimal(txtAdv.Text)))
+            cm.Parameters.AddWithValue("@Card", Str(Convert.ToDecimal(txtCard.Text)))
+            cm.Parameters.AddWithValue("@Balance", Str(Convert.ToDecimal(TxtBalance.Text)))
+            cm.Parameters.AddWithValue("@BillNo", NewBillNo)
+            cm.ExecuteNonQuery()
+            cn.Close()
+
+            ActBillNumber = NewBillNo
+            TxtBill.Text = NewBillNo
+            TestsToRequest = ""
+            For i = 0 To DGW1.Rows.Count - 1
+                SaveBillTest(NewBillNo, DGW1.Rows(i).Cells(0).Value, DGW1.Rows(i).Cells(3).Value, 1)
+            Next
+        Catch myerror As MySqlException
+            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+        Finally
+            cn.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Writes the Tests row of one bill line, in bill order (TOrder), and adds it to TestsToRequest
+    ''' ("name^G" for a group, "name^T" for a test). A group ("G" and its ID) is followed by its
+    ''' tests at no rate; nested groups open three levels deep, as the test request lists them.
+    ''' </summary>
+    Private Sub SaveBillTest(ByVal BillNumber As String, ByVal Code As String, ByVal Rate As String, ByVal Level As Integer)
+        Dim Members As String = ""
+        Dim TestName As String = ""
+        Dim ID As String = Code
+        If Mid(Code, 1, 1) = "G" Then
+            ID = Mid(Code, 2)
+            Query1 = "SELECT `GroupName` as `Name`, `Section`, '' as `Unit`, '' as `Range`, '' as `Methord`, `Tests` FROM `" & mdiform.ClientID & "`.`testgroup` WHERE `ID` = @ID;"
+        Else
+            Query1 = "SELECT `Name`, `Section`, `Unit`, `Range`, `Methord`, '' as `Tests` FROM `" & mdiform.ClientID & "`.`testdetails` WHERE `TestID` = @ID;"
+        End If
+        Try
+            cn1.Open()
+            Dim cm As New MySqlCommand(Query1, cn1)
+            cm.Parameters.AddWithValue("@ID", ID)
+            read1 = cm.ExecuteReader
+            If read1.Read Then
+                TestName = read1("Name")
+                Members = read1("Tests")
+                TOrder = TOrder + 1
+                cm = New MySqlCommand("INSERT INTO `" & mdiform.ClientID & "`.`Tests`(`BillNo`,`TestID`,`TestName`,`Rate`,`Section`,`Order`,`Unit`,`Range`,`Methord`)VALUES(@BillNo,@TestID,@TestName,@Rate,@Section,@Order,@Unit,@Range,@Methord);", cn1)
+                cm.Parameters.AddWithValue("@BillNo", BillNumber)
+                cm.Parameters.AddWithValue("@TestID", Code)
+                cm.Parameters.AddWithValue("@TestName", TestName)
+                cm.Parameters.AddWithValue("@Rate", Str(Convert.ToDecimal(Rate)))
+                cm.Parameters.AddWithValue("@Section", read1("Section"))
+                cm.Parameters.AddWithValue("@Order", TOrder)
+                cm.Parameters.AddWithValue("@Unit", read1("Unit"))
+                cm.Parameters.AddWithValue("@Range", read1("Range"))
+                cm.Parameters.AddWithValue("@Methord", read1("Methord"))
+                read1.Close()
+                cm.ExecuteNonQuery()
+            End If
+            cn1.Close()
+        Catch myerror As MySqlException
+            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+        Finally
+            cn1.Dispose()
+        End Try
+        If TestName = "" Then Exit Sub
+        If TestsToRequest <> "" Then TestsToRequest = TestsToRequest + "|"
+        If ID <> Code Then TestsToRequest = TestsToRequest + TestName + "^G" Else TestsToRequest = TestsToRequest + TestName + "^T"
+        If Level < 4 Then
+            For Each Member As String In Members.Split(",")
+                If Trim(Member) <> "" Then SaveBillTest(BillNumber, Trim(Member), "0", Level + 1)
+            Next
+        End If
+    End Sub
+
 End Class

@@ -220,4 +220,85 @@ Partial Public Class customer1
         e.Graphics.PageUnit = GraphicsUnit.Inch
     End Sub
 
+    ''' <summary>
+    ''' Prints the saved bill on the bill printer: the laser layout (or the double-rate one when
+    ''' DoubleRates is not "no") when Print Laser is ticked, else the thermal receipt.
+    ''' </summary>
+    Private Sub PrintBill()
+        Try
+            StartTest = 0
+            RepTest = 1
+            If PrnLaser.Checked = True Then
+                Dim Doc As PrintDocument = PrintLaserBill
+                If mdiform.DoubleRates <> "no" Then Doc = PrintBillDoubleRate
+                Doc.PrinterSettings.PrinterName = mdiform.BillPrinter
+                Doc.DefaultPageSettings.Landscape = mdiform.BillLandScape
+                If mdiform.BillPaperSize = "a5" Then
+                    Doc.DefaultPageSettings.PaperSize = New PaperSize("custom", 580, 830)
+                Else
+                    Doc.DefaultPageSettings.PaperSize = New PaperSize("custom", 830, 1170)
+                End If
+                Doc.Print()
+            ElseIf mdiform.PrinterType.ToLower = "thermal" Then
+                PrintThermalBill.PrinterSettings.PrinterName = mdiform.BillPrinter
+                PrintThermalBill.DefaultPageSettings.Landscape = False
+                PrintThermalBill.DefaultPageSettings.PaperSize = New PaperSize("custom", 320, 350 + (DGW1.RowCount * 25))
+                PrintThermalBill.Print()
+            End If
+        Catch ex As Exception
+            MsgBox("The Selected Printer " & mdiform.BillPrinter & " Not Find" & vbCrLf & vbCrLf & "Please go to Tools > Application Settings > Bill Printer" & vbCrLf & vbCrLf & "Select your Printer Name", MsgBoxStyle.Critical)
+        End Try
+    End Sub
+
+    Private Sub PrintTestRequest()
+        Try
+            If PrnLaser.Checked Then
+                PrintTR.PrinterSettings.PrinterName = mdiform.BillPrinter
+                PrintTR.DefaultPageSettings.Landscape = mdiform.BillLandScape
+                If mdiform.BillPaperSize = "a5" Then
+                    PrintTR.DefaultPageSettings.PaperSize = New PaperSize("custom", 580, 830)
+                Else
+                    PrintTR.DefaultPageSettings.PaperSize = New PaperSize("custom", 830, 1170)
+                End If
+                PrintTR.Print()
+            ElseIf mdiform.PrinterType.ToLower = "thermal" Then
+                PrintTrThermal.PrinterSettings.PrinterName = mdiform.BillPrinter
+                PrintTrThermal.DefaultPageSettings.Landscape = False
+                PrintTrThermal.DefaultPageSettings.PaperSize = New PaperSize("custom", 320, 150 + (TestsToRequest.Split("|").Count * 20))
+                PrintTrThermal.Print()
+            End If
+        Catch ex As Exception
+            MsgBox("The Selected Printer " & mdiform.BillPrinter & " Not Find" & vbCrLf & vbCrLf & "Please go to Tools > Application Settings > Bill Printer" & vbCrLf & vbCrLf & "Select your Printer Name", MsgBoxStyle.Critical)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Prints sCount sample stickers of the saved bill (its number as a barcode) on the barcode
+    ''' printer.
+    ''' </summary>
+    Private Sub PrintBarcode(ByVal sCount As Integer)
+        If sCount <= 0 Then Exit Sub
+        Bcc1.Data = TxtBill.Text
+        Bcc1.SaveToFile(Application.UserAppDataPath + "\SampleID.jpg")
+        Try
+            PrintBar.PrinterSettings.PrinterName = mdiform.BcodePrinter
+            PrintBar.PrinterSettings.Copies = sCount
+            PrintBar.Print()
+        Catch ex As Exception
+            MsgBox("The Selected Printer " & mdiform.BcodePrinter & " Not Find", MsgBoxStyle.Critical)
+        End Try
+        System.IO.File.Delete(Application.UserAppDataPath + "\SampleID.jpg")
+    End Sub
+
+    Private Sub PrintBar_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintBar.PrintPage
+        e.Graphics.DrawString(CusName.Text, bFont, Brushes.Black, 10, 10)
+        e.Graphics.DrawString(Trim(CusAge.Text & " " & CusMonth.Text), pFont, Brushes.Black, 10, 25)
+        Dim img As Image = Image.FromFile(Application.UserAppDataPath + "\SampleID.jpg")
+        e.Graphics.DrawImage(img, 0, 40, 170, 40)
+        img.Dispose()
+        e.Graphics.DrawString(mdiform.SIDNo, sFont, Brushes.Black, 10, 80)
+        e.Graphics.DrawString(TxtBill.Text, bFont, Brushes.Black, 50, 77)
+        e.Graphics.DrawString(Format(Now, "dd-MMM"), sFont, Brushes.Black, 120, 80)
+    End Sub
+
 End Class

@@ -170,7 +170,7 @@ Partial Public Class customer1
     ''' This is a full reset. It also clears the name, OldUser and TestsToRequest, which
     ''' ClearCustData keeps.
     ''' </summary>
-    Private Sub clear()
+    Friend Sub clear()
         OldUser = False
         TestsToRequest = ""
         CusTitle.Enabled = True
@@ -287,6 +287,201 @@ Partial Public Class customer1
         Passwd.Text = ""
 
 
+    End Sub
+
+    ''' <summary>
+    ''' The boxes VerifyData (and a missing doctor) mark in colour go back to white.
+    ''' </summary>
+    Private Sub resetcolor()
+        CusName.BackColor = Color.White
+        CusAge.BackColor = Color.White
+        CusMob.BackColor = Color.White
+        CusEmail.BackColor = Color.White
+        cusAdd.BackColor = Color.White
+        cbodr.BackColor = Color.White
+    End Sub
+
+    ''' <summary>
+    ''' Fills DataGridView1 with the patients matching the box's text and shows it under that box,
+    ''' as frmDrBooking does. It is hidden when nothing matches.
+    ''' </summary>
+    Private Sub searchname(ByVal but As TextBox)
+        Dim s As String = but.Text.Replace("'", "")
+        KeySender = but
+        If mdiform.PatientSearch = "complete" Then
+            If mdiform.showIpOp = "yes" Then
+                Query = "SELECT * FROM `" & mdiform.ClientID & "`.`customer` WHERE (cID like @pre OR NAME like @any OR Whatsapp like @any  OR Email like @pre OR Location like @pre OR Phone like @pre  )  order by `CID` desc"
+            Else
+                Query = "SELECT * FROM `" & mdiform.ClientID & "`.`customer` WHERE (cID like @pre OR NAME like @any OR Email like @pre OR Location like @pre OR Phone like @pre  )  order by `CID` desc"
+            End If
+        ElseIf mdiform.PatientSearch = "minimal" Then
+            If mdiform.showIpOp = "yes" Then
+                Query = "SELECT * FROM `" & mdiform.ClientID & "`.`customer` WHERE (cID like @pre OR NAME like @any OR Whatsapp like @any OR Phone like @pre  )  order by `CID` desc"
+            Else
+                Query = "SELECT * FROM `" & mdiform.ClientID & "`.`customer` WHERE (cID like @pre OR NAME like @any OR Phone like @pre  )  order by `CID` desc"
+            End If
+        Else
+            If mdiform.showIpOp = "yes" Then
+                Query = "SELECT * FROM `" & mdiform.ClientID & "`.`customer` WHERE (cID like @pre OR NAME like @any OR Whatsapp like @any OR Phone like @pre  )  order by `CID` desc limit 100"
+            Else
+                Query = "SELECT * FROM `" & mdiform.ClientID & "`.`customer` WHERE (cID like @pre OR NAME like @any OR Phone like @pre  )  order by `CID` desc limit 100"
+            End If
+        End If
+        Try
+            cn.Open()
+            Dim cm As New MySqlCommand(Query, cn)
+            cm.Parameters.AddWithValue("@pre", s & "%")
+            cm.Parameters.AddWithValue("@any", "%" & s & "%")
+            read = cm.ExecuteReader
+            If read.HasRows = True Then
+                DataGridView1.Top = but.Bottom
+                DataGridView1.Left = but.Left
+                DataGridView1.Rows.Clear()
+                Do While read.Read = True
+                    Dim Age As String = ""
+                    Dim ag As String = ""
+                    If read("Age") <> 0 Then Age = Str(read("Age"))
+                    If read("Month") <> "" Then ag = " " + read("Month")
+                    raw = New String() {read("cID"), read("NAME") + " (" + Age + ag + ")", read("Phone"), read("Email"), read("Location")}
+                    DataGridView1.Rows.Add(raw)
+                Loop
+                If DataGridView1.Rows.Count * 22 < 290 Then
+                    DataGridView1.Height = (DataGridView1.Rows.Count + 1) * 22
+                End If
+                DataGridView1.Visible = True
+            Else
+                DataGridView1.Visible = False
+            End If
+            cn.Close()
+        Catch myerror As MySqlException
+            MessageBox.Show("Cannot connect to database: " + myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning)
+        Finally
+            cn.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Shows the patient whose Field (e.g. "CiD") equals Value and locks the fields as a saved
+    ''' patient's are, so the form treats it as an existing patient (OldUser).
+    ''' </summary>
+    Friend Sub loadData(ByVal Field As String, ByVal Value As String)
+        Query = "SELECT * FROM `" & mdiform.ClientID & "`.`customer` WHERE `" & Field & "` = @Value;"
+        Try
+            cn.Open()
+            Dim cm As New MySqlCommand(Query, cn)
+            cm.Parameters.AddWithValue("@Value", Value)
+            read = cm.ExecuteReader
+            If read.Read Then
+                CusTitle.Text = read("Title")
+                CusName.Text = read("NAME")
+                If read("AGE") <> 0 Then CusAge.Text = read("AGE") Else CusAge.Text = ""
+                CusMonth.Text = read("Month")
+                male.Checked = (read("Sex") = "True")
+                CusMob.Text = read("Phone")
+                CusEmail.Text = read("Email")
+                cusAdd.Text = read("Location")
+                txtIP.Text = read("Whatsapp")
+                Passwd.Text = read("Password")
+                cbodr.Text = read("Referrer")
+                OldUser = True
+                CusTitle.Enabled = False
+                CusAge.Enabled = False
+                CusMonth.Enabled = False
+                male.Enabled = False
+                female.Enabled = False
+                CusMob.Enabled = False
+                CusEmail.Enabled = False
+                cusAdd.Enabled = False
+                BtnSave.Text = "&Edit Customer"
+                btnSaveCus.Text = "&Edit Customer"
+            End If
+            cn.Close()
+        Catch myerror As MySqlException
+            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+        Finally
+            cn.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Lists this patient's bills, newest first: column 0 the bill number, column 1 the date.
+    ''' </summary>
+    Friend Sub LoadHistory()
+        GrdHistory.Rows.Clear()
+        Query = "SELECT `BillNo`, date_format(`Date`, '%d-%m-%Y') as `BillDate` FROM `" & mdiform.ClientID & "`.`Bill` WHERE `cID` = @cID order by `BillNo` desc;"
+        Try
+            cn.Open()
+            Dim cm As New MySqlCommand(Query, cn)
+            cm.Parameters.AddWithValue("@cID", CusID.Text)
+            read = cm.ExecuteReader
+            Do While read.Read
+                GrdHistory.Rows.Add(CStr(read("BillNo")), CStr(read("BillDate")))
+            Loop
+            cn.Close()
+        Catch myerror As MySqlException
+            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+        Finally
+            cn.Dispose()
+        End Try
+    End Sub
+
+    Private Function IdExist(ByVal id As String) As Boolean
+        Dim Found As Boolean = False
+        Query = "SELECT `cID` FROM `" & mdiform.ClientID & "`.`customer` WHERE `cID` = @cID;"
+        Try
+            cn.Open()
+            Dim cm As New MySqlCommand(Query, cn)
+            cm.Parameters.AddWithValue("@cID", id)
+            read = cm.ExecuteReader
+            Found = read.HasRows
+            cn.Close()
+        Catch myerror As MySqlException
+            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+        Finally
+            cn.Dispose()
+        End Try
+        Return Found
+    End Function
+
+    ''' <summary>
+    ''' The cID of the patient row just inserted with these values (the pin is new for each
+    ''' insert). It runs on cn, which the caller holds open.
+    ''' </summary>
+    Private Function GetCid(ByVal CName As String, ByVal CAge As String, ByVal CLocation As String, ByVal CMobile As String, ByVal CEmail As String, ByVal Pin As String) As String
+        Dim NewCid As String = ""
+        Dim cm As New MySqlCommand("SELECT `cID` FROM `" & mdiform.ClientID & "`.`customer` WHERE `NAME`=@NAME and `AGE`=@AGE and `Location`=@Location and `Phone`=@Phone and `Email`=@Email and `Password`=@Password order by `cID` desc limit 1;", cn)
+        cm.Parameters.AddWithValue("@NAME", CName)
+        cm.Parameters.AddWithValue("@AGE", CAge)
+        cm.Parameters.AddWithValue("@Location", CLocation)
+        cm.Parameters.AddWithValue("@Phone", CMobile)
+        cm.Parameters.AddWithValue("@Email", CEmail)
+        cm.Parameters.AddWithValue("@Password", Pin)
+        read = cm.ExecuteReader
+        If read.Read Then NewCid = read("cID")
+        read.Close()
+        Return NewCid
+    End Function
+
+    Private Sub SetHeaderNFooter()
+        Query = "SELECT `Header`, `Footer` FROM `" & mdiform.ClientID & "`.`Client` WHERE `ID` ='A01';"
+        Try
+            cn.Open()
+            Dim cmd As New MySqlCommand(Query, cn)
+            read = cmd.ExecuteReader
+            If read.HasRows Then
+                Do While read.Read
+                    If Not IsDBNull(read.Item("Header")) Then Header = New IO.MemoryStream(CType(read.Item("Header"), Byte()))
+                    If Not IsDBNull(read.Item("Footer")) Then Footer = New IO.MemoryStream(CType(read.Item("Footer"), Byte()))
+                Loop
+            Else
+                Header = Nothing : Footer = Nothing
+            End If
+            cn.Close()
+        Catch myerror As MySqlException
+            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+        Finally
+            cn.Dispose()
+        End Try
     End Sub
 
 End Class

@@ -20,7 +20,7 @@ Public Class frmAntibiotics
         DT.Clear()
         da = Nothing
         DT.Columns.Clear()
-        DGW1.DataSource = DT
+        DGW1.DataSource = Nothing
         ' ClientID names the schema and is joined into the text, because a schema name cannot be
         ' passed as a parameter.
         Query = "SELECT `ID`, `TestName`,`Order` FROM `" + mdiform.ClientID + "`.`Antibiotics` order by  `order`;"
@@ -61,6 +61,8 @@ Public Class frmAntibiotics
             ' EndEdit commits the cell still being edited into DT, so that value is included in
             ' the save.
             DGW1.EndEdit()
+            ' A row left in edit (the grid's current row) keeps its change from da.Update until this ends it.
+            BindingContext(DT).EndCurrentEdit()
             For Each r As DataRow In DT.Rows
                 For Each c As DataColumn In DT.Columns
                     ' Empty cells are saved as "" for text columns and 0 for all other columns.

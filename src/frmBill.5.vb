@@ -10,7 +10,7 @@ Partial Public Class FrmBill
     ''' when ActBillNumber is empty. Text is centred on x = LeftMargin + 292 by subtracting half its
     ''' measured width. For example, a 200-wide string is drawn at LeftMargin + 192.
     ''' </summary>
-    Private Sub PrintLaserBill_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub PrintLaserBill_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintLaserBill.PrintPage
         Dim LeftMargin As Integer = mdiform.BillLeftMargin
         If ActBillNumber <> "" Then
             Dim Pwidth As Single

@@ -33,7 +33,7 @@ Partial Public Class frmDrBooking
         Return NextTNO
     End Function
 
-    Private Sub btnBook_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnBook_Click(sender As System.Object, e As System.EventArgs) Handles btnBook.Click
         If CusID.Text = "" Or CusName.Text = "" Or CboDr.Text = "" Then
             Exit Sub
         End If
@@ -113,11 +113,11 @@ Partial Public Class frmDrBooking
         Clear_patient()
     End Sub
 
-    Private Sub btnClose_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnClose_Click(sender As System.Object, e As System.EventArgs) Handles btnClose.Click
         Me.Close()
     End Sub
 
-    Private Sub CboDr_TextChanged(sender As Object, e As System.EventArgs)
+    Private Sub CboDr_TextChanged(sender As Object, e As System.EventArgs) Handles CboDr.TextChanged
         ' Clearing the token and booking ID puts the form back into new-booking mode. The
         ' booking-ID change also disables Cancel.
         txtTocken.Text = ""
@@ -128,7 +128,7 @@ Partial Public Class frmDrBooking
     Private Sub dtVDate_ValueChanged(sender As System.Object, e As System.EventArgs)
     End Sub
 
-    Private Sub DGW1_CellClick(sender As System.Object, e As System.Windows.Forms.DataGridViewCellEventArgs)
+    Private Sub DGW1_CellClick(sender As System.Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGW1.CellClick
         ' Errors are ignored, so clicking a header or empty row leaves the fields as they were.
         On Error Resume Next
         ' Loaded must be set before lblBookingID changes, so that its TextChanged handler loads
@@ -142,7 +142,7 @@ Partial Public Class frmDrBooking
         txtTel.ReadOnly = True
     End Sub
 
-    Private Sub btnCancel_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnCancel_Click(sender As System.Object, e As System.EventArgs) Handles btnCancel.Click
         ' The row is matched on the picker's full date-time and the token. limit 1 removes at most
         ' one row.
         Query = "DELETE FROM `" & mdiform.ClientID & "`.`dbooking` WHERE `Date` =@Date and `TNO`= @TNO limit 1"
@@ -169,7 +169,7 @@ Partial Public Class frmDrBooking
         End Try
     End Sub
 
-    Private Sub chkDate_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub chkDate_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkDate.CheckedChanged
         txtTocken.Text = ""
         lblBookingID.Text = ""
         loadCDoctorsData(CboDr.Text)
@@ -184,7 +184,7 @@ Partial Public Class frmDrBooking
 
     End Sub
 
-    Private Sub lblBookingID_TextChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub lblBookingID_TextChanged(sender As System.Object, e As System.EventArgs) Handles lblBookingID.TextChanged
         ' Cancel is available only while a booking ID is shown.
         If lblBookingID.Text <> "" Then
             btnCancel.Enabled = True
@@ -200,7 +200,7 @@ Partial Public Class frmDrBooking
     ''' Draws one chart page in the default printer unit, hundredths of an inch. Text is centred on
     ''' x = 300 inside the 40–520 frame.
     ''' </summary>
-    Private Sub PrintDocument1_PrintPage(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub PrintDocument1_PrintPage(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
         Dim NX As Single
         tMargin = 0
         BMargin = 0
@@ -270,7 +270,7 @@ Partial Public Class frmDrBooking
         e.Graphics.PageUnit = Drawing.GraphicsUnit.Inch
     End Sub
 
-    Private Sub BtnPrint_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub BtnPrint_Click(sender As System.Object, e As System.EventArgs) Handles BtnPrint.Click
         ' Printing must start from the first grid row. x is left past the last printed row by the
         ' previous job.
         x = 0
@@ -289,13 +289,13 @@ Partial Public Class frmDrBooking
         mdiform.UpdateLog(Mid(mdiform.Technician, 1, 10), mdiform.TechID, 111)
     End Sub
 
-    Private Sub chkMonth_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub chkMonth_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkMonth.CheckedChanged
         txtTocken.Text = ""
         lblBookingID.Text = ""
         loadCDoctorsData(CboDr.Text)
     End Sub
 
-    Private Sub BtnQuote_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub BtnQuote_Click(sender As System.Object, e As System.EventArgs) Handles BtnQuote.Click
         If CusID.Text = "" Or txtTocken.Text = "" Then
             Exit Sub
         End If

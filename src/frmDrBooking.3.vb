@@ -6,7 +6,7 @@ Partial Public Class frmDrBooking
 
     Private WithEvents Bcc1 As Spire.Barcode.Forms.BarCodeControl
 
-    Private Sub PrintDocument2_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub PrintDocument2_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument2.PrintPage
         tMargin = mdiform.TopMargin
         BMargin = mdiform.BottomMargin
         ' Without a patient name the card page is left empty.
@@ -72,7 +72,7 @@ Partial Public Class frmDrBooking
             e.Graphics.PageUnit = GraphicsUnit.Inch
         End If
     End Sub
-    Private Sub chkStatus_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub chkStatus_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkStatus.CheckedChanged
         ' Nothing is written when no token is selected, or until Loaded is set.
         If txtTocken.Text = "" Then Exit Sub
         If Loaded = False Then Exit Sub
@@ -111,7 +111,7 @@ Partial Public Class frmDrBooking
         Me.Close()
     End Sub
 
-    Private Sub CusName_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub CusName_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CusName.KeyDown
         ' Return accepts the typed name as it is and moves on to the telephone field.
         If e.KeyCode = Keys.Return Then
             DataGridView1.Visible = False
@@ -137,7 +137,7 @@ Partial Public Class frmDrBooking
         End If
     End Sub
 
-    Private Sub chk10Days_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub chk10Days_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chk10Days.CheckedChanged
         ' The token and booking selection are cleared because the reloaded list may no longer
         ' contain them.
         txtTocken.Text = ""
@@ -145,7 +145,7 @@ Partial Public Class frmDrBooking
         loadCDoctorsData(CboDr.Text)
     End Sub
 
-    Private Sub btnToken_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnToken_Click(sender As System.Object, e As System.EventArgs) Handles btnToken.Click
         If txtTocken.Text <> "" Then
             PrintDocument3.PrinterSettings.PrinterName = mdiform.BillPrinter
             ' A5 is chosen only if the bill printer lists a paper by exactly that name. Otherwise
@@ -165,7 +165,7 @@ Partial Public Class frmDrBooking
             MsgBox("Please Select the token to Print", MsgBoxStyle.Information)
         End If
     End Sub
-    Private Sub PrintDocument3_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub PrintDocument3_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument3.PrintPage
         ' The token slip ignores the configured margins and starts at the top of the page. tMargin
         ' is the shared field that the patient card also sets.
         tMargin = 0
@@ -224,7 +224,7 @@ Partial Public Class frmDrBooking
         e.Graphics.PageUnit = GraphicsUnit.Inch
     End Sub
 
-    Private Sub CusName_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub CusName_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CusName.KeyUp
         ' The search runs again on every key release while the name is not empty. Clearing the
         ' name hides the suggestions.
         If Len(CusName.Text) > 0 Then

@@ -68,7 +68,7 @@ Partial Public Class frmDrBooking
                         ag = " " + read("Month")
                     End If
 
-                    raw = New String() {read("cID"), read("NAME") + " (" + Age + ag + ")", read("Phone"), read("Location"), read("Email")}
+                    raw = New String() {read("cID"), read("NAME") + " (" + Age + ag + ")", read("Phone"), read("Email"), read("Location")}
                     DataGridView1.Rows.Add(raw)
                 Loop
                 ' The height is 22 px per row plus one row for the header, e.g. 5 rows give 132
@@ -89,7 +89,7 @@ Partial Public Class frmDrBooking
         End Try
     End Sub
 
-    Private Sub DataGridView1_CellClick(sender As Object, e As DataGridViewCellEventArgs)
+    Private Sub DataGridView1_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellClick
 
         CusID.Text = ""
         CusName.Text = ""
@@ -99,7 +99,7 @@ Partial Public Class frmDrBooking
         DataGridView1.Visible = False
 
     End Sub
-    Private Sub DataGridView1_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub DataGridView1_KeyDown(sender As Object, e As KeyEventArgs) Handles DataGridView1.KeyDown
 
         If e.KeyCode = Keys.Escape Then
             DataGridView1.Visible = False
@@ -126,7 +126,7 @@ Partial Public Class frmDrBooking
 
     End Sub
 
-    Private Sub btnAddpatient_Click(sender As Object, e As EventArgs)
+    Private Sub btnAddpatient_Click(sender As Object, e As EventArgs) Handles btnAddpatient.Click
         frmAddPatient.Show()
     End Sub
 
@@ -134,7 +134,7 @@ Partial Public Class frmDrBooking
     ''' Resets the whole screen, including doctor, fee and schedule labels. Clear_patient resets
     ''' only the patient fields and keeps the doctor.
     ''' </summary>
-    Private Sub BtnClear_Click(sender As Object, e As EventArgs)
+    Private Sub BtnClear_Click(sender As Object, e As EventArgs) Handles BtnClear.Click
         CusID.Text = ""
         CusName.Text = ""
         CusName.Enabled = True
@@ -174,7 +174,7 @@ Partial Public Class frmDrBooking
         CusName.ReadOnly = False
         txtTel.ReadOnly = False
     End Sub
-    Private Sub BtnRefres_Click(sender As Object, e As EventArgs)
+    Private Sub BtnRefres_Click(sender As Object, e As EventArgs) Handles BtnRefres.Click
         txtTocken.Text = ""
         btnBook.Enabled = True
         loadCDoctors()
@@ -184,7 +184,7 @@ Partial Public Class frmDrBooking
         End If
     End Sub
 
-    Private Sub chkToken_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub chkToken_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkToken.CheckedChanged
         ' With no token set, the checkbox changes nothing. Checked unlocks name and phone;
         ' unchecked disables them and makes them read-only.
         If Not txtTocken.Text = "" Then

@@ -31,7 +31,7 @@ Public Class frmQuery
         DT.Clear()
         da = Nothing
         DT.Columns.Clear()
-        DGW1.DataSource = DT
+        DGW1.DataSource = Nothing
 
         If limit > 0 Then
             Query = txtQuery.Text & " limit " & limit

@@ -19,7 +19,7 @@ Partial Public Class FrmStatements
     Friend WithEvents btnOpBalance As System.Windows.Forms.Button
     Friend WithEvents TxtOpBalance As System.Windows.Forms.TextBox
 
-    Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
         Dim j As Integer
         Dim rect As Rectangle
 
@@ -123,7 +123,7 @@ Partial Public Class FrmStatements
 
         Next i
     End Sub
-    Private Sub DataGridView1_CellDoubleClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs)
+    Private Sub DataGridView1_CellDoubleClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellDoubleClick
         ' Only a numeric value above zero in column 1 opens a bill. Val gives 0 for text, so text
         ' cells are ignored.
         If DataGridView1.CurrentCell.ColumnIndex = 1 And Val(DataGridView1.CurrentCell.Value) > 0 Then
@@ -136,7 +136,7 @@ Partial Public Class FrmStatements
         End If
 
     End Sub
-    Private Sub btnXL_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnXL_Click(sender As System.Object, e As System.EventArgs) Handles btnXL.Click
         Dim pck As New OfficeOpenXml.ExcelPackage
         With pck.Workbook.Properties
             .Author = "Contoso Labs"
@@ -266,7 +266,7 @@ Partial Public Class FrmStatements
             End If
         End If
     End Sub
-    Private Sub btnOpBalance_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnOpBalance_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpBalance.Click
         Dim query1 As String
         Dim cmd As MySqlCommand
         Dim rowAffected As Integer
@@ -320,7 +320,7 @@ Partial Public Class FrmStatements
         End If
 
     End Sub
-    Private Sub btnCount_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub btnCount_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCount.Click
         With NoteCount
             ' The window is restored first, so a minimized NoteCount window comes back to view.
             .WindowState = FormWindowState.Normal

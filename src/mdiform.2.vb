@@ -42,6 +42,7 @@ Partial Public Class mdiform
             ListenCBC = "no"
             writeIni(iniFile, "ServerDetails", "IPAddress", IPAddress)
             writeIni(iniFile, "ServerDetails", "MySQLPort", MySQLPort)
+            writeIni(iniFile, "ServerDetails", "ClientID", ClientID)
             writeIni(iniFile, "CBCSettings", "ListenCBC", ListenCBC)
             If ListenCBC.ToLower = "no" Then
                 CBCLISTENToolStripMenuItem.Checked = False
@@ -51,13 +52,11 @@ Partial Public Class mdiform
         End If
         ' No database is named in these connection strings. Every query therefore qualifies its
         ' tables with the ClientID schema.
-        cn = New MySqlConnection("server=" & IPAddress & ";Port=" & MySQLPort & ";user id=laboratory;password=<DB_PASSWORD>;")
-        cn1 = New MySqlConnection("server=" & IPAddress & ";Port=" & MySQLPort & ";user id=laboratory;password=<DB_PASSWORD>")
-        ' This connection uses a fixed server but takes its port from the same ini value as the
-        ' local server.
-        CnWeb = New MySqlConnection("server=203.0.113.10 ;Port=" & MySQLPort & ";user id=<WEB_DB_USER>;password=<WEB_DB_PASSWORD>;database=<WEB_DB_NAME>")
+        cn = New MySqlConnection("server=" & IPAddress & ";Port=" & MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD;")
+        cn1 = New MySqlConnection("server=" & IPAddress & ";Port=" & MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD")
+        ' CnWeb, the web database's connection, is built from the Client row once it is read below.
 
-        CBCcn = New MySqlConnection("server=" & IPAddress & ";Port=" & MySQLPort & ";user id=laboratory;password=<DB_PASSWORD>")
+        CBCcn = New MySqlConnection("server=" & IPAddress & ";Port=" & MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD")
         Query = "SELECT * FROM `" & ClientID & "`.`Settings` ;"
         Try
             cn.Open()
@@ -198,6 +197,11 @@ Partial Public Class mdiform
                             SMSUpload = Trim(read("Value")).ToLower
                         ElseIf Trim(read("Item")) = "PDFSMSFolder" Then
                             SMSPDFFOLDER = Trim(read("Value")).ToLower
+                        ElseIf Trim(read("Item")) = "UploadURL" Then
+                            UploadURL = Trim(read("Value"))
+                        ElseIf Trim(read("Item")) = "SMSGateway" Then
+                            SMSGateway = Trim(read("Value"))
+
                         ElseIf Trim(read("Item")) = "PrinterType" Then
                             PrinterType = Trim(read("Value")).ToLower
                         ElseIf Trim(read("Item")) = "BillLandScape" Then
@@ -454,6 +458,9 @@ Partial Public Class mdiform
 
                 End While
             End If
+            ' The web database is named by the Client row (Server, UserID, Password, DB); its port
+            ' is the same ini value as the local server's.
+            CnWeb = New MySqlConnection("server=" & WebServer & ";Port=" & MySQLPort & ";user id=" & WebUid & ";password=" & WebPwd & ";database=" & WebDB)
             ' Only "1", "2" and "3" change menu state. Any other value leaves the menus as the
             ' designer set them. UserAdmin is hidden only for "1", and CBC listening is hidden in
             ' all three.

@@ -754,7 +754,8 @@ Partial Class mdiform
         'CbcPort
         '
         Me.CbcPort.PortName = "COM2"
-        Me.CbcPort.ReceivedBytesThreshold = 30
+        ' ReceivedBytesThreshold = 30 is left out: Mono's SerialPort does not implement its setter, and
+        ' nothing reads the port.
         '
         'CBCTimer
         '

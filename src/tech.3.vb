@@ -1,5 +1,4 @@
 Imports MySql.Data.MySqlClient
-Imports System.Data.IDataReader
 Imports System.IO
 Imports Spire.Barcode
 
@@ -41,8 +40,8 @@ Partial Public Class tech
                                 ' Val reads only the leading number, so a limit of 0, blank or
                                 ' non-numeric turns off the low check. For a pair such as "0|12",
                                 ' Val stops at the pipe and gives 0, which skips both sexes.
-                                If Val(read("LowValue").replace(",", "")) <> 0 Then
-                                    If Not IsDBNull(read("LowValue")) Then
+                                If Not IsDBNull(read("LowValue")) Then
+                                    If Val(read("LowValue").replace(",", "")) <> 0 Then
                                         ' A pipe marks a sex-specific pair. The first part applies
                                         ' when cSex is exactly "Male", and the second part applies
                                         ' to every other value.
@@ -113,8 +112,8 @@ Partial Public Class tech
                                 End If
                                 ' The high limit follows the same rules as the low one: 0 or blank
                                 ' means no check, and "male|other" pairs split on the pipe.
-                                If Val(read("HighValue").replace(",", "")) <> 0 Then
-                                    If Not IsDBNull(read("HighValue")) Then
+                                If Not IsDBNull(read("HighValue")) Then
+                                    If Val(read("HighValue").replace(",", "")) <> 0 Then
                                         If (read("HighValue").ToString().Split("|").Count > 1) Then
                                             If (cSex = "Male") Then
                                                 If (Val(DGW1.Rows(X).Cells(2).Value.replace(",", "")) > Val(read("HighValue").replace(",", "").ToString.Split("|")(0))) Then
@@ -217,9 +216,9 @@ Partial Public Class tech
                 smtp.EnableSsl = False
             End If
             smtp.Port = mdiform.SMTPPort
-            ' The subject uses CusName, but the attachment path uses CustomerName. Both must be
-            ' set before this runs.
-            mail.Subject = CusName & "_Report_" & TxtSid.Text
+            ' The subject and the attachment path both use CustomerName.
+            mail.Subject = CustomerName & "_Report_" & TxtSid.Text
+
             mail.From = New System.Net.Mail.MailAddress(mdiform.FromEmail, mdiform.LabName)
             smtp.Credentials = New System.Net.NetworkCredential(mdiform.FromEmail, mdiform.EmailPassword)
             mail.To.Add(EmailID)

@@ -11,7 +11,7 @@ Partial Public Class tech
 
     Private WithEvents Bcc1 As Spire.Barcode.Forms.BarCodeControl
 
-    Private Sub btnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click
         Close()
     End Sub
 
@@ -21,7 +21,7 @@ Partial Public Class tech
         FrmBill.TxtBill.Focus()
     End Sub
 
-    Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
         ' Only six-character bill numbers are printed.
         If Len(TxtSid.Text) <> 6 Then Return
         Bcc1.Rotate = 0.0
@@ -65,25 +65,25 @@ Partial Public Class tech
         mdiform.PopulateTree()
     End Sub
 
-    Private Sub BtnPre_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnPre_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnPre.Click
         If Len(TxtSid.Text) <= 5 Then Return
         ' Needs six or more characters. Str puts a leading space before positive numbers, which
         ' Trim removes; leading zeros are lost, so "001234" becomes "1233".
         TxtSid.Text = Trim(Str(Val(TxtSid.Text) - 1))
     End Sub
 
-    Private Sub BtnNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnNext.Click
         If Len(TxtSid.Text) <= 5 Then Return
         TxtSid.Text = Trim(Str(Val(TxtSid.Text) + 1))
     End Sub
 
-    Private Sub DGW1_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs)
+    Private Sub DGW1_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles DGW1.Scroll
         If ComboBox1.Visible = True Then
             ComboBox1.Visible = False
         End If
     End Sub
 
-    Private Sub btnOther_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnOther_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOther.Click
         With OtherTests
             .WindowState = FormWindowState.Normal
             .TxtBill.Text = TxtSid.Text
@@ -95,7 +95,7 @@ Partial Public Class tech
         MsgBox("Email option not Enabled")
     End Sub
 
-    Private Sub BtnCalc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnCalc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnCalc.Click
         Dim HDL, LDL, VLDL, Totalchol, trig, creat, serc, BUN, bli, MAP, boh, ccre, Uric As Decimal
         Dim alb, e2g, Total, glob, Wgt As Decimal
         Dim AIG, AGR As Decimal, akii, ahdl As Decimal, agfr, psa As Decimal, hea As Decimal, ace As Decimal, ggt As Decimal
@@ -295,7 +295,7 @@ Partial Public Class tech
             cn.Dispose()
         End Try
     End Sub
-    Private Sub DGW1_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)
+    Private Sub DGW1_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGW1.CellEnter
         If DGW1.Columns(DGW1.CurrentCell.ColumnIndex).Name = "Value" Then
             ' History is shown only in the Value column and only when mdiform.Features is not "1".
             If mdiform.Features <> "1" Then
@@ -306,7 +306,7 @@ Partial Public Class tech
         End If
     End Sub
 
-    Private Sub ChkHead_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ChkHead_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChkHead.CheckedChanged
         LoadStatus()
         LoadResults(TxtSid.Text)
     End Sub
@@ -315,7 +315,8 @@ Partial Public Class tech
         Try
             cn1.Open()
             ' Only test names exactly 'CBC' or 'CBC + ESR' count.
-            Query1 = "Select * from `obratec`.`Tests` where `BillNo`=@BillNo and (`TestName`='CBC' or `TestName`='CBC + ESR');"
+            Query1 = "Select * from `" & mdiform.ClientID & "`.`Tests` where `BillNo`=@BillNo and (`TestName`='CBC' or `TestName`='CBC + ESR');"
+
             Dim cmd As New MySqlCommand(Query1, cn1)
             cmd.Parameters.AddWithValue("@BillNo", TxtSid.Text)
             read1 = cmd.ExecuteReader
@@ -358,7 +359,7 @@ Partial Public Class tech
         End Try
         Return tmpValue
     End Function
-    Private Sub DGW1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub DGW1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DGW1.KeyDown
         If e.KeyCode = Keys.F4 Then
             BtnCalc.PerformClick()
         ElseIf e.KeyCode = Keys.Enter Then

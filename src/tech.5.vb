@@ -59,7 +59,7 @@ Partial Public Class tech
             Dim CellValue As String = DGW1.CurrentRow.Cells(1).Value
             Dim TestFound As Boolean = False
             LstHistory.Items.Clear()
-            For Each data In Result
+            For Each data As String In Result
                 Query = "SELECT `Value`,`TestID` FROM `" & mdiform.ClientID & "`.`Tests` WHERE BillNo =@BillNo and TestName=@TestName;"
                 Dim command2 As MySqlCommand = New MySqlCommand(Query, cn)
                 ' Takes the text up to and including the first space as the bill number. For "1024
@@ -97,7 +97,7 @@ Partial Public Class tech
         End Try
     End Sub
 
-    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         If PrintPreviewControl1.StartPage > 0 Then
             PrintPreviewControl1.StartPage = PrintPreviewControl1.StartPage - 1
             ' PrintPage stays one greater than the zero-based StartPage.
@@ -106,13 +106,13 @@ Partial Public Class tech
         End If
     End Sub
 
-    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         PrintPreviewControl1.StartPage = PrintPreviewControl1.StartPage + 1
         PrintPage = PrintPreviewControl1.StartPage + 1
         lblPages.Text = "Page " & PrintPreviewControl1.StartPage + 1 & " of " & TotalPages & " Pages"
     End Sub
 
-    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
         If mdiform.Features = "1" Then
             MsgBox("   This Advanced Feature Not Availiable." & vbNewLine & "   Please Upgrade The Software To Get This Feature" & vbNewLine & vbNewLine & "   Contact : 5550 10 00 01, 5550 100 002", MsgBoxStyle.Exclamation, "FEATURE NOT ACTIVATED")
             Exit Sub
@@ -212,11 +212,11 @@ Partial Public Class tech
         PrintDocument1.DefaultPageSettings.PrinterSettings.PrintToFile = False
     End Sub
 
-    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         Panel1.Visible = False
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         ShowHead = ShowHeader.Checked
         LoadStatus()
         mdiform.PopulateTree()
@@ -240,7 +240,7 @@ Partial Public Class tech
         End If
     End Sub
 
-    Private Sub BtnApprove_Click_1(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub BtnApprove_Click_1(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnApprove.Click
         ' Status "0" or "2" becomes "3", and "3" is left as it is. Any other status becomes "6".
         ' UpdateDate runs in every case.
         If mdiform.BillStatus = "0" Or mdiform.BillStatus = "2" Then
@@ -272,7 +272,7 @@ Partial Public Class tech
         Loop
     End Sub
 
-    Private Sub BtnEmail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnEmail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnEmail.Click
         If mdiform.Features = "1" Then
             MsgBox("   This Advanced Feature Not Availiable." & vbNewLine & "   Please Upgrade The Software To Get This Feature" & vbNewLine & vbNewLine & "   Contact : 5550 10 00 01, 5550 100 002", MsgBoxStyle.Exclamation, "FEATURE NOT ACTIVATED")
             Exit Sub
@@ -335,7 +335,7 @@ Partial Public Class tech
 
     End Sub
 
-    Private Sub Button2_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button2_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         PrintSingle = True
         PageBreak = True
         WithCBC = False
@@ -354,7 +354,7 @@ Partial Public Class tech
         PrintPreviewControl1.StartPage = PrintPage - 1
     End Sub
 
-    Private Sub btnDrEmail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnDrEmail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDrEmail.Click
         If mdiform.Features = "1" Then
             MsgBox("   This Advanced Feature Not Availiable." & vbNewLine & "   Please Upgrade The Software To Get This Feature" & vbNewLine & vbNewLine & "   Contact : 5550 10 00 01, 5550 100 002", MsgBoxStyle.Exclamation, "FEATURE NOT ACTIVATED")
             Exit Sub
@@ -372,7 +372,8 @@ Partial Public Class tech
                 cn.Open()
                 ' The doctor is found by the name stored on the bill. Their address comes from the
                 ' Doctors table.
-                Dim Query As String = "SELECT `Email` FROM `" & mdiform.ClientID & "`.`Doctors` WHERE `name`= (select `Doctor` from obratec.`bill` where `billno`=@BillNo);"
+                Dim Query As String = "SELECT `Email` FROM `" & mdiform.ClientID & "`.`Doctors` WHERE `name`= (select `Doctor` from `" & mdiform.ClientID & "`.`bill` where `billno`=@BillNo);"
+
                 Dim command As MySqlCommand = New MySqlCommand(Query, cn)
                 command.Parameters.AddWithValue("@BillNo", TxtSid.Text)
                 Dim read1 As MySqlDataReader
@@ -429,7 +430,7 @@ Partial Public Class tech
         End If
     End Sub
 
-    Private Sub BtnUpload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnUpload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnUpload.Click
         ' An empty SMSPDFFOLDER means the online folders are not set up, so nothing is uploaded.
         If mdiform.SMSPDFFOLDER = "" Then
             MsgBox("ONLINE FOLDERS ARE NOT CREATED", MsgBoxStyle.Information)

@@ -54,7 +54,8 @@ Partial Public Class tech
                 Next
 
 
-                Dim myUri As Uri = New Uri(String.Format("https://lab-upload.example/upd.php"))
+                Dim myUri As Uri = New Uri(mdiform.UploadURL)
+
                 Dim myWebClient As WebClient = New WebClient()
 
                 myWebClient.Headers("content-type") = "application/x-www-form-urlencoded"
@@ -71,8 +72,9 @@ Partial Public Class tech
                     MsgBox("Your Online Subscription Expired !!!", MsgBoxStyle.Information)
                     UploadStatus = False
                 Else
-                    UploadStatus = True
+                    UploadStatus = False
                     MsgBox("Your Online Subscription Will Expire in " & result.Split("|")(2) & " Days !!!" & vbNewLine & "Please Renew Before Expiry", MsgBoxStyle.Information)
+
                 End If
 
             End If

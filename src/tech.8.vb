@@ -10,14 +10,15 @@ Partial Public Class tech
     ''' Each connection can hold only one open data reader at a time, so queries that overlap need
     ''' separate connections. Server and port are read from mdiform once, when the form is created.
     ''' </summary>
-    Dim cn As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=PASSWORD_PLACEHOLDER")
-    Dim cn1 As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=PASSWORD_PLACEHOLDER")
-    Dim cn2 As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=PASSWORD_PLACEHOLDER")
-    Dim cn3 As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=PASSWORD_PLACEHOLDER")
-    Dim cn4 As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=PASSWORD_PLACEHOLDER")
-    Dim cn5 As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=PASSWORD_PLACEHOLDER")
-    Dim cnWeb As New MySqlConnection("server=203.0.113.10;user id=USER_PLACEHOLDER;" & _
-          "password=PASSWORD_PLACEHOLDER;database=DATABASE_PLACEHOLDER")
+    Dim cn As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD")
+    Dim cn1 As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD")
+    Dim cn2 As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD")
+    Dim cn3 As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD")
+    Dim cn4 As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD")
+    Dim cn5 As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD")
+    Dim cnWeb As New MySqlConnection("server=" & mdiform.WebServer & ";user id=" & mdiform.WebUid & ";" & _
+          "password=" & mdiform.WebPwd & ";database=" & mdiform.WebDB)
+
     Dim DT As New DataTable
     Public EmailID As String = ""
     Public CusName As String = ""
@@ -85,7 +86,7 @@ Partial Public Class tech
         {"Basophils", "BASO%"},
         {"haemoglobin", "HGB"}}
 
-    Private Sub LstHistory_LostFocus(sender As Object, e As System.EventArgs)
+    Private Sub LstHistory_LostFocus(sender As Object, e As System.EventArgs) Handles LstHistory.LostFocus
         LstHistory.Visible = False
     End Sub
 
@@ -138,7 +139,7 @@ Partial Public Class tech
         If e.KeyCode = Keys.F4 Then
             BtnCalc.PerformClick()
         ElseIf e.KeyCode = Keys.Enter Then
-            If DGW1.CurrentRow.Index = DGW1.Rows.Count Then
+            If DGW1.CurrentRow.Index = DGW1.Rows.Count - 1 Then
                 BtnSave.Focus()
             Else
                 CalculateResults()
@@ -146,7 +147,7 @@ Partial Public Class tech
         End If
     End Sub
 
-    Private Sub btnHistory_Click(sender As Object, e As EventArgs)
+    Private Sub btnHistory_Click(sender As Object, e As EventArgs) Handles btnHistory.Click
         With frmHistory
             .WindowState = FormWindowState.Normal
             .Show()
@@ -156,12 +157,12 @@ Partial Public Class tech
         End With
     End Sub
 
-    Private Sub btnSmsLink_Click(sender As Object, e As EventArgs)
+    Private Sub btnSmsLink_Click(sender As Object, e As EventArgs) Handles btnSmsLink.Click
         mdiform.SMSType = "LINK"
         SMSStatus.SMSBillNo = TxtSid.Text
         SMSStatus.Show()
     End Sub
-    Private Sub BtnOnline_Click(sender As Object, e As EventArgs)
+    Private Sub BtnOnline_Click(sender As Object, e As EventArgs) Handles BtnOnline.Click
         Dim FileName As String
         Dim FolderName As String
         Dim inputBytes As Byte()
@@ -189,14 +190,16 @@ Partial Public Class tech
             sbuilder.Append(hash(i).ToString("x2"))
         Next
         FolderName = Mid(sbuilder.ToString(), 1, 10)
-        finalFolder = "http://reports.example/" & FolderName & "/"
+        finalFolder = New Uri(mdiform.UploadURL).GetLeftPart(UriPartial.Authority) & "/" & FolderName & "/"
+
         finalFile = Mid(FileName, 1, 10)
 
         finalFile = finalFolder & finalFile & ".pdf"
-        Process.Start("chrome.exe", finalFile)
+        Process.Start(finalFile)
+
 
     End Sub
-    Private Sub BtnSms_Click(sender As Object, e As EventArgs)
+    Private Sub BtnSms_Click(sender As Object, e As EventArgs) Handles BtnSms.Click
         ' Only feature level "3" can send alerts; any level other than 1, 2 or 3 does nothing.
         If mdiform.Features = "1" Then
             MsgBox("   This Advanced Feature Not Availiable." & vbNewLine & _
@@ -215,11 +218,11 @@ Partial Public Class tech
         End If
     End Sub
 
-    Private Sub chkPrinter_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub chkPrinter_CheckedChanged(sender As Object, e As EventArgs) Handles chkPrinter.CheckedChanged
         mdiform.AskForPrinter = chkPrinter.Checked
     End Sub
 
-    Private Sub DGW1_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs)
+    Private Sub DGW1_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles DGW1.CellEndEdit
         ' Any edit turns off printing until the button is enabled again.
         btnPrint.Enabled = False
         If DGW1.CurrentRow.Index < DGW1.Rows.Count - 1 Then
@@ -234,7 +237,7 @@ Partial Public Class tech
         End If
     End Sub
 
-    Private Sub Button8_Click(sender As Object, e As EventArgs)
+    Private Sub Button8_Click(sender As Object, e As EventArgs) Handles Button8.Click
         If Button8.Text = ">" Then
             Button8.Text = "<"
             DGW1.Columns(2).Width = 700
@@ -244,7 +247,7 @@ Partial Public Class tech
         End If
     End Sub
 
-    Private Sub PrnEnvelop_Click(sender As Object, e As EventArgs)
+    Private Sub PrnEnvelop_Click(sender As Object, e As EventArgs) Handles PrnEnvelop.Click
         For i As Integer = 0 To PrintDocument2.PrinterSettings.PaperSizes.Count - 1
             ' The first paper size whose name contains either DL envelope label is used. If none
             ' matches, the printer's default size stays and only the orientation changes.
@@ -259,7 +262,7 @@ Partial Public Class tech
         PrintDocument2.Print()
     End Sub
 
-    Private Sub PrintDocument2_PrintPage(sender As System.Object, e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub PrintDocument2_PrintPage(sender As System.Object, e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument2.PrintPage
         ' Customer details are reloaded on every printed page. Positions are in printer units of
         ' 1/100 inch.
         SetCustomerDetails(TxtSid.Text)
@@ -269,15 +272,19 @@ Partial Public Class tech
         e.Graphics.DrawString("Dr. " & DoctorName, pFont, Brushes.Black, 550, 160)
     End Sub
 
-    Private Sub DGW1_LostFocus(sender As Object, e As EventArgs)
+    Private Sub DGW1_LostFocus(sender As Object, e As EventArgs) Handles DGW1.LostFocus
         LstHistory.Visible = False
     End Sub
 
     Public Sub New()
         InitializeComponent()
+        ' Made an MDI child before its window exists: set in Load, Mono's window is replaced and a
+        ' late paint of the closed form ends the program.
+        Me.MdiParent = mdiform
     End Sub
 
-    Private Sub PrintPreviewControl1_MouseWheel(sender As Object, e As MouseEventArgs)
+
+    Private Sub PrintPreviewControl1_MouseWheel(sender As Object, e As MouseEventArgs) Handles PrintPreviewControl1.MouseWheel
 
         If Control.ModifierKeys = Keys.Control Then
             Dim Zoom As Double = PrintPreviewControl1.Zoom
@@ -301,7 +308,7 @@ Partial Public Class tech
         End If
     End Sub
 
-    Private Sub ShowHeader_Click(sender As Object, e As EventArgs)
+    Private Sub ShowHeader_Click(sender As Object, e As EventArgs) Handles ShowHeader.Click
         ' Click fires after Checked has already toggled, so Checked holds the new choice.
         ' Answering No puts the box back to its old state, and the setting is not saved.
         If ShowHeader.Checked = True Then
@@ -321,7 +328,7 @@ Partial Public Class tech
         End If
     End Sub
 
-    Private Sub btnWhatsapp_Click(sender As Object, e As EventArgs)
+    Private Sub btnWhatsapp_Click(sender As Object, e As EventArgs) Handles btnWhatsapp.Click
         Dim temp As String = InputBox("Please Enter Phone Number...", "ENTER PHONE NUMBER", Mobile)
         ' Only a 10-character number is accepted; the +91 country prefix is added below.
         If Len(temp) = 10 Then
@@ -354,11 +361,11 @@ Partial Public Class tech
             MsgBox("Phone Number Incorrect")
         End If
     End Sub
-    Private Sub chkWhatsapp_Click(sender As Object, e As EventArgs)
+    Private Sub chkWhatsapp_Click(sender As Object, e As EventArgs) Handles chkWhatsapp.Click
         My.Settings.UseWAPP = chkWhatsapp.Checked
         My.Settings.Save()
     End Sub
-    Private Sub BtnCBC_Click(sender As Object, e As EventArgs)
+    Private Sub BtnCBC_Click(sender As Object, e As EventArgs) Handles BtnCBC.Click
         ' When automatic CBC entry applies, the CBC form takes over and the grid is left
         ' unchanged.
         If mdiform.AutoCBC = "yes" And CheckCBCBill() Then
@@ -381,7 +388,7 @@ Partial Public Class tech
         Next
     End Sub
 
-    Private Sub BtnUp_Click(sender As Object, e As EventArgs)
+    Private Sub BtnUp_Click(sender As Object, e As EventArgs) Handles BtnUp.Click
         If Me.DGW1.Rows.Count > 1 Then
             Dim rIndex As Integer = Me.DGW1.CurrentRow.Index
             ' Row 0 cannot move further up.
@@ -396,7 +403,7 @@ Partial Public Class tech
             End If
         End If
     End Sub
-    Private Sub BtnSMSResult_Click(sender As Object, e As EventArgs)
+    Private Sub BtnSMSResult_Click(sender As Object, e As EventArgs) Handles BtnSMSResult.Click
         If mdiform.Features = "1" Then
             MsgBox("   This Advanced Feature Not Availiable." & vbNewLine & _
                    "   Please Upgrade The Software To Get This Feature" & vbNewLine & _
@@ -419,7 +426,7 @@ Partial Public Class tech
             MsgBox("The Results are Not Approved. Please Approve", MsgBoxStyle.Information)
         End If
     End Sub
-    Private Sub DGW1_EditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs)
+    Private Sub DGW1_EditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs) Handles DGW1.EditingControlShowing
         ' Suggestions are loaded from the test name and column 6, and apply only when the value
         ' column is being edited.
         If Me.DGW1.Columns(Me.DGW1.CurrentCell.ColumnIndex).Name = "Value" Then

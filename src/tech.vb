@@ -327,7 +327,7 @@ Partial Public Class tech
         End Try
     End Sub
 
-    Private Sub TxtSid_TextChanged(sender As Object, e As EventArgs)
+    Private Sub TxtSid_TextChanged(sender As Object, e As EventArgs) Handles TxtSid.TextChanged
         ' This runs on every text change, so each keystroke in TxtSid repeats all three loads
         ' against the database.
         loadData(TxtSid.Text)
@@ -394,13 +394,11 @@ Partial Public Class tech
                 Loop
             End If
             read.Close()
-            ' This lookup always reads the `labsoft` schema, not mdiform.ClientID. It takes the
-            ' first distinct technician on the bill's tests.
-            Query = "SELECT `UserName`, `Designation`  from `labsoft`.`login` where `Id`=(Select distinct `tech` FROM labsoft.tests where `BillNo`=@BillNo limit 1)"
+            ' It takes the first distinct technician on the bill's tests.
+            Query = "SELECT `UserName`, `Designation`  from `" + mdiform.ClientID + "`.`login` where `Id`=(Select distinct `tech` FROM `" + mdiform.ClientID + "`.`tests` where `BillNo`=@BillNo limit 1)"
             cm = New MySqlCommand(Query, cn)
-            ' This uses TxtSid.Text rather than the BillNo argument. The two match only when the
-            ' call comes from TxtSid_TextChanged.
-            cm.Parameters.AddWithValue("@BillNo", TxtSid.Text)
+            cm.Parameters.AddWithValue("@BillNo", BillNo)
+
             read = cm.ExecuteReader
             If read.HasRows Then
                 Do While read.Read
@@ -423,14 +421,15 @@ Partial Public Class tech
     End Sub
 
 
-    Private Sub PrintDocument1_BeginPrint(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs)
+    Private Sub PrintDocument1_BeginPrint(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles PrintDocument1.BeginPrint
         ' Each print or preview pass starts counting from zero and shows the first page, so a
         ' regenerated preview does not add to the old count.
         PageNumber = 0
         PrintPreviewControl1.StartPage = 0
     End Sub
 
-    Private Sub PrintDocument1_EndPrint(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs)
+    Private Sub PrintDocument1_EndPrint(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles PrintDocument1.EndPrint
+
         'count page number
         If TotalPages < PageNumber Then
             ' TotalPages only ever rises, so the label is rewritten only when a pass produces more

@@ -138,7 +138,6 @@ Partial Public Class tech
     ''' With WM_VSCROLL, the scroll request below goes in the low word of wParam, and lParam is zero
     ''' unless the message targets a scroll-bar control.
     ''' </summary>
-    Private Const WM_VSCROLL As Integer = &H115
     Private Const SB_LINEUP As Integer = 0
     Private Const SB_LINEDOWN As Integer = 1
     Private Const SB_PAGEUP As Integer = 2

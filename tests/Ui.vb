@@ -130,7 +130,7 @@ Public Module Ui
                 If answers.Count > 0 Then reply = answers.Dequeue()
             End SyncLock
             If TypeOf reply Is String Then
-                Dim box As Control = AllControls(f).FirstOrDefault(Function(c) (TypeOf c Is TextBox AndAlso Not CType(c, TextBox).ReadOnly) OrElse TypeOf c Is ComboBox)
+                Dim box As Control = AllControls(f).FirstOrDefault(Function(c) (TypeOf c Is TextBox AndAlso Not CType(c, TextBox).ReadOnly) OrElse (TypeOf c Is ComboBox AndAlso CType(c, ComboBox).DropDownStyle <> ComboBoxStyle.DropDownList))
                 If box IsNot Nothing Then box.Text = CStr(reply)
                 Dim ok As Button = AllControls(f).OfType(Of Button).FirstOrDefault(Function(b) b.DialogResult = DialogResult.OK OrElse b Is f.AcceptButton)
                 If ok IsNot Nothing Then

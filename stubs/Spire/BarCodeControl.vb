@@ -62,8 +62,10 @@ Namespace Spire.Barcode.Forms
         End Function
 
         Public Sub SaveToFile(ByVal fileName As String)
-            Using img As Image = GenerateImage()
-                img.Save(fileName, System.Drawing.Imaging.ImageFormat.Jpeg)
+            ' Written through a managed stream, so a path with backslashes lands where File and
+            ' Image.FromFile look for it (MONO_IOMAP maps only managed file access).
+            Using img As Image = GenerateImage(), file As IO.FileStream = IO.File.Create(fileName)
+                img.Save(file, System.Drawing.Imaging.ImageFormat.Jpeg)
             End Using
         End Sub
 
