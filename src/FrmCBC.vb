@@ -23,7 +23,6 @@ Public Class FrmCBC
         Text = "CBC Results"
     End Sub
 
-
     Private Sub TxtBill_TextChanged(sender As Object, e As EventArgs) Handles TxtBill.TextChanged
         Dim DT As New DataTable
         Try

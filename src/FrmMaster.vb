@@ -22,13 +22,13 @@ Public Class FrmMaster
         Me.Text = Title
         BtnAdd.Enabled = (Columns = "*")
         BtnDelete.Enabled = (Columns = "*")
+        Me.MdiParent = mdiform
         Me.Show()
         Me.BringToFront()
         LoadTable()
     End Sub
 
     Private Sub FrmMaster_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.MdiParent = mdiform
         Me.Left = 0
         Me.Top = 0
     End Sub
@@ -37,7 +37,8 @@ Public Class FrmMaster
         DT.Clear()
         da = Nothing
         DT.Columns.Clear()
-        DGW1.DataSource = DT
+        ' Unbound until the fill, so that the grid makes its columns anew from the table.
+        DGW1.DataSource = Nothing
         Query = "SELECT " & Columns & " FROM `" & mdiform.ClientID & "`.`" & Table & "`;"
         Try
             cn.Open()
@@ -60,7 +61,10 @@ Public Class FrmMaster
 
     Private Sub BtnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.Click
         Try
+            ' EndEdit commits the cell being edited and EndCurrentEdit its row, so the last typed
+            ' value is saved too.
             DGW1.EndEdit()
+            Me.BindingContext(DT).EndCurrentEdit()
             ' Empty text cells are saved as "" and empty number cells as 0 (a new key of 0 takes the
             ' next number); empty dates stay empty.
             For Each r As DataRow In DT.Rows

@@ -175,6 +175,9 @@ Partial Public Class FrmMultiTests
     End Sub
 
     Private Sub FrmMultiTests_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Me.MdiParent = mdiform
+        Me.Left = 0
+        Me.Top = 0
         Query = "SELECT `NAME` FROM `" & mdiform.ClientID & "`.`Labs`;"
         Try
             cn.Open()

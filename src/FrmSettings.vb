@@ -19,13 +19,13 @@ Public Class FrmSettings
         BtnFinalNotes.Visible = (Items = "")
         BtnPageNotes.Visible = (Items = "")
         Me.Text = If(Items = "", "Application Settings", "Backup Settings")
+        Me.MdiParent = mdiform
         Me.Show()
         Me.BringToFront()
         LoadItems()
     End Sub
 
     Private Sub FrmSettings_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.MdiParent = mdiform
         Me.Left = 0
         Me.Top = 0
     End Sub
@@ -34,7 +34,8 @@ Public Class FrmSettings
         DT.Clear()
         da = Nothing
         DT.Columns.Clear()
-        DGW1.DataSource = DT
+        ' Unbound until the fill, so that the grid makes its columns anew from the table.
+        DGW1.DataSource = Nothing
         Query = "SELECT `ID`, `Item`, `Value` FROM `" & mdiform.ClientID & "`.`Settings` WHERE @Items = '' OR FIND_IN_SET(`Item`, @Items) ORDER BY `Item`;"
         Try
             cn.Open()
@@ -59,7 +60,10 @@ Public Class FrmSettings
 
     Private Sub BtnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.Click
         Try
+            ' EndEdit commits the cell being edited and EndCurrentEdit its row, so the last typed
+            ' value is saved too.
             DGW1.EndEdit()
+            Me.BindingContext(DT).EndCurrentEdit()
             da.Update(DT)
             MsgBox("Settings Saved. They take effect when the Software is opened again.", MsgBoxStyle.Information)
         Catch myerror As MySqlException

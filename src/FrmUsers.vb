@@ -20,6 +20,7 @@ Public Class FrmUsers
         da = Nothing
         DT.Columns.Clear()
         DGW1.DataSource = Nothing
+        DGW1.Columns.Clear()
 
         Query = "SELECT * FROM `" + mdiform.ClientID + "`.`Login` ;"
         Try
@@ -34,6 +35,9 @@ Public Class FrmUsers
 
             DGW1.AutoGenerateColumns = True
             DGW1.DataSource = DT
+            ' Mono's grid makes no column for the byte() Signature; it goes in at index 6, where the
+            ' lines below expect it.
+            DGW1.Columns.Insert(6, New DataGridViewImageColumn With {.DataPropertyName = "Signature", .Visible = False})
             DGW1.Refresh()
 
             DGW1.Columns(0).ReadOnly = True
@@ -87,6 +91,8 @@ Public Class FrmUsers
             Finally
                 cn.Dispose()
             End Try
+            ' Reloaded, as after a signature change, so a later Save compares against the new password.
+            LoadLogin()
         End If
 
     End Sub
@@ -254,7 +260,9 @@ Public Class FrmUsers
     End Sub
     Private Sub LoadSeal()
         If IO.File.Exists(Application.UserAppDataPath & "\Seal.jpg") Then
-            img = Image.FromFile(Application.UserAppDataPath & "\Seal.jpg")
+            ' GDI+ opens the file by itself, outside Mono's backslash mapping, so this path takes the
+            ' platform's own separator.
+            img = Image.FromFile(IO.Path.Combine(Application.UserAppDataPath, "Seal.jpg"))
             PicSeal.BackgroundImage = img
             btnDeleteSeal.Visible = True
         Else

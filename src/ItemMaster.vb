@@ -114,9 +114,10 @@ Public Class ItemMaster
         Dim MyV As Object = InputBox("Type " & Chr(34) & "YES" & Chr(34) & " to delete the below item: " & vbCrLf & vbCrLf & DGW2.CurrentRow.Cells(1).Value, "Delete Item", "NO")
         ' The match ignores case, so "yes" also confirms; the default "NO" does not.
         If Trim(MyV).ToLower = "YES".ToLower Then
-            ' Removing the row marks its DataRow deleted, and da.Update sends the DELETE at once;
-            ' only the log entry waits for Save.
-            DGW2.Rows.Remove(DGW2.CurrentRow)
+            ' The current row's DataRow is marked deleted (Mono's grid only hides a bound row that
+            ' Rows.Remove takes), and da.Update sends the DELETE at once; only the log entry waits
+            ' for Save.
+            DT.Rows(DGW2.CurrentRow.Index).Delete()
             da.Update(DT)
             ClinicItem = "CItemDeleted"
         End If

@@ -186,7 +186,6 @@ Partial Public Class mdiform
     Public SMSUpload As String
     Public UploadURL As String
     Public SMSGateway As String
-
     Public PrintTestRequest As String
     Public AutoSendSMS As String
     Public Reminder As Integer

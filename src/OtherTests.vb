@@ -36,7 +36,6 @@ Public Class OtherTests
         Text = "Culture Result"
     End Sub
 
-
     Private Sub TxtBill_TextChanged(sender As Object, e As EventArgs) Handles TxtBill.TextChanged
         DGW1.Rows.Clear()
         DgwAnti.Rows.Clear()

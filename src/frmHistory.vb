@@ -21,7 +21,6 @@ Public Class frmHistory
         Text = "Patient Review"
     End Sub
 
-
     Private Sub LblCid_TextChanged(sender As Object, e As EventArgs) Handles LblCid.TextChanged
         ' Group headings (TestID "G...") hold no values and are left out.
         Dim Query As String = "SELECT `Bill`.`BillNo`, date_format(`Bill`.`Date`, '%d-%b-%Y') as `Date`, `Tests`.`TestName`, `Tests`.`Value`, `Tests`.`Unit` FROM `" & mdiform.ClientID & "`.`Bill` join `" & mdiform.ClientID & "`.`Tests` on `Tests`.`BillNo`=`Bill`.`BillNo` WHERE `Bill`.`cID`=@cID and `Tests`.`TestID` not like 'G%' ORDER BY `Bill`.`BillNo` desc, `Tests`.`Order`;"

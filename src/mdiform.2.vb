@@ -201,7 +201,6 @@ Partial Public Class mdiform
                             UploadURL = Trim(read("Value"))
                         ElseIf Trim(read("Item")) = "SMSGateway" Then
                             SMSGateway = Trim(read("Value"))
-
                         ElseIf Trim(read("Item")) = "PrinterType" Then
                             PrinterType = Trim(read("Value")).ToLower
                         ElseIf Trim(read("Item")) = "BillLandScape" Then

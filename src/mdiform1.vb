@@ -281,6 +281,7 @@ Partial Public Class mdiform
 
     Private Sub DGW1_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGW1.CellClick
         tech.TxtSid.Text = DGW1.Item(0, e.RowIndex).Value
+        tech.MdiParent = Me
         tech.Show()
         tech.BringToFront()
     End Sub
@@ -369,6 +370,7 @@ Partial Public Class mdiform
     ''' <summary>Patient Entry with the patient loaded, as its own search pick loads one.</summary>
     Private Sub OpenPatient(ByVal ID As String)
         PnlSearch.Visible = False
+        customer1.MdiParent = Me
         customer1.Show()
         customer1.BringToFront()
         customer1.clear()
@@ -389,6 +391,7 @@ Partial Public Class mdiform
     Private Sub tlsReport_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tlsReport.KeyUp
         If e.KeyCode = Keys.Enter And Trim(tlsReport.Text) <> "" Then
             tech.TxtSid.Text = Trim(tlsReport.Text)
+            tech.MdiParent = Me
             tech.Show()
             tech.BringToFront()
         End If
@@ -444,6 +447,9 @@ Partial Public Class mdiform
         Else
             f = frmDrBooking
         End If
+        ' A child made MDI only in its own Load confuses Mono's window manager (X error, and a
+        ' paint on the disposed child after it closes).
+        f.MdiParent = Me
         f.Show()
         f.BringToFront()
     End Sub
@@ -493,6 +499,7 @@ Partial Public Class mdiform
 
     ''' <summary>The Logs rows, newest first, in the read-only grid of the custom query.</summary>
     Private Sub ActivityLogsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ActivityLogsToolStripMenuItem.Click
+        frmQuery.MdiParent = Me
         frmQuery.Show()
         frmQuery.BringToFront()
         frmQuery.txtQuery.Text = "select * from `" & ClientID & "`.`Logs` order by `Date` desc, `ID` desc"

@@ -218,7 +218,6 @@ Partial Public Class tech
             smtp.Port = mdiform.SMTPPort
             ' The subject and the attachment path both use CustomerName.
             mail.Subject = CustomerName & "_Report_" & TxtSid.Text
-
             mail.From = New System.Net.Mail.MailAddress(mdiform.FromEmail, mdiform.LabName)
             smtp.Credentials = New System.Net.NetworkCredential(mdiform.FromEmail, mdiform.EmailPassword)
             mail.To.Add(EmailID)

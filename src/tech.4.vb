@@ -39,6 +39,8 @@ Partial Public Class tech
         HasCBC = False
         PageSE.Clear()
         PrintPreviewControl1.Document = PrintDocument1
+        ' The preview is drawn again for the sample now on screen.
+        PrintPreviewControl1.InvalidatePreview()
         Panel1.Left = 0
         Panel1.Top = 0
         Panel1.Width = Me.Width - 8
@@ -316,7 +318,6 @@ Partial Public Class tech
             cn1.Open()
             ' Only test names exactly 'CBC' or 'CBC + ESR' count.
             Query1 = "Select * from `" & mdiform.ClientID & "`.`Tests` where `BillNo`=@BillNo and (`TestName`='CBC' or `TestName`='CBC + ESR');"
-
             Dim cmd As New MySqlCommand(Query1, cn1)
             cmd.Parameters.AddWithValue("@BillNo", TxtSid.Text)
             read1 = cmd.ExecuteReader

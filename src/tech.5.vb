@@ -227,8 +227,8 @@ Partial Public Class tech
         CBCPrinted = False
         HasCBC = False
         PageSE.Clear()
-        ' Setting PrinterName to Nothing selects the system default printer.
-        PrintDocument1.PrinterSettings.PrinterName = Nothing
+        ' A new PrinterSettings names the system default printer (Nothing is no printer on Mono).
+        PrintDocument1.PrinterSettings.PrinterName = New PrinterSettings().PrinterName
 
         If chkPrinter.Checked = True Then
             PrintDialog1.Document = PrintDocument1
@@ -340,7 +340,7 @@ Partial Public Class tech
         PageBreak = True
         WithCBC = False
         ShowHead = ShowHeader.Checked
-        PrintDocument1.PrinterSettings.PrinterName = Nothing
+        PrintDocument1.PrinterSettings.PrinterName = New PrinterSettings().PrinterName
         If chkPrinter.Checked = True Then
             PrintDialog1.Document = PrintDocument1
             If PrintDialog1.ShowDialog = DialogResult.OK Then
@@ -373,7 +373,6 @@ Partial Public Class tech
                 ' The doctor is found by the name stored on the bill. Their address comes from the
                 ' Doctors table.
                 Dim Query As String = "SELECT `Email` FROM `" & mdiform.ClientID & "`.`Doctors` WHERE `name`= (select `Doctor` from `" & mdiform.ClientID & "`.`bill` where `billno`=@BillNo);"
-
                 Dim command As MySqlCommand = New MySqlCommand(Query, cn)
                 command.Parameters.AddWithValue("@BillNo", TxtSid.Text)
                 Dim read1 As MySqlDataReader

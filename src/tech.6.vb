@@ -55,7 +55,6 @@ Partial Public Class tech
 
 
                 Dim myUri As Uri = New Uri(mdiform.UploadURL)
-
                 Dim myWebClient As WebClient = New WebClient()
 
                 myWebClient.Headers("content-type") = "application/x-www-form-urlencoded"
@@ -74,7 +73,6 @@ Partial Public Class tech
                 Else
                     UploadStatus = False
                     MsgBox("Your Online Subscription Will Expire in " & result.Split("|")(2) & " Days !!!" & vbNewLine & "Please Renew Before Expiry", MsgBoxStyle.Information)
-
                 End If
 
             End If

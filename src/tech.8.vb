@@ -18,7 +18,6 @@ Partial Public Class tech
     Dim cn5 As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD")
     Dim cnWeb As New MySqlConnection("server=" & mdiform.WebServer & ";user id=" & mdiform.WebUid & ";" & _
           "password=" & mdiform.WebPwd & ";database=" & mdiform.WebDB)
-
     Dim DT As New DataTable
     Public EmailID As String = ""
     Public CusName As String = ""
@@ -191,12 +190,10 @@ Partial Public Class tech
         Next
         FolderName = Mid(sbuilder.ToString(), 1, 10)
         finalFolder = New Uri(mdiform.UploadURL).GetLeftPart(UriPartial.Authority) & "/" & FolderName & "/"
-
         finalFile = Mid(FileName, 1, 10)
 
         finalFile = finalFolder & finalFile & ".pdf"
         Process.Start(finalFile)
-
 
     End Sub
     Private Sub BtnSms_Click(sender As Object, e As EventArgs) Handles BtnSms.Click
@@ -282,7 +279,6 @@ Partial Public Class tech
         ' late paint of the closed form ends the program.
         Me.MdiParent = mdiform
     End Sub
-
 
     Private Sub PrintPreviewControl1_MouseWheel(sender As Object, e As MouseEventArgs) Handles PrintPreviewControl1.MouseWheel
 

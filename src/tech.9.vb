@@ -5,7 +5,6 @@ Partial Public Class tech
 
     Private Sub tech_Load(sender As Object, e As EventArgs) Handles Me.Load
         ShowHeader.Checked = My.Settings.ShowHeader
-
         chkWhatsapp.Checked = My.Settings.UseWAPP
         chkPrinter.Checked = mdiform.AskForPrinter
         ' The SMS and upload buttons are hidden unless the SMSUpload setting is "yes".
@@ -15,9 +14,7 @@ Partial Public Class tech
             BtnSMSResult.Visible = True
             BtnUpload.Visible = True
         End If
-
     End Sub
-
 
     Private Sub tech_MouseClick(sender As Object, e As MouseEventArgs) Handles Me.MouseClick
         LstHistory.Visible = False

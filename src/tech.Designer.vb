@@ -167,7 +167,6 @@ Partial Class tech
         '
         Me.DGW1.AllowUserToAddRows = False
         Me.DGW1.AllowUserToResizeColumns = False
-
         Me.DGW1.AllowUserToResizeRows = False
         DataGridViewCellStyle1.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.DGW1.AlternatingRowsDefaultCellStyle = DataGridViewCellStyle1

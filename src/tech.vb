@@ -398,7 +398,6 @@ Partial Public Class tech
             Query = "SELECT `UserName`, `Designation`  from `" + mdiform.ClientID + "`.`login` where `Id`=(Select distinct `tech` FROM `" + mdiform.ClientID + "`.`tests` where `BillNo`=@BillNo limit 1)"
             cm = New MySqlCommand(Query, cn)
             cm.Parameters.AddWithValue("@BillNo", BillNo)
-
             read = cm.ExecuteReader
             If read.HasRows Then
                 Do While read.Read
@@ -429,7 +428,6 @@ Partial Public Class tech
     End Sub
 
     Private Sub PrintDocument1_EndPrint(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles PrintDocument1.EndPrint
-
         'count page number
         If TotalPages < PageNumber Then
             ' TotalPages only ever rises, so the label is rewritten only when a pass produces more
@@ -438,6 +436,9 @@ Partial Public Class tech
             TotalPages = PageNumber
             lblPages.Text = "Page " & PrintPreviewControl1.StartPage + 1 & " of " & TotalPages & " Pages"
         End If
+        ' Mono's preview leaves its own controller on the document; once the pass is over the
+        ' printer's is put back, so PRINT, Print This Page and the PDF export reach the printer.
+        BeginInvoke(Sub() PrintDocument1.PrintController = New StandardPrintController)
     End Sub
     
 End Class

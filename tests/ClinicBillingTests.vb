@@ -137,6 +137,7 @@ Public Class ClinicBillingTests
         Ui.Run(Sub()
                    NewBill(f, "GOPAL MENON")
                    AddItem(f, "CONSULT")
+                   f.PrnLaser.Checked = True
                    f.TxtDiscount.Text = "50"
                    f.txtAdv.Text = "400"
                    f.ChkPrint.Checked = True
@@ -162,12 +163,13 @@ Public Class ClinicBillingTests
     Public Sub PrintsTheDoubleRateBillAndTheRawText()
         Dim f = Open()
         Dim rates = Pages(f.PrintBillDoubleRate)
-        Dim doubleRates As String = MyProject.Forms.mdiform.DoubleRates
+        Dim doubleRates As String = Ui.Run(Function() MyProject.Forms.mdiform.DoubleRates)
         Try
             Ui.Run(Sub()
                        MyProject.Forms.mdiform.DoubleRates = "yes"
                        NewBill(f, "RAJ DOUBLE")
                        f.ChkPrint.Checked = True
+                       f.PrnLaser.Checked = True
                        f.btnSaveBill.PerformClick()
                    End Sub)
         Finally
@@ -188,7 +190,7 @@ Public Class ClinicBillingTests
     <Fact>
     Public Sub AsksForStickersOnlyWhenTheLicenceAllows()
         Dim f = Open()
-        Dim m = MyProject.Forms.mdiform
+        Dim m As mdiform = Ui.Run(Function() MyProject.Forms.mdiform)
         Dim expired As String = m.LicExpired, features As String = m.Features
         Try
             Ui.Run(Sub()
@@ -223,7 +225,6 @@ Public Class ClinicBillingTests
         Assert.Equal(1, slip())
         Dim d As frmDrBooking = Ui.Run(Function() Application.OpenForms.OfType(Of frmDrBooking).Single())
         Assert.Equal("940001|SITA RAMAN|5550100941", d.CusID.Text & "|" & d.CusName.Text & "|" & d.txtTel.Text)
-        Ui.Run(Sub() d.Close())
     End Sub
 
     <Fact>
@@ -244,7 +245,10 @@ Public Class ClinicBillingTests
     Public Sub ClinicBillsPrintsAndMovesToThePreviousAndNextBill()
         Dim b = OpenBill("940002")
         Dim bill = Pages(b.PrintLaserBill)
-        Ui.Run(Sub() b.btnPrint.PerformClick())
+        Ui.Run(Sub()
+                   b.PrnLaser.Checked = True
+                   b.btnPrint.PerformClick()
+               End Sub)
         Assert.Equal(1, bill())
         Ui.Run(Sub() b.BtnNext.PerformClick())
         Assert.Equal("940003|300.00|CONSULTATION", b.TxtBill.Text & "|" & b.TxtTotal.Text & "|" & b.DGW1.Rows(0).Cells(2).Value)
@@ -281,7 +285,9 @@ Public Class ClinicBillingTests
         Dim b = OpenBill("940001")
         Ui.Answer("0")
         Ui.Run(Sub()
+                   ' The designer hides the button and Load enables it only from Features 3.
                    b.BtnBarcode.Visible = True
+                   b.BtnBarcode.Enabled = True
                    b.BtnBarcode.PerformClick()
                End Sub)
         Assert.Contains("How many Stickers", Ui.TakeMessages())

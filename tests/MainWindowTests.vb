@@ -104,6 +104,7 @@ Public Class MainWindowTests
                           Ui.Run(Sub() Mdi.Timer1.Interval = 200)
                           Threading.Thread.Sleep(800)
                           Assert.True(Ui.Run(Function() Mdi.LoginPanel.Visible))
+                          Ui.Run(Sub() Mdi.Timer1.Interval = 300000)
                           Login("admin", "admin")
                           Assert.False(Ui.Run(Function() Mdi.LoginPanel.Visible))
                       End Sub)
@@ -162,7 +163,7 @@ Public Class MainWindowTests
                           Assert.Equal("930003", Ui.Run(Function() Open(Of tech)().TxtSid.Text))
                       End Sub)
         Ui.Run(Sub()
-                   Open(Of tech)().Hide()
+                   Open(Of tech)().Close()
                    Mdi.Calendar1.SetDate(Date.Today)
                End Sub)
     End Sub
@@ -281,8 +282,8 @@ Public Class MainWindowTests
         Ui.Run(Sub()
                    f.DGW1.Rows(0).Cells("Phone").Value = "555 0100 999"
                    f.BtnSave.PerformClick()
-                   f.Close()
                End Sub)
+        Ui.Run(Sub() f.Close())
         Assert.Equal("555 0100 999|1", Ui.Scalar("SELECT CONCAT(Phone, '|', Features) FROM client"))
         Ui.Exec("UPDATE client SET Phone = '555 0100 100'")
     End Sub
@@ -325,7 +326,7 @@ Public Class MainWindowTests
         For Each t As String In {"tests", "billreceipt", "bill", "clinic_bill_items", "clinic_billreceipt", "clinic_bill", "dbooking", "doctors"}
             copy &= "CREATE TABLE labsoft_clear." & t & " LIKE labsoft." & t & "; INSERT INTO labsoft_clear." & t & " SELECT * FROM labsoft." & t & ";"
         Next
-        Ui.Exec(copy & "CREATE VIEW labsoft_clear.dayview AS SELECT * FROM labsoft_clear.bill b JOIN labsoft.customer c USING (cID);")
+        Ui.Exec(copy & "CREATE VIEW labsoft_clear.dayview AS SELECT b.BillNo, c.NAME AS Name, c.AGE AS Age, b.Status, b.Date FROM labsoft_clear.bill b LEFT JOIN labsoft.customer c ON c.cID = b.cID;")
         Ui.Answer("YES")
         Ui.Run(Sub()
                    Mdi.ClientID = "labsoft_clear"
@@ -355,17 +356,19 @@ Public Class MainWindowTests
         Dim clicks As Integer = 0
         Ui.Run(Sub()
                    Mdi.tlsPrint.PerformClick()
-                   MyProject.Forms.tech.TxtSid.Text = "930002"
-                   MyProject.Forms.tech.Show()
-                   MyProject.Forms.tech.BringToFront()
+                   Mdi.Calendar1.SetDate(#2/20/2024#)
+                   Raise(Mdi.DGW1, "OnCellClick", New DataGridViewCellEventArgs(0, 1))
                End Sub)
-        Ui.Run(Sub() MyProject.Forms.tech.btnPrint.PerformClick())
+        Dim report As tech = Open(Of tech)()
+        Ui.Run(Sub() report.btnPrint.PerformClick())
         Ui.Run(Sub()
-                   AddHandler MyProject.Forms.tech.Button3.Click, Sub() clicks += 1
+                   AddHandler report.Button3.Click, Sub() clicks += 1
                    Mdi.tlsPrint.PerformClick()
                End Sub)
-        ' tech is hidden, not closed: Mono paints a closed MDI child after it is disposed.
-        Ui.Run(Sub() MyProject.Forms.tech.Hide())
+        Ui.Run(Sub()
+                   report.Close()
+                   Mdi.Calendar1.SetDate(Date.Today)
+               End Sub)
         Assert.Equal(1, clicks)
     End Sub
 

@@ -3,8 +3,16 @@ Imports System.Reflection
 ''' <summary>Patient Entry (F3): patients, the bill on screen, saving and printing it, the history.</summary>
 Public Class PatientEntryTests
 
+    Private Shared seeded As Boolean
+
     Public Sub New()
         Ui.Start()
+        If Not seeded Then
+            seeded = True
+            Ui.Exec("INSERT INTO customer (cID, Title, NAME, AGE, Sex, Phone, Location, Password, Referrer) VALUES (940001, 'Mr.', 'VIJAY HISTORY', 52, 'True', '5550100941', 'TESTVILLE', 'pw940001', 'DR. A KUMAR')," &
+                    "(940002, '', 'KIRAN OLDBILL', 40, 'True', '5550100942', 'TESTVILLE', '', '');" &
+                    "INSERT INTO bill (BillNo, cID, Date, Doctor, Amount) VALUES (940101, 940001, '2025-01-05 10:00', 'SELF', 150), (940102, 940001, '2025-02-05 10:00', 'SELF', 150), (940201, 940002, '2025-03-05 10:00', 'SELF', 150);")
+        End If
         Ui.TakeMessages()
     End Sub
 
@@ -35,7 +43,7 @@ Public Class PatientEntryTests
         f.CusName.Text = name
         f.CusAge.Text = "34"
         f.CusMob.Text = "5550100" & name.Length
-        f.CusEmail.Text = "patient@localhost"
+        f.CusEmail.Text = "patient@example.com"
         f.cusAdd.Text = "TESTVILLE"
     End Sub
 
@@ -102,8 +110,6 @@ Public Class PatientEntryTests
 
     <Fact>
     Public Sub FindsAPatientWithHistoryAndSavesAnEdit()
-        Ui.Exec("INSERT INTO customer (cID, Title, NAME, AGE, Sex, Phone, Location, Password, Referrer) VALUES (940001, 'Mr.', 'VIJAY HISTORY', 52, 'True', '5550100941', 'TESTVILLE', 'pw940001', 'DR. A KUMAR');" &
-                "INSERT INTO bill (BillNo, cID, Date, Doctor, Amount) VALUES (940101, 940001, '2025-01-05 10:00', 'SELF', 150), (940102, 940001, '2025-02-05 10:00', 'SELF', 150);")
         Dim f = Open()
         Ui.Run(Sub()
                    f.CusName.Text = "VIJAY HIST"
@@ -230,8 +236,6 @@ Public Class PatientEntryTests
 
     <Fact>
     Public Sub OpensAnOldBillAndItsReportFromTheHistory()
-        Ui.Exec("INSERT INTO customer (cID, NAME, AGE, Sex, Phone, Location) VALUES (940002, 'KIRAN OLDBILL', 40, 'True', '5550100942', 'TESTVILLE');" &
-                "INSERT INTO bill (BillNo, cID, Date, Doctor, Amount) VALUES (940201, 940002, '2025-03-05 10:00', 'SELF', 150);")
         Dim f = Open()
         Ui.Run(Sub()
                    f.CusName.Text = "KIRAN OLD"

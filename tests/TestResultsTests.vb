@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Test Results (tech) on the seed's masters. RAVI KUMAR has bill 710000 (an earlier HAEMOGLOBIN of 11.0)
-''' and bills 710001 and 710003 to 710009, each with the CBC group, HAEMOGLOBIN, the cholesterols, their
+''' and bills 710001 and 710003 to 710016, each with the CBC group, HAEMOGLOBIN, the cholesterols, their
 ''' ratio and a URINE CULTURE on a new page; ASHA DEVI (no phone, no e-mail) has bill 710002.
 ''' </summary>
 Public Class TestResultsTests
@@ -8,13 +8,18 @@ Public Class TestResultsTests
     Private Shared seeded As Boolean
 
     Public Sub New()
+        Seed()
+    End Sub
+
+    Friend Shared Sub Seed()
         Ui.Start()
         If Not seeded Then
             seeded = True
             Ui.Exec("INSERT INTO customer (cID, Title, NAME, AGE, Sex, Phone, Email, Location) VALUES (710001, 'Mr.', 'RAVI KUMAR', 45, 'True', '5550100710', 'ravi@localhost', 'TESTVILLE'), (710002, '', 'ASHA DEVI', 30, 'False', '', '', 'TESTVILLE');" &
                     "INSERT INTO bill (BillNo, cID, Date, RepDate, Doctor, Status) VALUES (710000, 710001, '2024-03-01 09:00', '2024-03-01 09:00', 'DR. A KUMAR', '3'), (710002, 710002, '2024-03-05 10:00', '2024-03-05 10:00', 'DR. A KUMAR', '3');" &
                     "INSERT INTO tests (BillNo, TestID, TestName, Section, `Order`, Value, Unit, `Range`) VALUES (710000, '1', 'HAEMOGLOBIN', 'HAEMATOLOGY', 1, '11.0', 'g/dL', '12.0 - 16.0'), (710002, '1', 'HAEMOGLOBIN', 'HAEMATOLOGY', 1, '13.0', 'g/dL', '12.0 - 16.0');")
-            For Each no As Integer In {710001, 710003, 710004, 710005, 710006, 710007, 710008, 710009}
+            For Each no As Integer In {710001, 710003, 710004, 710005, 710006, 710007, 710008, 710009, 710010, 710011, 710012, 710013, 710014, 710015, 710016}
+
                 Ui.Exec("INSERT INTO bill (BillNo, cID, Date, RepDate, Doctor, Status) VALUES (" & no & ", 710001, '2024-03-05 09:00', '2024-03-05 09:00', 'DR. A KUMAR', '0');" &
                         "INSERT INTO tests (BillNo, TestID, TestName, Section, `Order`, `Next`, Unit, `Range`, Methord) VALUES " &
                         "(" & no & ", 'G1', 'CBC', 'HAEMATOLOGY', 1, '', '', '', ''), (" & no & ", '1', 'HAEMOGLOBIN', 'HAEMATOLOGY', 2, '', 'g/dL', '12.0 - 16.0', 'Colorimetric')," &
@@ -153,7 +158,9 @@ Public Class TestResultsTests
 
     <Fact>
     Public Sub ViewsThePagesAndPrintsAllAndOnePage()
+        Ui.Exec("UPDATE bill SET Status = '3' WHERE BillNo = 710005")
         Dim f = View("710005")
+
         Assert.True(Ui.Run(Function() f.Panel1.Visible))
         Assert.Equal("Page 1 of 2 Pages", Ui.Run(Function() f.lblPages.Text))
         Ui.Run(Sub() f.Button5.PerformClick())

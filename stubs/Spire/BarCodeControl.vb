@@ -62,10 +62,12 @@ Namespace Spire.Barcode.Forms
         End Function
 
         Public Sub SaveToFile(ByVal fileName As String)
-            ' Written through a managed stream, so a path with backslashes lands where File and
-            ' Image.FromFile look for it (MONO_IOMAP maps only managed file access).
+            ' Written through a managed stream, so a path with backslashes lands where File looks for
+            ' it (MONO_IOMAP maps only managed file access), and once more by GDI+ under the name as
+            ' given, which is where Image.FromFile (GDI+, unmapped) looks for it.
             Using img As Image = GenerateImage(), file As IO.FileStream = IO.File.Create(fileName)
                 img.Save(file, System.Drawing.Imaging.ImageFormat.Jpeg)
+                img.Save(fileName, System.Drawing.Imaging.ImageFormat.Jpeg)
             End Using
         End Sub
 

@@ -1,0 +1,134 @@
+Imports System.Reflection
+
+''' <summary>
+''' Bill Details (FrmBill), opened as Patient Entry's history and the statements open it: Show, then the bill number.
+''' 940301 has a test and a group (its test stored at no rate) and 100 paid today; 940302 a test and nothing paid.
+''' </summary>
+Public Class BillDetailsTests
+
+    Private Shared seeded As Boolean
+
+    Public Sub New()
+        Ui.Start()
+        If Not seeded Then
+            seeded = True
+            Ui.Exec("INSERT INTO customer (cID, Title, NAME, AGE, Sex, Phone, Location) VALUES (940301, 'Mrs.', 'NEHA BILLDETAILS', 30, 'False', '5550100943', 'TESTVILLE'), (940302, 'Mr.', 'ARUN EXPORT', 45, 'True', '5550100944', 'TESTVILLE');" &
+                    "INSERT INTO bill (BillNo, cID, Date, Doctor, Amount, Status) VALUES (940301, 940301, NOW(), 'DR. A KUMAR', 450, '0'), (940302, 940302, NOW(), 'SELF', 150, '0'), (940303, 940302, NOW(), 'SELF', 150, '3'), (940304, 940302, '2025-01-01 10:00', 'SELF', 150, '0'), (940305, 940302, NOW(), 'SELF', 150, '-1');" &
+                    "INSERT INTO tests (BillNo, TestID, TestName, Rate, Section, `Order`) VALUES (940301, '1', 'HAEMOGLOBIN', 150, 'HAEMATOLOGY', 1), (940301, 'G1', 'CBC', 300, 'HAEMATOLOGY', 2), (940301, '1', 'HAEMOGLOBIN', 0, 'HAEMATOLOGY', 3), (940302, '1', 'HAEMOGLOBIN', 150, 'HAEMATOLOGY', 1);" &
+                    "INSERT INTO billreceipt (Date, cID, Amount, Recieved, Balance, BillNo) VALUES (CURDATE(), 940301, 450, 100, 350, 940301), (CURDATE(), 940302, 150, 0, 150, 940302);")
+        End If
+        Ui.TakeMessages()
+    End Sub
+
+    Private Function Open(ByVal bill As String) As FrmBill
+        Return Ui.Run(Function()
+                          MyProject.Forms.FrmBill.Close()
+                          MyProject.Forms.FrmBill.Show()
+                          MyProject.Forms.FrmBill.TxtBill.Text = bill
+                          Return MyProject.Forms.FrmBill
+                      End Function)
+    End Function
+
+    Private Sub Raise(ByVal target As Control, ByVal method As String, ByVal e As EventArgs)
+        target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(target, {e})
+    End Sub
+
+    Private Sub AddTest(ByVal f As FrmBill, ByVal search As String, ByVal name As String)
+        f.TxtTests.Text = search
+        Raise(f.TxtTests, "OnKeyUp", New KeyEventArgs(Keys.End))
+        Dim row As DataGridViewRow = f.DgwTests.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(1).Value) = name)
+        f.DgwTests.CurrentCell = row.Cells(0)
+        Raise(f.DgwTests, "OnCellDoubleClick", New DataGridViewCellEventArgs(0, row.Index))
+    End Sub
+
+    <Fact>
+    Public Sub LoadsTheBillsPatientTestsAndPayments()
+        Dim f = Open("940301")
+        Assert.Equal("Mrs.NEHA BILLDETAILS|30Yrs/Female|5550100943|DR. A KUMAR", Ui.Run(Function() f.LblName.Text & "|" & f.LblAge.Text & "|" & f.LblPhone.Text & "|" & f.cbodr.Text))
+        Assert.Equal("HAEMOGLOBIN,CBC", Ui.Run(Function() String.Join(",", f.DGW1.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(2).Value)))))
+        Assert.Equal(Format(Now, "dd-MM-yyyy") & "|100.00", Ui.Run(Function() f.DgPAY.Rows(0).Cells(0).Value & "|" & f.DgPAY.Rows(0).Cells(1).Value))
+        Assert.Equal("450.00|100.00|350.00", Ui.Run(Function() f.TxtTotal.Text & "|" & f.txtAdv.Text & "|" & f.TxtBalance.Text))
+    End Sub
+
+    <Fact>
+    Public Sub RefusesTestsOnApprovedOldAndCancelledBillsAndDuplicates()
+        Dim f = Open("940303")
+        Ui.Run(Sub() AddTest(f, "CHOL", "TOTAL CHOLESTEROL"))
+        Assert.Contains("Cannot Add Tests to an Approved Bill", Ui.TakeMessages())
+        f = Open("940304")
+        Ui.Run(Sub() AddTest(f, "CHOL", "TOTAL CHOLESTEROL"))
+        Assert.Contains("Cannot Modify Old Bills", Ui.TakeMessages())
+        f = Open("940301")
+        Ui.Run(Sub() AddTest(f, "HGB", "HAEMOGLOBIN"))
+        Assert.Contains("The Test already added before", Ui.TakeMessages())
+        Assert.Equal(2, Ui.Run(Function() f.DGW1.Rows.Count))
+        f = Open("940305")
+        Assert.False(Ui.Run(Function() f.btnExportPDF.Enabled Or f.btnTR.Enabled))
+    End Sub
+
+    <Fact>
+    Public Sub ExportSavesTheAddedTestAndPaymentAndWritesThePdf()
+        Dim pdf As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Desktop), "Mr.ARUN EXPORT_940302.pdf")
+        File.Delete(pdf)
+        Dim f = Open("940302")
+        Ui.Run(Sub()
+                   AddTest(f, "CHOL", "TOTAL CHOLESTEROL")
+                   f.DgPAY.Rows(0).Cells(1).Value = "300.00"
+                   f.btnExportPDF.PerformClick()
+               End Sub)
+        Assert.Contains("PDF File Saved", Ui.TakeMessages())
+        Assert.Equal("300.00|1", Ui.Scalar("SELECT CONCAT(Amount,'|',Status) FROM bill WHERE BillNo = 940302"))
+        Assert.Equal("1:150.00:1,417:150.00:2", Ui.Scalar("SELECT GROUP_CONCAT(CONCAT(TestID,':',Rate,':',`Order`) ORDER BY `Order`) FROM tests WHERE BillNo = 940302"))
+        Assert.Equal("1|300.00|0.00", Ui.Scalar("SELECT CONCAT(COUNT(*),'|',MAX(Recieved),'|',MAX(Balance)) FROM billreceipt WHERE BillNo = 940302"))
+        Assert.True(File.Exists(pdf))
+    End Sub
+
+    <Fact>
+    Public Sub PrintsTheTestRequestOnLaserAndThermal()
+        Dim printed As New List(Of String)
+        Dim features As String = MyProject.Forms.mdiform.Features
+        Try
+            Ui.Run(Sub() MyProject.Forms.mdiform.Features = "3")
+            Dim f = Open("940301")
+            Ui.Run(Sub()
+                       AddHandler f.PrintTR.PrintPage, Sub() printed.Add("laser")
+                       AddHandler f.PrintTrThermal.PrintPage, Sub() printed.Add("thermal")
+                       f.PrnLaser.Checked = True
+                       f.btnTR.PerformClick()
+                       MyProject.Forms.mdiform.PrinterType = "thermal"
+                       f.PrnLaser.Checked = False
+                       f.btnTR.PerformClick()
+                   End Sub)
+            Assert.Equal("HAEMOGLOBIN^T|CBC^G|HAEMOGLOBIN^T", GetType(FrmBill).GetField("TestsToRequest", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+        Finally
+            Ui.Run(Sub()
+                       MyProject.Forms.mdiform.Features = features
+                       MyProject.Forms.mdiform.PrinterType = "laser"
+                   End Sub)
+        End Try
+        Assert.Equal("laser,thermal", String.Join(",", printed))
+    End Sub
+
+    <Fact>
+    Public Sub SendsTheThankYouSms()
+        Dim f = Open("940301")
+        Dim status As String = Ui.Run(Function()
+                                          f.Button1.PerformClick()
+                                          Dim text As String = MyProject.Forms.SMSStatus.LblStatus.Text
+                                          MyProject.Forms.SMSStatus.Close()
+                                          Return text
+                                      End Function)
+        Assert.StartsWith("SMS Sent to 5550100943", status)
+        Assert.Contains("Your Bill No is 940301", status)
+    End Sub
+
+    <Fact>
+    Public Sub OpensTheBillsReport()
+        Dim f = Open("940301")
+        Ui.Run(Sub() f.BtnReport.PerformClick())
+        Assert.Equal("940301", Ui.Run(Function() MyProject.Forms.tech.TxtSid.Text))
+        Assert.True(Ui.Run(Function() f.IsDisposed))
+        Ui.Run(Sub() MyProject.Forms.tech.Close())
+    End Sub
+
+End Class
