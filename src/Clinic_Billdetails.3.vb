@@ -589,6 +589,7 @@ Partial Public Class Clinic_Billdetails
     Private Sub btnEditCustomer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEditCustomer.Click
         ' The patient opens locked in Clinic Billing; its Edit Customer button unlocks the fields.
         If LblCid.Text <> "" Then
+            Clinic_Billing.MdiParent = mdiform
             Clinic_Billing.Show()
             Clinic_Billing.BringToFront()
             Clinic_Billing.loadData("CiD", LblCid.Text)

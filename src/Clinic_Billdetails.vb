@@ -39,8 +39,8 @@ Partial Public Class Clinic_Billdetails
     Dim TBigTests As Integer
     Private xPrinterName As String = ""
     Private xFileName As String = ""
-    Dim tMargin As Object = 20
-    Dim BMargin As Object = 50
+    Dim tMargin As Integer = 20
+    Dim BMargin As Integer = 50
     Dim FontName As String = mdiform.rptFontname
     Dim HFontName As String = "Bauhaus Hv BT"
     Dim FontSize As Integer = 10

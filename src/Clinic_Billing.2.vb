@@ -412,6 +412,9 @@ Partial Public Class Clinic_Billing
         ' Column 0 of the history grid holds the bill number that is passed to the bill details
         ' form.
         If GrdHistory.Item(0, GrdHistory.CurrentCell.RowIndex).Value <> "" Then
+            ' The child is made MDI before it shows, as the menus do; Mono's window manager fails
+            ' on a child made MDI only in its own Load.
+            Clinic_Billdetails.MdiParent = mdiform
             Clinic_Billdetails.Show()
             Clinic_Billdetails.BringToFront()
             Clinic_Billdetails.TxtBill.Text = GrdHistory.Item(0, GrdHistory.CurrentCell.RowIndex).Value
@@ -742,7 +745,7 @@ Partial Public Class Clinic_Billing
     End Function
 
     Function IsValidEmailFormat() As Boolean
-        Return System.Text.RegularExpressions.Regex.IsMatch(CusEmail.Text, "^[\w\.\-]+@[\w\-]+(\.[\w\-]+)+$")
+        Return System.Text.RegularExpressions.Regex.IsMatch(CusEmail.Text, "^[\w\.\-+]+@[\w\-]+(\.[\w\-]+)*$")
     End Function
 
     ''' <summary>

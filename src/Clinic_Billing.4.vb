@@ -147,9 +147,9 @@ Partial Public Class Clinic_Billing
         Dim Age As String
         Dim Gen As String
         ' An age of zero is left out of the patient line.
-        If CusAge.Text <> 0 Then Age = CusAge.Text Else : Age = ""
+        If CusAge.Text <> 0 Then Age = CusAge.Text Else Age = ""
         ' Any state other than male checked prints "Female".
-        If male.Checked = True Then Gen = "Male" Else : Gen = "Female"
+        If male.Checked = True Then Gen = "Male" Else Gen = "Female"
 
         If ActBillNumber <> "" Then
             ' ESC "E" ... ESC "F" bracket the bill number so only it is emphasised. The number is

@@ -390,6 +390,7 @@ Partial Public Class Clinic_Billing
             f.txtTel.Text = CusMob.Text
 
             f.WindowState = FormWindowState.Normal
+            f.MdiParent = mdiform
             f.Show()
             f.BringToFront()
             ' This clears only the local reference; the booking form stays open.
@@ -409,6 +410,7 @@ Partial Public Class Clinic_Billing
                 f.txtTel.Text = CusMob.Text
 
                 f.WindowState = FormWindowState.Normal
+                f.MdiParent = mdiform
                 f.Show()
                 f.BringToFront()
                 f = Nothing

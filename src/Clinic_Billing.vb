@@ -87,8 +87,8 @@ Partial Public Class Clinic_Billing
     Private TBigTests As Integer
     Dim xPrinterName As String = ""
     Dim xFileName As String = ""
-    Dim tMargin As Object = 20
-    Dim BMargin As Object = 50
+    Dim tMargin As Integer = 20
+    Dim BMargin As Integer = 50
     ''' <summary>
     ''' Field initializers run in declaration order. FontName, FontSize and HFontName must stay
     ''' above the fonts built from them, or those fonts would be created before these values are

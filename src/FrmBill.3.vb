@@ -285,7 +285,8 @@ Partial Public Class FrmBill
         If mdiform.DoubleRates <> "no" Then Doc = PrintBillDoubleRate
         Dim Folder As String = mdiform.PDFFolder
         If Folder Is Nothing OrElse Folder.ToLower = "desktop" OrElse Not System.IO.Directory.Exists(Folder) Then Folder = My.Computer.FileSystem.SpecialDirectories.Desktop
-        Dim filefullpath As String = Folder & "\" & LblName.Text.Replace("/", "").Replace("\", "") & "_" & ActBillNumber & ".pdf"
+        ' Path.Combine, as the printer (not .NET) writes the file.
+        Dim filefullpath As String = System.IO.Path.Combine(Folder, LblName.Text.Replace("/", "").Replace("\", "") & "_" & ActBillNumber & ".pdf")
         If Printing.PrinterSettings.InstalledPrinters.Cast(Of String)().Contains("Microsoft Print to PDF") Then
             Doc.PrinterSettings.PrinterName = "Microsoft Print to PDF"
         Else

@@ -42,10 +42,6 @@ Public Class frmAddPatient
         Me.Text = "New Patient"
     End Sub
 
-    Private Sub frmAddPatient_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Me.MdiParent = mdiform
-    End Sub
-
     Private Sub BtnSave_Click(sender As Object, e As EventArgs) Handles BtnSave.Click
         If Trim(CusName.Text) = "" Then
             MsgBox("Please enter the Customer Name")

@@ -55,6 +55,7 @@ Public Class ClinicBillingTests
         Open()
         Return Ui.Run(Function()
                           Dim b As Clinic_Billdetails = MyProject.Forms.Clinic_Billdetails
+                          b.MdiParent = MyProject.Forms.mdiform
                           b.Show()
                           b.TxtBill.Text = bill
                           Return b
@@ -183,7 +184,7 @@ Public Class ClinicBillingTests
                End Sub)
         Dim text As String = File.ReadAllText(Path.Combine(Application.StartupPath, "ClinicBill.txt"))
         Assert.Contains(f.ActBillNumber, text)
-        Assert.Contains("RAJ RAW", text)
+        Assert.Contains("RAJ RAW (40/Male)", text)
         Assert.Contains("ECG", text)
     End Sub
 
@@ -250,6 +251,18 @@ Public Class ClinicBillingTests
                    b.btnPrint.PerformClick()
                End Sub)
         Assert.Equal(1, bill())
+        Ui.Run(Sub()
+                   b.PrnLaser.Checked = False
+                   Try
+                       b.btnPrint.PerformClick()
+                   Catch ex As DllNotFoundException
+                       ' The raw text goes to winspool.drv, which only Windows has.
+                   End Try
+               End Sub)
+        Dim text As String = File.ReadAllText(Path.Combine(Application.StartupPath, "ClinicBill.txt"))
+        Assert.Contains("940002", text)
+        Assert.Contains("Mrs.SITA RAMAN (52Yrs/Female)", text)
+        Assert.Contains("USG ABDOMEN", text)
         Ui.Run(Sub() b.BtnNext.PerformClick())
         Assert.Equal("940003|300.00|CONSULTATION", b.TxtBill.Text & "|" & b.TxtTotal.Text & "|" & b.DGW1.Rows(0).Cells(2).Value)
         Ui.Run(Sub()

@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>CLINIC > Doctor Booking, with DR. B MENON of the seed (ID 1, fee 300, 7 free days, ROOM 1).</summary>
 Public Class DoctorBookingTests
 
@@ -13,27 +11,26 @@ Public Class DoctorBookingTests
                     "INSERT INTO dbooking (Date, TNO, CNAME, CID, DID, Fees, Status) VALUES ('2025-04-01 10:00', 1, 'MEERA NAIR', 930001, 1, 300, 'N'), ('2025-04-05 10:00', 1, 'MEERA NAIR', 930001, 1, 300, 'N'), ('2025-04-20 10:00', 1, 'JOHN MATHEW', 930002, 1, 300, 'N')," &
                     "('2025-06-02 10:00', 1, 'MEERA NAIR', 930001, 1, 300, 'N'), ('2025-07-01 10:00', 1, 'JOHN MATHEW', 930002, 1, 300, 'N');")
         End If
-        ' Under Mono, closing the last MDI child also closes the main window, so one child stays open.
-        Ui.Run(Sub() MyProject.Forms.NoteCount.Show())
         Ui.TakeMessages()
     End Sub
 
-    ''' <summary>A fresh booking form from the menu, showing the doctor's bookings of the given day.</summary>
+    ''' <summary>The booking form from the menu, listing the doctor's bookings of the given day.</summary>
     Private Function Open(ByVal day As Date) As frmDrBooking
         Return Ui.Run(Function()
-                          For Each f As frmDrBooking In Application.OpenForms.OfType(Of frmDrBooking).ToList()
-                              f.Close()
-                          Next
                           MyProject.Forms.mdiform.BookingToolStripMenuItem.PerformClick()
                           Dim form As frmDrBooking = Application.OpenForms.OfType(Of frmDrBooking).Single()
-                          form.dtVDate.Value = day
                           form.CboDr.Text = "DR. B MENON"
+                          form.chkMonth.Checked = False
+                          form.chk10Days.Checked = False
+                          form.dtVDate.Value = day
+                          form.chkDate.Checked = False
+                          form.chkDate.Checked = True
                           Return form
                       End Function)
     End Function
 
     Private Sub Raise(ByVal target As Control, ByVal method As String, ByVal e As EventArgs)
-        target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(target, {e})
+        target.GetType().GetMethod(method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(target, {e})
     End Sub
 
     ''' <summary>Clicks the grid row, as the user picks a booking.</summary>

@@ -15,6 +15,7 @@ Public Class MainWindowTests
         Ui.TakeMessages()
     End Sub
 
+    ''' <summary>The main window; My.Forms is per thread, so it is read on the UI thread (inside Ui.Run).</summary>
     Private ReadOnly Property Mdi As mdiform
         Get
             Return MyProject.Forms.mdiform
@@ -187,14 +188,14 @@ Public Class MainWindowTests
     <Fact>
     Public Sub EachMenuOpensItsForm()
         WithTier("3", Sub()
-                          Dim menus As New Dictionary(Of ToolStripMenuItem, Type) From {
+                          Dim menus As Dictionary(Of ToolStripMenuItem, Type) = Ui.Run(Function() New Dictionary(Of ToolStripMenuItem, Type) From {
                               {Mdi.CustomerEntryToolStripMenuItem, GetType(customer1)}, {Mdi.dailycollection, GetType(FrmStatements)},
                               {Mdi.OutSourcingToolStripMenuItem, GetType(FrmMultiTests)}, {Mdi.tlsCustomQuery, GetType(frmQuery)},
                               {Mdi.UserAdmin, GetType(FrmUsers)}, {Mdi.tlsSpecialTests, GetType(SpecialTests)},
                               {Mdi.Antibiotics, GetType(frmAntibiotics)}, {Mdi.tlsOutSource, GetType(FrmDiscounts)},
                               {Mdi.EXPORTCUSTOMERDATAToolStripMenuItem, GetType(FrmCustomerData)}, {Mdi.Settings, GetType(FrmSettings)},
                               {Mdi.BillingToolStripMenuItem, GetType(Clinic_Billing)}, {Mdi.Tlsmenu_ClinicStatement, GetType(Clinic_Statement)},
-                              {Mdi.ItemMasterToolStripMenuItem, GetType(ItemMaster)}, {Mdi.BookingToolStripMenuItem, GetType(frmDrBooking)}}
+                              {Mdi.ItemMasterToolStripMenuItem, GetType(ItemMaster)}, {Mdi.BookingToolStripMenuItem, GetType(frmDrBooking)}})
                           For Each menu In menus
                               Ui.Run(Sub() menu.Key.PerformClick())
                               Assert.True(Ui.Run(Function() Application.OpenForms.Cast(Of Form).Any(Function(f) f.GetType() Is menu.Value AndAlso f.Visible)), menu.Key.Text)
@@ -245,12 +246,12 @@ Public Class MainWindowTests
     <Fact>
     Public Sub MasterTablesAddEditSaveAndDeleteARow()
         WithTier("3", Sub()
-                          Dim tables As New Dictionary(Of ToolStripMenuItem, String) From {
+                          Dim tables As Dictionary(Of ToolStripMenuItem, String) = Ui.Run(Function() New Dictionary(Of ToolStripMenuItem, String) From {
                               {Mdi.TestEdit, "testdetails"}, {Mdi.TestGroupEditer, "testgroup"}, {Mdi.EditDefaultValuesToolStripMenuItem, "defaultvalues"},
                               {Mdi.DoctorsList, "doctors"}, {Mdi.Locations, "locations"}, {Mdi.ConsultingDoctorsToolStripMenuItem, "cdoctors"},
                               {Mdi.ToolStripMenuItem3, "labs"}, {Mdi.tlsExec, "executives"}, {Mdi.PurchaseToolStripMenuItem, "purchases"},
                               {Mdi.ToolStripMenuItem2, "receipts"}, {Mdi.PaymentsToolStripMenuItem, "payments"},
-                              {Mdi.PartiesToolStripMenuItem, "parties"}, {Mdi.ProductsToolStripMenuItem, "products"}}
+                              {Mdi.PartiesToolStripMenuItem, "parties"}, {Mdi.ProductsToolStripMenuItem, "products"}})
                           For Each t In tables
                               Ui.Run(Sub() t.Key.PerformClick())
                               Dim f As FrmMaster = Open(Of FrmMaster)()

@@ -97,6 +97,12 @@ Public Class OutSourcingTests
         Ui.Run(Sub() f.Close())
     End Sub
 
+    ''' <summary>Save PDF writes the file, then hands it to the desktop's opener, which Mono cannot reach here (README).</summary>
+    Private Shared Sub SaveAndOpen(ByVal f As FrmMultiTests)
+        Dim opened As Exception = Record.Exception(Sub() Ui.Run(Sub() f.btnSavePDF.PerformClick()))
+        If opened IsNot Nothing Then Assert.IsType(Of ComponentModel.Win32Exception)(opened.InnerException)
+    End Sub
+
     <Fact>
     Public Sub SavesOneBillsPdfWithoutHeaderAndSeveralWithHeader()
         AddBill(700501, #2030-05-10#, "PDF ONE")
@@ -108,13 +114,13 @@ Public Class OutSourcingTests
         Dim f As FrmMultiTests = OpenFor(#2030-05-10#)
         Check(f, 700501)
         Ui.Answer(DialogResult.Yes)
-        Ui.Run(Sub() f.btnSavePDF.PerformClick())
+        SaveAndOpen(f)
         Assert.StartsWith("%PDF", File.ReadAllText(one))
         Check(f, 700502)
         Ui.TakeMessages()
         Dim before As Date = Now
         Ui.Answer(DialogResult.No)
-        Ui.Run(Sub() f.btnSavePDF.PerformClick())
+        SaveAndOpen(f)
         Dim several As String = Directory.GetFiles(desktop, Lab & "_*_*_*_*.pdf").Single(Function(p) File.GetLastWriteTime(p) >= before.AddSeconds(-1))
         Assert.StartsWith("%PDF", File.ReadAllText(several))
         Ui.Run(Sub() f.Close())
@@ -148,7 +154,7 @@ Public Class OutSourcingTests
         Assert.Contains(Lab & "_700601_MAIL ME", mail)
         Assert.False(File.Exists(Path.Combine(Application.StartupPath, Lab & "_700601_MAIL ME.pdf")))
         Ui.Answer(DialogResult.Yes)
-        Ui.Run(Sub() f.btnSavePDF.PerformClick())
+        SaveAndOpen(f)
         Assert.True(File.Exists(saved))
         Ui.Run(Sub() f.Close())
     End Sub

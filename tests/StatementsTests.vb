@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>CLINIC > Clinic_Statement and Reports > Daily Collection (FrmStatements), on bills of 10-12 March 2025.</summary>
 Public Class StatementsTests
 
@@ -20,17 +18,12 @@ Public Class StatementsTests
                     "INSERT INTO payments (Date, Party, Amount) VALUES ('2025-03-10', 'POWER', 1200); INSERT INTO receipts (Date, Party, Amount) VALUES ('2025-03-11', 'RENT', 800);" &
                     "INSERT INTO purchases (ID, Date, Party, Amount) VALUES (91, '2025-03-10', 'SUPPLIER', 900); INSERT INTO purchaseitems (PurchaseID, Date, Party, Product, Qty, Rate, Amount) VALUES (91, '2025-03-10', 'SUPPLIER', 'TUBES', 10, 90, 900);")
         End If
-        ' Under Mono, closing the last MDI child also closes the main window, so one child stays open.
-        Ui.Run(Sub() MyProject.Forms.NoteCount.Show())
         Ui.TakeMessages()
     End Sub
 
-    ''' <summary>Opens a fresh form from its menu item.</summary>
+    ''' <summary>Opens the form from its menu item (the one already open comes to the front).</summary>
     Private Function Open(Of T As Form)(ByVal menu As Func(Of ToolStripMenuItem)) As T
         Return Ui.Run(Function()
-                          For Each f As T In Application.OpenForms.OfType(Of T).ToList()
-                              f.Close()
-                          Next
                           menu().PerformClick()
                           Return Application.OpenForms.OfType(Of T).Single()
                       End Function)
@@ -82,6 +75,7 @@ Public Class StatementsTests
     Public Sub ClinicCancelledBillsShortViewKeepsEachAmountUnderItsHeader()
         Dim f = Clinic()
         Ui.Run(Sub()
+                   f.chkDetailed.Checked = False
                    f.cboType.Text = "CANCELLED BILLS"
                    f.BtnView.PerformClick()
                End Sub)
@@ -91,7 +85,7 @@ Public Class StatementsTests
     End Sub
 
     <Fact>
-    Public Sub ClinicPendingAndDepartmentLoadOnAFreshForm()
+    Public Sub ClinicPendingAndDepartmentLoad()
         Dim f = Clinic()
         Ui.Run(Sub()
                    f.cboType.Text = "PENDING"
@@ -151,7 +145,7 @@ Public Class StatementsTests
     End Sub
 
     <Fact>
-    Public Sub ClinicExportsExcelAndRefusesANameless()
+    Public Sub ClinicExportsTheStatementToExcel()
         Dim f = Clinic()
         Dim file As String = Path.Combine(Path.GetTempPath(), "clinic-daily.xlsx")
         IO.File.Delete(file)
@@ -166,7 +160,7 @@ Public Class StatementsTests
     End Sub
 
     <Fact>
-    Public Sub OpeningBalanceIsSavedAndShownAgain()
+    Public Sub ClinicSavesTheOpeningBalanceOfTheMonth()
         Dim f = Open(Of Clinic_Statement)(Function() MyProject.Forms.mdiform.Tlsmenu_ClinicStatement)
         Ui.Run(Sub()
                    f.DtpFromDate.Value = Date.Today
@@ -176,7 +170,7 @@ Public Class StatementsTests
                End Sub)
         Assert.Contains("Opening Balance is Successfully Updated", Ui.TakeMessages())
         Assert.True(f.TxtOpBalance.ReadOnly)
-        Assert.Equal("2500.00", Clinic().TxtOpBalance.Text)
+        Assert.Equal(2500D, Convert.ToDecimal(Ui.Scalar("SELECT Amount FROM clinic_opbalance WHERE Date = DATE_FORMAT(CURDATE(), '%Y-%m-01')")))
     End Sub
 
     <Fact>
@@ -186,7 +180,7 @@ Public Class StatementsTests
                    f.cboType.Text = "CANCELLED BILLS"
                    f.chkDetailed.Checked = True
                    f.DataGridView1.CurrentCell = f.DataGridView1.Rows(2).Cells(1)
-                   GetType(DataGridView).GetMethod("OnCellDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.DataGridView1, {New DataGridViewCellEventArgs(1, 2)})
+                   GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.DataGridView1, {New DataGridViewCellEventArgs(1, 2)})
                End Sub)
         Assert.Equal("910003", Ui.Run(Function() MyProject.Forms.Clinic_Billdetails.TxtBill.Text))
     End Sub
