@@ -1,5 +1,3 @@
-Imports MySql.Data.MySqlClient
-
 ''' <summary>
 ''' The CBC analyser's values for the sample in TxtBill, read from the analyser database (h360) as
 ''' tech.GetCBCValues reads them. Save writes them into the bill's tests, matched through

@@ -1,5 +1,3 @@
-Imports MySql.Data.MySqlClient
-
 ''' <summary>
 ''' Culture results of the bill in TxtBill: its culture tests (Tests rows whose TestID is in
 ''' SpTests) take their values, and the antibiotics (in their Order) take HS, MS or RS. Save writes
@@ -85,7 +83,6 @@ Public Class OtherTests
                 Dim cmd As New MySqlCommand(Query, cn)
                 cmd.Parameters.AddWithValue("@Comments", Mid(Sense, 3))
                 cmd.Parameters.AddWithValue("@Value", Convert.ToString(Row.Cells(2).Value))
-
                 cmd.Parameters.AddWithValue("@ID", Row.Cells(0).Value)
                 cmd.ExecuteNonQuery()
             Next

@@ -1,5 +1,3 @@
-Imports MySql.Data.MySqlClient
-
 ''' <summary>
 ''' Sends one SMS for bill SMSBillNo when it is shown: the text depends on mdiform.SMSType
 ''' (THANKS, LINK, ALERT, SINGLE with mdiform.SMSResult) and goes through the SMS gateway named in

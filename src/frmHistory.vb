@@ -1,5 +1,3 @@
-Imports MySql.Data.MySqlClient
-
 ''' <summary>
 ''' The patient's bills and their result values, newest bill first, for the customer in LblCid.
 ''' </summary>

@@ -1,5 +1,3 @@
-Imports MySql.Data.MySqlClient
-
 Partial Public Class tech
     Inherits System.Windows.Forms.Form
 

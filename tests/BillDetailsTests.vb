@@ -86,7 +86,7 @@ Public Class BillDetailsTests
     <Fact>
     Public Sub PrintsTheTestRequestOnLaserAndThermal()
         Dim printed As New List(Of String)
-        Dim features As String = MyProject.Forms.mdiform.Features
+        Dim features As String = Ui.Run(Function() MyProject.Forms.mdiform.Features)
         Try
             Ui.Run(Sub() MyProject.Forms.mdiform.Features = "3")
             Dim f = Open("940301")
