@@ -1,5 +1,3 @@
-Imports MySql.Data.MySqlClient
-
 ''' <summary>
 ''' The one grid editor of the master tables (Tools and Accounts menus), in the pattern of
 ''' SpecialTests and frmAntibiotics: the table in a grid, Add, Delete and Save through the
@@ -7,8 +5,8 @@ Imports MySql.Data.MySqlClient
 ''' </summary>
 Public Class FrmMaster
     Dim Query As String
-    Dim cn As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD")
-    Dim da As MySqlDataAdapter
+    Dim cn As New MySql.Data.MySqlClient.MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD")
+    Dim da As MySql.Data.MySqlClient.MySqlDataAdapter
     Dim DT As New DataTable
     Dim Table, Columns As String
 
@@ -42,17 +40,17 @@ Public Class FrmMaster
         Query = "SELECT " & Columns & " FROM `" & mdiform.ClientID & "`.`" & Table & "`;"
         Try
             cn.Open()
-            Dim cmd As New MySqlCommand(Query, cn)
-            da = New MySqlDataAdapter(cmd)
+            Dim cmd As New MySql.Data.MySqlClient.MySqlCommand(Query, cn)
+            da = New MySql.Data.MySqlClient.MySqlDataAdapter(cmd)
             da.Fill(DT)
             ' The builder makes the INSERT, UPDATE and DELETE of da.Update from the table's key.
-            Dim cb As New MySqlCommandBuilder(da)
+            Dim cb As New MySql.Data.MySqlClient.MySqlCommandBuilder(da)
             DGW1.AutoGenerateColumns = True
             DGW1.DataSource = DT
             ' Column 0 is the key.
             DGW1.Columns(0).ReadOnly = True
             cn.Close()
-        Catch myerror As MySqlException
+        Catch myerror As MySql.Data.MySqlClient.MySqlException
             MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning)
         Finally
             cn.Dispose()
@@ -80,7 +78,7 @@ Public Class FrmMaster
                 Next
             Next
             da.Update(DT)
-        Catch myerror As MySqlException
+        Catch myerror As MySql.Data.MySqlClient.MySqlException
             MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning)
         Finally
             LoadTable()

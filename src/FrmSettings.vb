@@ -1,5 +1,3 @@
-Imports MySql.Data.MySqlClient
-
 ''' <summary>
 ''' Application Settings: the Settings rows (Item, Value) to edit and save, and the report notes
 ''' (FinalNotes, PageNotes) in DlgNotes. Saved values take effect at the next start.
@@ -8,8 +6,8 @@ Public Class FrmSettings
     ''' <summary>The notes DlgNotes' OK hands back.</summary>
     Public RNotes As String
     Dim Query As String
-    Dim cn As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD")
-    Dim da As MySqlDataAdapter
+    Dim cn As New MySql.Data.MySqlClient.MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD")
+    Dim da As MySql.Data.MySqlClient.MySqlDataAdapter
     Dim DT As New DataTable
     Dim Items As String
 
@@ -39,11 +37,11 @@ Public Class FrmSettings
         Query = "SELECT `ID`, `Item`, `Value` FROM `" & mdiform.ClientID & "`.`Settings` WHERE @Items = '' OR FIND_IN_SET(`Item`, @Items) ORDER BY `Item`;"
         Try
             cn.Open()
-            Dim cmd As New MySqlCommand(Query, cn)
+            Dim cmd As New MySql.Data.MySqlClient.MySqlCommand(Query, cn)
             cmd.Parameters.AddWithValue("@Items", Items)
-            da = New MySqlDataAdapter(cmd)
+            da = New MySql.Data.MySqlClient.MySqlDataAdapter(cmd)
             da.Fill(DT)
-            Dim cb As New MySqlCommandBuilder(da)
+            Dim cb As New MySql.Data.MySqlClient.MySqlCommandBuilder(da)
             DGW1.AutoGenerateColumns = True
             DGW1.DataSource = DT
             DGW1.Columns(0).Visible = False
@@ -51,7 +49,7 @@ Public Class FrmSettings
             DGW1.Columns(1).Width = 200
             DGW1.Columns(2).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
             cn.Close()
-        Catch myerror As MySqlException
+        Catch myerror As MySql.Data.MySqlClient.MySqlException
             MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning)
         Finally
             cn.Dispose()
@@ -66,7 +64,7 @@ Public Class FrmSettings
             Me.BindingContext(DT).EndCurrentEdit()
             da.Update(DT)
             MsgBox("Settings Saved. They take effect when the Software is opened again.", MsgBoxStyle.Information)
-        Catch myerror As MySqlException
+        Catch myerror As MySql.Data.MySqlClient.MySqlException
             MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning)
         Finally
             LoadItems()

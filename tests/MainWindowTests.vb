@@ -7,10 +7,10 @@ Public Class MainWindowTests
         Ui.Start()
         If Not seeded Then
             seeded = True
-            Ui.Exec("INSERT INTO customer (cID, NAME, AGE, Phone, Location) VALUES (930001, 'ZARINA QUADRI', 40, '5550199001', 'TESTVILLE');" &
-                    "INSERT INTO bill (BillNo, cID, Date, Status) VALUES (930001, 930001, '2024-02-20 09:15', '0'), (930002, 930001, '2024-02-20 10:15', '6'), " &
-                    "(930003, 930001, '2024-02-20 11:15', '9'), (930004, 930001, '2024-02-20 12:15', '-1');" &
-                    "INSERT INTO clinic_bill (BillNo, cID, Date, Status) VALUES (930011, 930001, '2024-02-20 09:30', '1');")
+            Ui.Exec("INSERT INTO customer (cID, NAME, AGE, Phone, Location) VALUES (961001, 'ZARINA QUADRI', 40, '5550199001', 'TESTVILLE');" &
+                    "INSERT INTO bill (BillNo, cID, Date, Status) VALUES (961001, 961001, '2024-02-20 09:15', '0'), (961002, 961001, '2024-02-20 10:15', '6'), " &
+                    "(961003, 961001, '2024-02-20 11:15', '9'), (961004, 961001, '2024-02-20 12:15', '-1');" &
+                    "INSERT INTO clinic_bill (BillNo, cID, Date, Status) VALUES (961011, 961001, '2024-02-20 09:30', '1');")
         End If
         Ui.TakeMessages()
     End Sub
@@ -114,7 +114,7 @@ Public Class MainWindowTests
     <Fact>
     Public Sub DayListShowsTheDaysBillsColouredAndHidesPrinted()
         Ui.Run(Sub() Mdi.Calendar1.SetDate(#2/20/2024#))
-        Assert.Equal("930001|930002|930003", Ui.Run(Function() String.Join("|", Mdi.DGW1.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value))))
+        Assert.Equal("961001|961002|961003", Ui.Run(Function() String.Join("|", Mdi.DGW1.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value))))
         Assert.Equal("3", Ui.Run(Function() Mdi.LblStatus.Text))
         Assert.Equal(Color.Red, Ui.Run(Function() Mdi.DGW1.Rows(0).Cells(1).Style.ForeColor))
         Assert.Equal(Color.Green, Ui.Run(Function() Mdi.DGW1.Rows(1).Cells(0).Style.ForeColor))
@@ -140,7 +140,7 @@ Public Class MainWindowTests
                    Mdi.Calendar1.SetDate(#2/20/2024#)
                    Mdi.CLINICToolItem.PerformClick()
                End Sub)
-        Assert.Equal("930011", Ui.Run(Function() CStr(Mdi.DGW1.Rows(0).Cells(0).Value)))
+        Assert.Equal("961011", Ui.Run(Function() CStr(Mdi.DGW1.Rows(0).Cells(0).Value)))
         Assert.False(Ui.Run(Function() Mdi.TestEdit.Available))
         Assert.Equal(Color.DeepSkyBlue, Ui.Run(Function() Mdi.CLINICToolItem.BackColor))
         Ui.Run(Sub() Mdi.LABTooltem.PerformClick())
@@ -155,13 +155,13 @@ Public Class MainWindowTests
                    Mdi.Calendar1.SetDate(#2/20/2024#)
                    Raise(Mdi.DGW1, "OnCellClick", New DataGridViewCellEventArgs(0, 1))
                End Sub)
-        Assert.Equal("930002", Ui.Run(Function() Open(Of tech)().TxtSid.Text))
+        Assert.Equal("961002", Ui.Run(Function() Open(Of tech)().TxtSid.Text))
         WithTier("3", Sub()
                           Ui.Run(Sub()
-                                     Mdi.tlsReport.Text = "930003"
+                                     Mdi.tlsReport.Text = "961003"
                                      Raise(Mdi.tlsReport.TextBox, "OnKeyUp", New KeyEventArgs(Keys.Enter))
                                  End Sub)
-                          Assert.Equal("930003", Ui.Run(Function() Open(Of tech)().TxtSid.Text))
+                          Assert.Equal("961003", Ui.Run(Function() Open(Of tech)().TxtSid.Text))
                       End Sub)
         Ui.Run(Sub()
                    Open(Of tech)().Close()
@@ -177,10 +177,10 @@ Public Class MainWindowTests
                                      Raise(Mdi.TlsCustomer.TextBox, "OnKeyUp", New KeyEventArgs(Keys.A))
                                  End Sub)
                           Assert.True(Ui.Run(Function() Mdi.PnlSearch.Visible))
-                          Assert.Equal("930001", Ui.Run(Function() CStr(Mdi.DataGridView1.Rows(0).Cells(0).Value)))
+                          Assert.Equal("961001", Ui.Run(Function() CStr(Mdi.DataGridView1.Rows(0).Cells(0).Value)))
                           Ui.Run(Sub() Raise(Mdi.DataGridView1, "OnCellClick", New DataGridViewCellEventArgs(1, 0)))
                           Assert.False(Ui.Run(Function() Mdi.PnlSearch.Visible))
-                          Assert.Equal("930001|ZARINA QUADRI", Ui.Run(Function() Open(Of customer1)().CusID.Text & "|" & Open(Of customer1)().CusName.Text))
+                          Assert.Equal("961001|ZARINA QUADRI", Ui.Run(Function() Open(Of customer1)().CusID.Text & "|" & Open(Of customer1)().CusName.Text))
                           Ui.Run(Sub() Open(Of customer1)().Close())
                       End Sub)
     End Sub
@@ -341,10 +341,10 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub PurgeWebLogEmptiesTheWebCopiesAfterYes()
-        Ui.Exec("INSERT INTO weblab_db.bill (BillNo) VALUES (930099); INSERT INTO weblab_db.tests (BillNo) VALUES (930099)")
+        Ui.Exec("INSERT INTO weblab_db.bill (BillNo) VALUES (961099); INSERT INTO weblab_db.tests (BillNo) VALUES (961099)")
         Ui.Answer(DialogResult.No)
         Ui.Run(Sub() Mdi.PurgeWebLogToolStripMenuItem.PerformClick())
-        Assert.Equal(1L, Convert.ToInt64(Ui.Scalar("SELECT COUNT(*) FROM weblab_db.bill WHERE BillNo = 930099")))
+        Assert.Equal(1L, Convert.ToInt64(Ui.Scalar("SELECT COUNT(*) FROM weblab_db.bill WHERE BillNo = 961099")))
         Ui.TakeMessages()
         Ui.Answer(DialogResult.Yes)
         Ui.Run(Sub() Mdi.PurgeWebLogToolStripMenuItem.PerformClick())
