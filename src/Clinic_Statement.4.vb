@@ -133,6 +133,7 @@ Partial Public Class Clinic_Statement
         If (DataGridView1.CurrentCell.ColumnIndex = 1) And Val(DataGridView1.CurrentCell.Value) > 0 _
             Then
             If chkDetailed.Checked Then
+                Clinic_Billdetails.MdiParent = mdiform
                 Clinic_Billdetails.Show()
                 Clinic_Billdetails.BringToFront()
                 ' The bill number is passed by writing into the other form's text box after it is

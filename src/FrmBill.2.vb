@@ -137,6 +137,8 @@ Partial Public Class FrmBill
         ' Only a saved bill number, longer than five characters, opens the tech form, and this
         ' form then closes.
         If Len(TxtBill.Text) > 5 Then
+            ' Made MDI before it shows: a child made MDI only in its own Load confuses Mono.
+            tech.MdiParent = mdiform
             tech.Show()
             tech.BringToFront()
             tech.TxtSid.Text = TxtBill.Text

@@ -323,11 +323,14 @@ Partial Public Class customer1
         If GrdHistory.CurrentCell.ColumnIndex = 1 Then
             If GrdHistory.Item(0, GrdHistory.CurrentCell.RowIndex).Value <> "" Then
                 tech.TxtSid.Text = GrdHistory.Item(0, GrdHistory.CurrentCell.RowIndex).Value
+                ' Made MDI before it shows: a child made MDI only in its own Load confuses Mono.
+                tech.MdiParent = mdiform
                 tech.Show()
                 tech.BringToFront()
             End If
         ElseIf GrdHistory.CurrentCell.ColumnIndex = 0 Then
             If GrdHistory.Item(0, GrdHistory.CurrentCell.RowIndex).Value <> "" Then
+                FrmBill.MdiParent = mdiform
                 FrmBill.Show()
                 FrmBill.BringToFront()
                 FrmBill.TxtBill.Text = GrdHistory.Item(0, GrdHistory.CurrentCell.RowIndex).Value

@@ -128,6 +128,7 @@ Partial Public Class FrmStatements
         ' cells are ignored.
         If DataGridView1.CurrentCell.ColumnIndex = 1 And Val(DataGridView1.CurrentCell.Value) > 0 Then
             If chkDetailed.Checked = True Then
+                FrmBill.MdiParent = mdiform
                 FrmBill.Show()
                 FrmBill.BringToFront()
                 ' The text is set after Show, once the form is already open.

@@ -23,6 +23,7 @@ Public Class BillDetailsTests
     Private Function Open(ByVal bill As String) As FrmBill
         Return Ui.Run(Function()
                           MyProject.Forms.FrmBill.Close()
+                          MyProject.Forms.FrmBill.MdiParent = MyProject.Forms.mdiform
                           MyProject.Forms.FrmBill.Show()
                           MyProject.Forms.FrmBill.TxtBill.Text = bill
                           Return MyProject.Forms.FrmBill

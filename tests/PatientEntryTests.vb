@@ -9,9 +9,9 @@ Public Class PatientEntryTests
         Ui.Start()
         If Not seeded Then
             seeded = True
-            Ui.Exec("INSERT INTO customer (cID, Title, NAME, AGE, Sex, Phone, Location, Password, Referrer) VALUES (940001, 'Mr.', 'VIJAY HISTORY', 52, 'True', '5550100941', 'TESTVILLE', 'pw940001', 'DR. A KUMAR')," &
-                    "(940002, '', 'KIRAN OLDBILL', 40, 'True', '5550100942', 'TESTVILLE', '', '');" &
-                    "INSERT INTO bill (BillNo, cID, Date, Doctor, Amount) VALUES (940101, 940001, '2025-01-05 10:00', 'SELF', 150), (940102, 940001, '2025-02-05 10:00', 'SELF', 150), (940201, 940002, '2025-03-05 10:00', 'SELF', 150);")
+            Ui.Exec("INSERT INTO customer (cID, Title, NAME, AGE, Sex, Phone, Location, Password, Referrer) VALUES (944001, 'Mr.', 'VIJAY HISTORY', 52, 'True', '5550100941', 'TESTVILLE', 'pw944001', 'DR. A KUMAR')," &
+                    "(944002, '', 'KIRAN OLDBILL', 40, 'True', '5550100942', 'TESTVILLE', '', '');" &
+                    "INSERT INTO bill (BillNo, cID, Date, Doctor, Amount) VALUES (944101, 944001, '2025-01-05 10:00', 'SELF', 150), (944102, 944001, '2025-02-05 10:00', 'SELF', 150), (944201, 944002, '2025-03-05 10:00', 'SELF', 150);")
         End If
         Ui.TakeMessages()
     End Sub
@@ -118,14 +118,14 @@ Public Class PatientEntryTests
         Assert.True(Ui.Run(Function() f.DataGridView1.Visible))
         Assert.Equal("VIJAY HISTORY ( 52)", Ui.Run(Function() f.DataGridView1.Rows(0).Cells(1).Value))
         Ui.Run(Sub() Raise(f.DataGridView1, "OnCellClick", New DataGridViewCellEventArgs(1, 0)))
-        Assert.Equal("940001|52|5550100941|DR. A KUMAR|True", Ui.Run(Function() f.CusID.Text & "|" & f.CusAge.Text & "|" & f.CusMob.Text & "|" & f.cbodr.Text & "|" & f.male.Checked))
-        Assert.Equal("940102,940101", Ui.Run(Function() String.Join(",", f.GrdHistory.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)))))
+        Assert.Equal("944001|52|5550100941|DR. A KUMAR|True", Ui.Run(Function() f.CusID.Text & "|" & f.CusAge.Text & "|" & f.CusMob.Text & "|" & f.cbodr.Text & "|" & f.male.Checked))
+        Assert.Equal("944102,944101", Ui.Run(Function() String.Join(",", f.GrdHistory.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)))))
         Ui.Run(Sub()
                    f.BtnSave.PerformClick()
                    f.CusMob.Text = "5550100999"
                    f.BtnSave.PerformClick()
                End Sub)
-        Assert.Equal("5550100999|pw940001", Ui.Scalar("SELECT CONCAT(Phone,'|',Password) FROM customer WHERE cID = 940001"))
+        Assert.Equal("5550100999|pw944001", Ui.Scalar("SELECT CONCAT(Phone,'|',Password) FROM customer WHERE cID = 944001"))
         Assert.Equal("&Edit Customer", Ui.Run(Function() f.BtnSave.Text))
     End Sub
 
@@ -244,13 +244,13 @@ Public Class PatientEntryTests
                    f.GrdHistory.CurrentCell = f.GrdHistory.Rows(0).Cells(0)
                    Raise(f.GrdHistory, "OnCellMouseClick", New DataGridViewCellMouseEventArgs(0, 0, 1, 1, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)))
                End Sub)
-        Assert.Equal("940201|KIRAN OLDBILL", Ui.Run(Function() MyProject.Forms.FrmBill.TxtBill.Text & "|" & MyProject.Forms.FrmBill.LblName.Text))
+        Assert.Equal("944201|KIRAN OLDBILL", Ui.Run(Function() MyProject.Forms.FrmBill.TxtBill.Text & "|" & MyProject.Forms.FrmBill.LblName.Text))
         Ui.Run(Sub()
                    MyProject.Forms.FrmBill.Close()
                    f.GrdHistory.CurrentCell = f.GrdHistory.Rows(0).Cells(1)
                    Raise(f.GrdHistory, "OnCellMouseClick", New DataGridViewCellMouseEventArgs(1, 0, 1, 1, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)))
                End Sub)
-        Assert.Equal("940201", Ui.Run(Function() MyProject.Forms.tech.TxtSid.Text))
+        Assert.Equal("944201", Ui.Run(Function() MyProject.Forms.tech.TxtSid.Text))
         Ui.Run(Sub() MyProject.Forms.tech.Close())
     End Sub
 
