@@ -1,4 +1,3 @@
-Imports System.Reflection
 
 ''' <summary>
 ''' Bill Details (FrmBill), opened as Patient Entry's history and the statements open it: Show, then the bill number.

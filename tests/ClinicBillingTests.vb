@@ -1,4 +1,3 @@
-Imports System.Reflection
 
 ''' <summary>CLINIC > Billing (Clinic_Billing) and the Clinic Bills it opens (Clinic_Billdetails), on patients and bills 9400xx.</summary>
 Public Class ClinicBillingTests

@@ -72,7 +72,7 @@ Public Class MainWindowTests
     Public Sub UnreachableServerDialogHandsOverTheNewAddress()
         Ui.Answer("localhost")
         Ui.Run(Sub()
-                   MyProject.Forms.DlgDB.TxtIP.Text = "192.0.2.1"
+                   MyProject.Forms.DlgDB.TxtIP.Text = "127.0.0.2"
                    MyProject.Forms.DlgDB.ShowDialog()
                End Sub)
         Assert.Equal("localhost", Ui.Run(Function() Mdi.IPAddress))

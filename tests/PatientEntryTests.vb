@@ -1,4 +1,3 @@
-Imports System.Reflection
 
 ''' <summary>Patient Entry (F3): patients, the bill on screen, saving and printing it, the history.</summary>
 Public Class PatientEntryTests

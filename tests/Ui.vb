@@ -1,5 +1,3 @@
-Imports System.Reflection
-Imports System.Threading
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
