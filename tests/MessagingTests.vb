@@ -93,6 +93,7 @@ Public Class MessagingTests
     Public Sub SendsTheThankYouSmsOfAClinicBill()
         Ui.Exec("INSERT INTO clinic_bill (BillNo, cID, Date, Doctor, Status) VALUES (710020, 710001, '2024-03-05 11:00', 'DR. B MENON', '1')")
         Dim text As String = Ui.Run(Function()
+                                        MyProject.Forms.Clinic_Billdetails.MdiParent = MyProject.Forms.mdiform
                                         MyProject.Forms.Clinic_Billdetails.Show()
                                         MyProject.Forms.Clinic_Billdetails.TxtBill.Text = "710020"
                                         MyProject.Forms.Clinic_Billdetails.Activate()
