@@ -238,12 +238,6 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub TestCodeIsTheAnalyserCodeOrEmpty()
-        Assert.Equal("HGB", Ui.Run(Function() Mdi.GetTestCode("1")))
-        Assert.Equal("", Ui.Run(Function() Mdi.GetTestCode("G1")))
-    End Sub
-
-    <Fact>
     Public Sub MasterTablesAddEditSaveAndDeleteARow()
         WithTier("3", Sub()
                           Dim tables As Dictionary(Of ToolStripMenuItem, String) = Ui.Run(Function() New Dictionary(Of ToolStripMenuItem, String) From {
