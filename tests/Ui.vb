@@ -83,6 +83,10 @@ Public Module Ui
                               failure = ex
                           End Try
                           Application.DoEvents()
+                          ' libgdiplus is not safe against GDI+ objects finalized on the finalizer thread while this
+                          ' thread draws: they are finalized here, while this thread waits.
+                          GC.Collect()
+                          GC.WaitForPendingFinalizers()
                       End Sub)
         If failure IsNot Nothing Then Throw New Exception("On the UI thread: " & failure.Message, failure)
     End Sub
