@@ -76,6 +76,7 @@ Partial Public Class Clinic_Billdetails
             ChkCbc.Checked = True
         End If
 
+        BtnBarcode.Visible = True
         If mdiform.BarcodePrinting = "no" Then BtnBarcode.Visible = False
 
         DgPAY.DefaultCellStyle.Font = New Font(DgPAY.DefaultCellStyle.Font.Size, Me.Font.Size.ToString("9"))

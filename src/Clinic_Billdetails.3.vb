@@ -4,11 +4,15 @@ Partial Public Class Clinic_Billdetails
 
     Private Sub PrintBill()
         ' Checked sends the bill to the laser layout, otherwise it goes to the raw printer.
-        If PrnLaser.Checked = True Then
-            PrintNew()
-        Else
-            PrintRawData()
-        End If
+        Try
+            If PrnLaser.Checked = True Then
+                PrintNew()
+            Else
+                PrintRawData()
+            End If
+        Catch ex As Exception
+            MsgBox("The Selected Printer " & mdiform.BillPrinter & " Not Find" & vbCrLf & vbCrLf & "Please go to Tools > Application Settings > Bill Printer" & vbCrLf & vbCrLf & "Select your Printer Name", MsgBoxStyle.Critical)
+        End Try
     End Sub
     Private Sub PrintBarcode(ByVal sCount As Integer)
         Dim sSample As New System.Text.StringBuilder()
@@ -392,6 +396,9 @@ Partial Public Class Clinic_Billdetails
                 End If
             End If
         End If
+    End Sub
+
+    Private Sub DgwTests_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DgwTests.KeyUp
     End Sub
 
     Private Sub DgPAY_CellEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DgPAY.CellEnter

@@ -301,12 +301,10 @@ Partial Public Class Clinic_Billdetails
     End Sub
 
     ''' <summary>
-    ''' The laser bill on the bill printer, A5 or A4 by BillPaperSize. Only DoubleRates "no" prints
-    ''' the normal layout; any other value prints the double-rate one.
+    ''' The laser bill on the bill printer, A5 or A4 by BillPaperSize.
     ''' </summary>
     Private Sub PrintNew()
         Dim Doc As Printing.PrintDocument = PrintLaserBill
-        If mdiform.DoubleRates <> "no" Then Doc = PrintBillDoubleRate
         Try
             StartTest = 0
             RepTest = 1

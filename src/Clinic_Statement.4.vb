@@ -317,6 +317,7 @@ Partial Public Class Clinic_Statement
                 ' An UPDATE that matches no row for the date returns 0 and lands in the "not
                 ' Updated" branch.
                 If RowsAffected > 0 Then
+                    HasOpening = True
                     BtnPrint.Focus()
                     MsgBox("Opening Balance is Successfully Updated", MsgBoxStyle.Information)
                 Else

@@ -117,6 +117,87 @@ Partial Public Class FrmBill
         End If
     End Sub
 
+    Private Sub BtnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.Click
+        ' Saves as btnExportPDF_Click does, without the PDF.
+        If DGW1.RowCount > 0 Then
+            TOrder = 0
+            If Len(TxtBill.Text) > 5 Then
+                SaveBILL(TxtBill.Text)
+            ElseIf newBill = True Then
+                SaveBILL("NewBill")
+                TxtBill.Text = NewBillNo
+            End If
+            mdiform.PopulateTree()
+        Else
+            MsgBox("No Tests Selected")
+        End If
+    End Sub
+
+    Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
+        ' The document PrintNewToFile prints, or the thermal bill, on the bill printer.
+        StartTest = 0
+        RepTest = 1
+        Dim Doc As Printing.PrintDocument = PrintLaserBill
+        If mdiform.DoubleRates <> "no" Then Doc = PrintBillDoubleRate
+        Doc.DefaultPageSettings.Landscape = mdiform.BillLandScape
+        If mdiform.BillPaperSize = "a5" Then
+            Doc.DefaultPageSettings.PaperSize = New Printing.PaperSize("custom", 580, 830)
+        Else
+            Doc.DefaultPageSettings.PaperSize = New Printing.PaperSize("custom", 830, 1170)
+        End If
+        If Not PrnLaser.Checked Then
+            Doc = PrintThermalBill
+            Doc.DefaultPageSettings.PaperSize = New Printing.PaperSize("custom", 320, 350 + (DGW1.RowCount * 25))
+        End If
+        Try
+            Doc.PrinterSettings.PrinterName = mdiform.BillPrinter
+            Doc.Print()
+        Catch ex As Exception
+            MsgBox("The Selected Printer " & mdiform.BillPrinter & " Not Find" & vbCrLf & vbCrLf & "Please go to Tools > Application Settings > Bill Printer" & vbCrLf & vbCrLf & "Select your Printer Name", MsgBoxStyle.Critical)
+        End Try
+    End Sub
+
+    Private Sub BtnNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnNext.Click
+        TxtBill.Text = Val(TxtBill.Text) + 1
+    End Sub
+
+    Private Sub BtnPre_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnPre.Click
+        TxtBill.Text = Val(TxtBill.Text) - 1
+    End Sub
+
+    Private Sub btnTRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTRemove.Click
+        If MsgBox("Do you want to Cancel the Bill " & TxtBill.Text & " ?", MsgBoxStyle.YesNo, "Cancel Bill") = MsgBoxResult.Yes Then
+            ' Status "-1" marks a cancelled bill, locked as loadCustomerData locks one.
+            UpdateBillStatus(TxtBill.Text, "-1")
+            mdiform.BillStatus = "-1"
+            CancelledBill = True
+            btnExportPDF.Enabled = False
+            btnTR.Enabled = False
+        End If
+    End Sub
+
+    Private Sub BtnBarcode_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnBarcode.Click
+        Dim a
+        a = InputBox("How many Stickers needed to print?", "Print Sample Barcode", "0")
+        ' As Clinic Bills and Patient Entry: only 1 to 5 stickers print.
+        If Val(a) < 1 Or Val(a) > 5 Then Exit Sub
+        Bcc1.Data = TxtBill.Text
+        Bcc1.SaveToFile(Application.UserAppDataPath + "\SampleID.jpg")
+        Try
+            PrintBar.PrinterSettings.PrinterName = mdiform.BcodePrinter
+            PrintBar.PrinterSettings.Copies = Val(a)
+            PrintBar.Print()
+        Catch ex As Exception
+            MsgBox("The Selected Printer " & mdiform.BcodePrinter & " Not Find", MsgBoxStyle.Critical)
+        End Try
+        System.IO.File.Delete(Application.UserAppDataPath + "\SampleID.jpg")
+    End Sub
+
+    Private Sub btnEditCustomer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEditCustomer.Click
+        ' Patient Entry on the bill's patient, as the main window's search opens one.
+        If LblCid.Text <> "" Then mdiform.OpenPatient(LblCid.Text)
+    End Sub
+
     Private Sub PrintBar_PrintPage(ByVal sender As Object, _
           ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintBar.PrintPage
 

@@ -7,9 +7,9 @@ Public Class FrmDiscounts
     ''' This connection is used for single commands and readers. The second connection exists so
     ''' InsertTest can write while a reader is open on this one.
     ''' </summary>
-    Dim cn As New MySqlConnection("server=" & mdiform.IPAddress & ";user id=laboratory;password=YOUR_DB_PASSWORD;database=labsoft_out")
+    Dim cn As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD;database=labsoft_out")
     Dim Query1 As String
-    Dim cn1 As New MySqlConnection("server=" & mdiform.IPAddress & ";user id=laboratory;password=YOUR_DB_PASSWORD;database=labsoft_out")
+    Dim cn1 As New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD;database=labsoft_out")
     Dim read As MySqlDataReader
     Dim da As MySqlDataAdapter
     Dim DT As New DataTable

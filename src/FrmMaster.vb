@@ -85,6 +85,12 @@ Public Class FrmMaster
         End Try
     End Sub
 
+    ''' <summary>A value that its column can't hold (text in a number column) is refused and the edit undone.</summary>
+    Private Sub DGW1_DataError(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles DGW1.DataError
+        MsgBox("Invalid Value: " & e.Exception.Message, MsgBoxStyle.Exclamation)
+        DGW1.CancelEdit()
+    End Sub
+
     Private Sub BtnAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnAdd.Click
         ' A new empty row at the end, to fill in and SAVE.
         DT.Rows.Add(DT.NewRow())

@@ -300,11 +300,11 @@ Partial Public Class customer1
         Return System.Text.RegularExpressions.Regex.IsMatch(Trim(CusEmail.Text), "^[^@\s]+@[^@\s]+\.[^@\s]+$")
     End Function
 
-    Private Sub CusName_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CusName.KeyUp
+    Private Sub CusName_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CusName.KeyUp, CusMob.KeyUp
 
         If CustomerEdit = False Then
-            If Len(CusName.Text) > 0 Then
-                searchname(CusName)
+            If Len(sender.Text) > 0 Then
+                searchname(sender)
             Else
                 DataGridView1.Visible = False
             End If
@@ -681,6 +681,15 @@ Partial Public Class customer1
 
     Private Sub DgwTests_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles DgwTests.LostFocus
         DgwTests.Visible = False
+    End Sub
+
+    Private Sub DgwTests_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DgwTests.KeyUp
+    End Sub
+
+    Private Sub CusAge_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CusAge.KeyUp
+    End Sub
+
+    Private Sub CusID_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CusID.TextChanged
     End Sub
 
     Private Sub btnSaveCus_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveCus.Click

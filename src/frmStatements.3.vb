@@ -301,6 +301,7 @@ Partial Public Class FrmStatements
                 rowAffected = cmd.ExecuteNonQuery
 
                 If rowAffected > 0 Then
+                    HasOpening = True
                     BtnPrint.Focus()
                     MsgBox("Opening Balance is Successfully Updated", MsgBoxStyle.Information)
                 Else

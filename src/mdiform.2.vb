@@ -473,6 +473,7 @@ Partial Public Class mdiform
                 DoctorsList.Enabled = False
 
                 LockScreen1.Enabled = False
+                TlsCustomer.Visible = True
                 TlsCustomer.Enabled = False
                 tlsReport.Enabled = False
 
@@ -484,6 +485,7 @@ Partial Public Class mdiform
                 Locations.Enabled = True
                 DoctorsList.Enabled = True
                 LockScreen1.Enabled = True
+                TlsCustomer.Visible = True
                 TlsCustomer.Enabled = True
                 tlsReport.Enabled = True
 
@@ -495,6 +497,7 @@ Partial Public Class mdiform
                 Locations.Enabled = True
                 DoctorsList.Enabled = True
                 LockScreen1.Enabled = True
+                TlsCustomer.Visible = True
                 TlsCustomer.Enabled = True
                 tlsReport.Enabled = True
             End If

@@ -62,6 +62,11 @@ Partial Public Class mdiform
         ClientID = ReadIni(iniFile, "ServerDetails", "ClientID", "labsoft")
         LoadSettings()
         Application.AddMessageFilter(Me)
+        ' Mono registers a menu item's shortcut only when the item is added with it or has been laid out; the designer
+        ' sets these after adding them with MenuStrip1's layout suspended, so each is added again in its own place.
+        For Each Item As ToolStripMenuItem In {CustomerEntryToolStripMenuItem, LockScreen1, tlsPrint}
+            MenuStrip1.Items.Insert(MenuStrip1.Items.IndexOf(Item), Item)
+        Next
         AutoDr = New AutoCompleteStringCollection
         AutoLoc = New AutoCompleteStringCollection
         LoadNames("Doctors", AutoDr)
@@ -279,7 +284,18 @@ Partial Public Class mdiform
         ThisDayName.Text = Calendar1.SelectionRange.Start.ToString("dddd  dd-MMM-yyyy").ToUpper
     End Sub
 
+    Private Sub MenuStrip1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MenuStrip1.KeyPress
+    End Sub
+
     Private Sub DGW1_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGW1.CellClick
+        ' The CLINIC day list holds clinic bills: they open in Clinic Bills.
+        If Clinic = "clinic only" Or ClinicView Then
+            Clinic_Billdetails.MdiParent = Me
+            Clinic_Billdetails.Show()
+            Clinic_Billdetails.BringToFront()
+            Clinic_Billdetails.TxtBill.Text = DGW1.Item(0, e.RowIndex).Value
+            Return
+        End If
         tech.TxtSid.Text = DGW1.Item(0, e.RowIndex).Value
         tech.MdiParent = Me
         tech.Show()
@@ -368,7 +384,7 @@ Partial Public Class mdiform
     End Sub
 
     ''' <summary>Patient Entry with the patient loaded, as its own search pick loads one.</summary>
-    Private Sub OpenPatient(ByVal ID As String)
+    Friend Sub OpenPatient(ByVal ID As String)
         PnlSearch.Visible = False
         customer1.MdiParent = Me
         customer1.Show()
@@ -626,9 +642,9 @@ Partial Public Class mdiform
         End Try
     End Sub
 
-    ''' <summary>Ctrl+P: the active report (tech) prints through its PRINT button; other windows print nothing here.</summary>
+    ''' <summary>Ctrl+P: the active report (tech) prints as its enabled PRINT button does, even before VIEW REPORT shows it; other windows print nothing here.</summary>
     Private Sub tlsPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tlsPrint.Click
-        If TypeOf ActiveMdiChild Is tech Then CType(ActiveMdiChild, tech).Button3.PerformClick()
+        If TypeOf ActiveMdiChild Is tech AndAlso CType(ActiveMdiChild, tech).Button3.Enabled Then CType(ActiveMdiChild, tech).Button3_Click(sender, e)
     End Sub
 
     ''' <summary>No activation key is made here: every key is refused and the licence stays as it is.</summary>

@@ -216,7 +216,7 @@ Partial Public Class tech
         Panel1.Visible = False
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+    Friend Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         ShowHead = ShowHeader.Checked
         LoadStatus()
         mdiform.PopulateTree()

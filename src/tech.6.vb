@@ -71,7 +71,7 @@ Partial Public Class tech
                     MsgBox("Your Online Subscription Expired !!!", MsgBoxStyle.Information)
                     UploadStatus = False
                 Else
-                    UploadStatus = False
+                    UploadStatus = True
                     MsgBox("Your Online Subscription Will Expire in " & result.Split("|")(2) & " Days !!!" & vbNewLine & "Please Renew Before Expiry", MsgBoxStyle.Information)
                 End If
 

@@ -11,6 +11,7 @@ Partial Public Class tech
             btnSmsLink.Visible = True
             BtnSMSResult.Visible = True
             BtnUpload.Visible = True
+            BtnOnline.Visible = True
         End If
     End Sub
 

@@ -517,7 +517,7 @@ Partial Class tech
         'BtnOnline
         '
         Me.BtnOnline.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.BtnOnline.Location = New System.Drawing.Point(0, 270)
+        Me.BtnOnline.Location = New System.Drawing.Point(7, 301)
         Me.BtnOnline.Name = "BtnOnline"
         Me.BtnOnline.Size = New System.Drawing.Size(202, 31)
         Me.BtnOnline.TabIndex = 102

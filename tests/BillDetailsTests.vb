@@ -1,7 +1,8 @@
 
 ''' <summary>
 ''' Bill Details (FrmBill), opened as Patient Entry's history and the statements open it: Show, then the bill number.
-''' 940301 has a test and a group (its test stored at no rate) and 100 paid today; 940302 a test and nothing paid.
+''' 940301 has a test and a group (its test stored at no rate) and 100 paid today; 940302 a test and nothing paid;
+''' 940306 and 940307 a test each, for Save Bill and Cancel Bill.
 ''' </summary>
 Public Class BillDetailsTests
 
@@ -12,9 +13,9 @@ Public Class BillDetailsTests
         If Not seeded Then
             seeded = True
             Ui.Exec("INSERT INTO customer (cID, Title, NAME, AGE, Sex, Phone, Location) VALUES (940301, 'Mrs.', 'NEHA BILLDETAILS', 30, 'False', '5550100943', 'TESTVILLE'), (940302, 'Mr.', 'ARUN EXPORT', 45, 'True', '5550100944', 'TESTVILLE');" &
-                    "INSERT INTO bill (BillNo, cID, Date, Doctor, Amount, Status) VALUES (940301, 940301, NOW(), 'DR. A KUMAR', 450, '0'), (940302, 940302, NOW(), 'SELF', 150, '0'), (940303, 940302, NOW(), 'SELF', 150, '3'), (940304, 940302, '2025-01-01 10:00', 'SELF', 150, '0'), (940305, 940302, NOW(), 'SELF', 150, '-1');" &
-                    "INSERT INTO tests (BillNo, TestID, TestName, Rate, Section, `Order`) VALUES (940301, '1', 'HAEMOGLOBIN', 150, 'HAEMATOLOGY', 1), (940301, 'G1', 'CBC', 300, 'HAEMATOLOGY', 2), (940301, '1', 'HAEMOGLOBIN', 0, 'HAEMATOLOGY', 3), (940302, '1', 'HAEMOGLOBIN', 150, 'HAEMATOLOGY', 1);" &
-                    "INSERT INTO billreceipt (Date, cID, Amount, Recieved, Balance, BillNo) VALUES (CURDATE(), 940301, 450, 100, 350, 940301), (CURDATE(), 940302, 150, 0, 150, 940302);")
+                    "INSERT INTO bill (BillNo, cID, Date, Doctor, Amount, Status) VALUES (940301, 940301, NOW(), 'DR. A KUMAR', 450, '0'), (940302, 940302, NOW(), 'SELF', 150, '0'), (940303, 940302, NOW(), 'SELF', 150, '3'), (940304, 940302, '2025-01-01 10:00', 'SELF', 150, '0'), (940305, 940302, NOW(), 'SELF', 150, '-1'), (940306, 940301, NOW(), 'SELF', 150, '0'), (940307, 940302, NOW(), 'SELF', 150, '0');" &
+                    "INSERT INTO tests (BillNo, TestID, TestName, Rate, Section, `Order`) VALUES (940301, '1', 'HAEMOGLOBIN', 150, 'HAEMATOLOGY', 1), (940301, 'G1', 'CBC', 300, 'HAEMATOLOGY', 2), (940301, '1', 'HAEMOGLOBIN', 0, 'HAEMATOLOGY', 3), (940302, '1', 'HAEMOGLOBIN', 150, 'HAEMATOLOGY', 1), (940306, '1', 'HAEMOGLOBIN', 150, 'HAEMATOLOGY', 1), (940307, '1', 'HAEMOGLOBIN', 150, 'HAEMATOLOGY', 1);" &
+                    "INSERT INTO billreceipt (Date, cID, Amount, Recieved, Balance, BillNo) VALUES (CURDATE(), 940301, 450, 100, 350, 940301), (CURDATE(), 940302, 150, 0, 150, 940302), (CURDATE(), 940301, 150, 0, 150, 940306);")
         End If
         Ui.TakeMessages()
     End Sub
@@ -40,6 +41,20 @@ Public Class BillDetailsTests
         f.DgwTests.CurrentCell = row.Cells(0)
         Raise(f.DgwTests, "OnCellDoubleClick", New DataGridViewCellEventArgs(0, row.Index))
     End Sub
+
+    ''' <summary>The printout in the PDF queue, since the given time, whose text (pdftotext) holds all the given texts; waited for.</summary>
+    Private Function Printout(ByVal since As DateTime, ByVal ParamArray texts As String()) As String
+        Dim queue As String = Path.Combine(If(Environment.GetEnvironmentVariable("EASYLAB_RUN"), "/tmp/easylab"), "pdf")
+        For i As Integer = 1 To 60
+            For Each pdf As String In Directory.GetFiles(queue, "*.pdf").Where(Function(p) File.GetLastWriteTime(p) >= since)
+                Dim p As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("pdftotext", "-layout """ & pdf & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                Dim text As String = p.StandardOutput.ReadToEnd()
+                If texts.All(Function(t) text.Contains(t)) Then Return pdf
+            Next
+            Thread.Sleep(500)
+        Next
+        Return Nothing
+    End Function
 
     <Fact>
     Public Sub LoadsTheBillsPatientTestsAndPayments()
@@ -129,6 +144,85 @@ Public Class BillDetailsTests
         Assert.Equal("940301", Ui.Run(Function() MyProject.Forms.tech.TxtSid.Text))
         Assert.True(Ui.Run(Function() f.IsDisposed))
         Ui.Run(Sub() MyProject.Forms.tech.Close())
+    End Sub
+
+    <Fact>
+    Public Sub SaveBillWritesTheTestAndPaymentMarksItPaidAndListsIt()
+        Dim f = Open("940306")
+        Ui.Run(Sub()
+                   AddTest(f, "CHOL", "TOTAL CHOLESTEROL")
+                   f.DgPAY.Rows(0).Cells(1).Value = "300.00"
+                   f.BtnSave.PerformClick()
+               End Sub)
+        Assert.Equal("", Ui.TakeMessages())
+        Assert.Equal("300.00|1", Ui.Scalar("SELECT CONCAT(Amount,'|',Status) FROM bill WHERE BillNo = 940306"))
+        Assert.Equal("1,417", Ui.Scalar("SELECT GROUP_CONCAT(TestID ORDER BY `Order`) FROM tests WHERE BillNo = 940306"))
+        Assert.Equal("1|300.00|0.00", Ui.Scalar("SELECT CONCAT(COUNT(*),'|',MAX(Recieved),'|',MAX(Balance)) FROM billreceipt WHERE BillNo = 940306"))
+        Assert.Equal(Color.Green, Ui.Run(Function() MyProject.Forms.mdiform.DGW1.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(0).Value) = "940306").Cells(0).Style.ForeColor))
+    End Sub
+
+    <Fact>
+    Public Sub PrintPutsTheLaserAndTheThermalBillInThePdfQueue()
+        Dim f = Open("940301")
+        Dim since As DateTime = Now
+        Ui.Run(Sub()
+                   f.PrnLaser.Checked = True
+                   f.btnPrint.PerformClick()
+                   f.PrnLaser.Checked = False
+                   f.btnPrint.PerformClick()
+               End Sub)
+        ' Only the laser bill has "Patient ID", only the thermal one the name and age on one line; the test request has no "Test Name".
+        Assert.NotNull(Printout(since, "Mrs.NEHA BILLDETAILS", "Patient ID", "Test Name", "HAEMOGLOBIN", "CBC"))
+        Assert.NotNull(Printout(since, "Mrs.NEHA BILLDETAILS (30Y", "Test Name", "HAEMOGLOBIN", "CBC"))
+    End Sub
+
+    <Fact>
+    Public Sub NextAndPreviousBillStep()
+        Dim f = Open("940301")
+        Ui.Run(Sub() f.BtnNext.PerformClick())
+        Assert.Equal("940302|Mr.ARUN EXPORT", Ui.Run(Function() f.TxtBill.Text & "|" & f.LblName.Text))
+        Ui.Run(Sub() f.BtnPre.PerformClick())
+        Assert.Equal("940301|Mrs.NEHA BILLDETAILS", Ui.Run(Function() f.TxtBill.Text & "|" & f.LblName.Text))
+    End Sub
+
+    <Fact>
+    Public Sub CancelBillCancelsOnlyAfterYes()
+        Dim f = Open("940307")
+        Ui.Answer(DialogResult.No)
+        Ui.Run(Sub() f.btnTRemove.PerformClick())
+        Assert.Contains("Do you want to Cancel the Bill 940307", Ui.TakeMessages())
+        Assert.Equal("0", Ui.Scalar("SELECT Status FROM bill WHERE BillNo = 940307"))
+        Ui.Answer(DialogResult.Yes)
+        Ui.Run(Sub() f.btnTRemove.PerformClick())
+        Assert.Equal("-1", Ui.Scalar("SELECT Status FROM bill WHERE BillNo = 940307"))
+        Assert.False(Ui.Run(Function() f.btnExportPDF.Enabled Or f.btnTR.Enabled))
+    End Sub
+
+    <Fact>
+    Public Sub PrintsTheBarcodeSticker()
+        Dim features As String = Ui.Run(Function() MyProject.Forms.mdiform.Features)
+        Dim since As DateTime = Now
+        Try
+            Ui.Run(Sub() MyProject.Forms.mdiform.Features = "3")
+            Dim f = Open("940301")
+            Ui.Answer("2")
+            Ui.Run(Sub() f.BtnBarcode.PerformClick())
+        Finally
+            Ui.Run(Sub() MyProject.Forms.mdiform.Features = features)
+        End Try
+        Assert.Contains("How many Stickers", Ui.TakeMessages())
+        ' Two pages, one sticker each, with the barcode image.
+        Dim sticker As String = File.ReadAllText(Printout(since, "Mrs.NEHA BILLDETAILS", "30Yrs/Female", "SID No 940301"))
+        Assert.Contains("/Subtype/Image", sticker)
+        Assert.Contains("/Count 2", sticker)
+    End Sub
+
+    <Fact>
+    Public Sub EditCustomerOpensPatientEntryOnThePatient()
+        Dim f = Open("940301")
+        Ui.Run(Sub() f.btnEditCustomer.PerformClick())
+        Assert.Equal("940301|NEHA BILLDETAILS|&Edit Customer", Ui.Run(Function() MyProject.Forms.customer1.CusID.Text & "|" & MyProject.Forms.customer1.CusName.Text & "|" & MyProject.Forms.customer1.BtnSave.Text))
+        Ui.Run(Sub() MyProject.Forms.customer1.Close())
     End Sub
 
 End Class

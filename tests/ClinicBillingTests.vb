@@ -246,18 +246,19 @@ Public Class ClinicBillingTests
         Dim b = OpenBill("940002")
         Dim bill = Pages(b.PrintLaserBill)
         Ui.Run(Sub()
+                   ' Clinic Bills draws only the laser bill, whatever DoubleRates says.
+                   MyProject.Forms.mdiform.DoubleRates = "yes"
                    b.PrnLaser.Checked = True
                    b.btnPrint.PerformClick()
+                   MyProject.Forms.mdiform.DoubleRates = "no"
                End Sub)
         Assert.Equal(1, bill())
+        ' The raw text goes to winspool.drv, which only Windows has: the printer message, and the program stays up.
         Ui.Run(Sub()
                    b.PrnLaser.Checked = False
-                   Try
-                       b.btnPrint.PerformClick()
-                   Catch ex As DllNotFoundException
-                       ' The raw text goes to winspool.drv, which only Windows has.
-                   End Try
+                   b.btnPrint.PerformClick()
                End Sub)
+        Assert.Contains("Not Find", Ui.TakeMessages())
         Dim text As String = File.ReadAllText(Path.Combine(Application.StartupPath, "ClinicBill.txt"))
         Assert.Contains("940002", text)
         Assert.Contains("Mrs.SITA RAMAN (52Yrs/Female)", text)
@@ -293,16 +294,24 @@ Public Class ClinicBillingTests
     End Sub
 
     <Fact>
-    Public Sub ClinicBillsBarcodeAsksForTheStickerCount()
+    Public Sub ClinicBillsBarcodeIsShownByTheSettingAndAsksForTheStickerCountFromTier3()
         Dim b = OpenBill("940001")
-        Ui.Answer("0")
-        Ui.Run(Sub()
-                   ' The designer hides the button and Load enables it only from Features 3.
-                   b.BtnBarcode.Visible = True
-                   b.BtnBarcode.Enabled = True
-                   b.BtnBarcode.PerformClick()
-               End Sub)
-        Assert.Contains("How many Stickers", Ui.TakeMessages())
+        Assert.True(Ui.Run(Function() b.BtnBarcode.Visible And Not b.BtnBarcode.Enabled))
+        Ui.Run(Sub() MyProject.Forms.mdiform.Features = "3")
+        Try
+            b = OpenBill("940001")
+            Ui.Answer("0")
+            Ui.Run(Sub() b.BtnBarcode.PerformClick())
+            Assert.Contains("How many Stickers", Ui.TakeMessages())
+            Ui.Run(Sub() MyProject.Forms.mdiform.BarcodePrinting = "no")
+            b = OpenBill("940001")
+            Assert.False(Ui.Run(Function() b.BtnBarcode.Visible))
+        Finally
+            Ui.Run(Sub()
+                       MyProject.Forms.mdiform.Features = "1"
+                       MyProject.Forms.mdiform.BarcodePrinting = "yes"
+                   End Sub)
+        End Try
     End Sub
 
 End Class

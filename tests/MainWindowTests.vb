@@ -143,6 +143,9 @@ Public Class MainWindowTests
         Assert.Equal("961011", Ui.Run(Function() CStr(Mdi.DGW1.Rows(0).Cells(0).Value)))
         Assert.False(Ui.Run(Function() Mdi.TestEdit.Available))
         Assert.Equal(Color.DeepSkyBlue, Ui.Run(Function() Mdi.CLINICToolItem.BackColor))
+        Ui.Run(Sub() Raise(Mdi.DGW1, "OnCellClick", New DataGridViewCellEventArgs(0, 0)))
+        Assert.Equal("961011|0", Ui.Run(Function() Open(Of Clinic_Billdetails)().TxtBill.Text & "|" & Application.OpenForms.OfType(Of tech).Count(Function(t) t.TxtSid.Text = "961011")))
+        Ui.Run(Sub() Open(Of Clinic_Billdetails)().Close())
         Ui.Run(Sub() Mdi.LABTooltem.PerformClick())
         Assert.Equal(3, Ui.Run(Function() Mdi.DGW1.Rows.Count))
         Assert.True(Ui.Run(Function() Mdi.TestEdit.Available))
@@ -171,7 +174,9 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub SearchFindsAPatientAndOpensItInPatientEntry()
+        Assert.True(Ui.Run(Function() Mdi.TlsCustomer.Available And Not Mdi.TlsCustomer.Enabled))
         WithTier("3", Sub()
+                          Assert.True(Ui.Run(Function() Mdi.TlsCustomer.Available And Mdi.TlsCustomer.Enabled))
                           Ui.Run(Sub()
                                      Mdi.TlsCustomer.Text = "ZARINA"
                                      Raise(Mdi.TlsCustomer.TextBox, "OnKeyUp", New KeyEventArgs(Keys.A))
@@ -270,6 +275,31 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub GridEditorRefusesATypingMistakeAndSavesTheRightValue()
+        WithTier("3", Sub()
+                          Ui.Run(Sub() Mdi.TestEdit.PerformClick())
+                          Dim f As FrmMaster = Open(Of FrmMaster)()
+                          Ui.Run(Sub()
+                                     f.DGW1.CurrentCell = f.DGW1.Rows(0).Cells("Rate")
+                                     f.DGW1.BeginEdit(True)
+                                     f.DGW1.EditingControl.Text = "abc"
+                                     f.BtnSave.PerformClick()
+                                 End Sub)
+                          Assert.Contains("Invalid Value", Ui.TakeMessages())
+                          Ui.Run(Sub()
+                                     f.DGW1.Rows(0).Cells("Rate").Value = 275
+                                     f.BtnSave.PerformClick()
+                                     f.Close()
+                                 End Sub)
+                          Ui.Run(Sub() Mdi.TestEdit.PerformClick())
+                          Assert.Equal(275D, Ui.Run(Function() CDec(Open(Of FrmMaster)().DGW1.Rows(0).Cells("Rate").Value)))
+                          Assert.Equal(275D, CDec(Ui.Scalar("SELECT Rate FROM testdetails ORDER BY TestID LIMIT 1")))
+                          Ui.Run(Sub() Open(Of FrmMaster)().Close())
+                          Ui.Exec("UPDATE testdetails SET Rate = 150 ORDER BY TestID LIMIT 1")
+                      End Sub)
+    End Sub
+
+    <Fact>
     Public Sub LabDetailsEditOnlyTheLabColumnsOfTheClientRow()
         Ui.Run(Sub() Mdi.EditLabinfo.PerformClick())
         Dim f As FrmMaster = Open(Of FrmMaster)()
@@ -347,24 +377,27 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub CtrlPPrintsTheOpenReport()
-        Dim clicks As Integer = 0
+    Public Sub MenuBarShortcutsFireAsKeyPressesAndCtrlPPrintsTheOpenReport()
+        ' As a key press arrives: the focused control's ProcessCmdKey, with the message addressed to that control's window.
+        Dim press As Action(Of Control, Keys) = Sub(c, k) GetType(Control).GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {Message.Create(c.Handle, &H100, New IntPtr(k And Keys.KeyCode), IntPtr.Zero), k})
+        Ui.Run(Sub() press(Mdi.DGW1, Keys.F3))
+        Assert.True(Ui.Run(Function() Application.OpenForms.OfType(Of customer1).Any(Function(f) f.Visible)))
         Ui.Run(Sub()
-                   Mdi.tlsPrint.PerformClick()
+                   Open(Of customer1)().Close()
                    Mdi.Calendar1.SetDate(#2/20/2024#)
                    Raise(Mdi.DGW1, "OnCellClick", New DataGridViewCellEventArgs(0, 1))
                End Sub)
         Dim report As tech = Open(Of tech)()
-        Ui.Run(Sub() report.btnPrint.PerformClick())
+        Dim pages As Integer = 0
         Ui.Run(Sub()
-                   AddHandler report.Button3.Click, Sub() clicks += 1
-                   Mdi.tlsPrint.PerformClick()
+                   AddHandler report.PrintDocument1.PrintPage, Sub() pages += 1
+                   press(report.TxtSid, Keys.Control Or Keys.P)
                End Sub)
         Ui.Run(Sub()
                    report.Close()
                    Mdi.Calendar1.SetDate(Date.Today)
                End Sub)
-        Assert.Equal(1, clicks)
+        Assert.NotEqual(0, pages)
     End Sub
 
     <Fact>

@@ -71,6 +71,15 @@ Public Class MessagingTests
     End Sub
 
     <Fact>
+    Public Sub ViewOnlineIsShownBesideUploadAndOpensTheReportsLink()
+        Dim f = ViewWithSms("710012", "9")
+        Assert.True(Ui.Run(Function() f.BtnOnline.Visible And f.BtnOnline.Enabled And f.BtnUpload.Visible And Not f.BtnOnline.Bounds.IntersectsWith(f.BtnUpload.Bounds)))
+        Dim opened As Exception = Record.Exception(Sub() Ui.Run(Sub() f.BtnOnline.PerformClick()))
+        ' The link is handed to the desktop's opener, which Mono cannot reach here (README).
+        Assert.IsType(Of ComponentModel.Win32Exception)(opened.InnerException)
+    End Sub
+
+    <Fact>
     Public Sub SendsTheLinkAlertAndResultSms()
         TestResultsTests.WithTier("3", Sub()
                                            Dim f = ViewWithSms("710012", "9")

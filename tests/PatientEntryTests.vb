@@ -129,6 +129,19 @@ Public Class PatientEntryTests
     End Sub
 
     <Fact>
+    Public Sub FindsAPatientByTheFirstDigitsOfTheMobile()
+        Dim f = Open()
+        Ui.Run(Sub()
+                   f.CusMob.Text = "555010094"
+                   Raise(f.CusMob, "OnKeyUp", New KeyEventArgs(Keys.D4))
+               End Sub)
+        Assert.True(Ui.Run(Function() f.DataGridView1.Visible And f.DataGridView1.Top = f.CusMob.Bottom))
+        Dim row As Integer = Ui.Run(Function() f.DataGridView1.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Value) = "944002").Index)
+        Ui.Run(Sub() Raise(f.DataGridView1, "OnCellClick", New DataGridViewCellEventArgs(1, row)))
+        Assert.Equal("944002|KIRAN OLDBILL|5550100942", Ui.Run(Function() f.CusID.Text & "|" & f.CusName.Text & "|" & f.CusMob.Text))
+    End Sub
+
+    <Fact>
     Public Sub BuildsTheBillWithTotalsDiscountAndBalance()
         Dim f = Open()
         Ui.Run(Sub()

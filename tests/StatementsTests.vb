@@ -165,12 +165,15 @@ Public Class StatementsTests
         Ui.Run(Sub()
                    f.DtpFromDate.Value = Date.Today
                    f.btnOpBalance.PerformClick()
-                   f.TxtOpBalance.Text = "2500"
+                   f.TxtOpBalance.Text = "2500.75"
+                   f.btnOpBalance.PerformClick()
+                   f.btnOpBalance.PerformClick()
+                   f.TxtOpBalance.Text = "3000"
                    f.btnOpBalance.PerformClick()
                End Sub)
         Assert.Contains("Opening Balance is Successfully Updated", Ui.TakeMessages())
         Assert.True(f.TxtOpBalance.ReadOnly)
-        Assert.Equal(2500D, Convert.ToDecimal(Ui.Scalar("SELECT Amount FROM clinic_opbalance WHERE Date = DATE_FORMAT(CURDATE(), '%Y-%m-01')")))
+        Assert.Equal("1|3000.00", Ui.Scalar("SELECT CONCAT(COUNT(*), '|', MAX(Amount)) FROM clinic_opbalance WHERE Date = DATE_FORMAT(CURDATE(), '%Y-%m-01')"))
     End Sub
 
     <Fact>
@@ -239,9 +242,12 @@ Public Class StatementsTests
                    f.btnOpBalance.PerformClick()
                    f.TxtOpBalance.Text = "1000"
                    f.btnOpBalance.PerformClick()
+                   f.btnOpBalance.PerformClick()
+                   f.TxtOpBalance.Text = "1500"
+                   f.btnOpBalance.PerformClick()
                End Sub)
         Assert.Contains("Opening Balance is Successfully Updated", Ui.TakeMessages())
-        Assert.Equal(1000D, Convert.ToDecimal(Ui.Scalar("SELECT Amount FROM opbalance WHERE Date = '2025-03-01'")))
+        Assert.Equal("1|1500.00", Ui.Scalar("SELECT CONCAT(COUNT(*), '|', MAX(Amount)) FROM opbalance WHERE Date = '2025-03-01'"))
     End Sub
 
 End Class
