@@ -135,16 +135,7 @@ Partial Public Class FrmBill
 
     Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrint.Click
         ' The document PrintNewToFile prints, or the thermal bill, on the bill printer.
-        StartTest = 0
-        RepTest = 1
-        Dim Doc As Printing.PrintDocument = PrintLaserBill
-        If mdiform.DoubleRates <> "no" Then Doc = PrintBillDoubleRate
-        Doc.DefaultPageSettings.Landscape = mdiform.BillLandScape
-        If mdiform.BillPaperSize = "a5" Then
-            Doc.DefaultPageSettings.PaperSize = New Printing.PaperSize("custom", 580, 830)
-        Else
-            Doc.DefaultPageSettings.PaperSize = New Printing.PaperSize("custom", 830, 1170)
-        End If
+        Dim Doc As Printing.PrintDocument = LaserBill()
         If Not PrnLaser.Checked Then
             Doc = PrintThermalBill
             Doc.DefaultPageSettings.PaperSize = New Printing.PaperSize("custom", 320, 350 + (DGW1.RowCount * 25))
@@ -355,15 +346,27 @@ Partial Public Class FrmBill
     End Sub
 
     ''' <summary>
-    ''' Prints the laser bill (the double-rate one when DoubleRates is not "no") to a PDF file named
-    ''' after the patient and the bill, in PDFFolder, or on the Desktop when that is "desktop" or
-    ''' does not exist, as the report's PrintToPDF does.
+    ''' The laser bill (the double-rate one when DoubleRates is not "no"), on A5 or A4 by BillPaperSize.
     ''' </summary>
-    Private Sub PrintNewToFile()
+    Private Function LaserBill() As Printing.PrintDocument
         StartTest = 0
         RepTest = 1
-        Dim Doc As Printing.PrintDocument = PrintLaserBill
-        If mdiform.DoubleRates <> "no" Then Doc = PrintBillDoubleRate
+        LaserBill = PrintLaserBill
+        If mdiform.DoubleRates <> "no" Then LaserBill = PrintBillDoubleRate
+        LaserBill.DefaultPageSettings.Landscape = mdiform.BillLandScape
+        If mdiform.BillPaperSize = "a5" Then
+            LaserBill.DefaultPageSettings.PaperSize = New Printing.PaperSize("custom", 580, 830)
+        Else
+            LaserBill.DefaultPageSettings.PaperSize = New Printing.PaperSize("custom", 830, 1170)
+        End If
+    End Function
+
+    ''' <summary>
+    ''' Prints the laser bill to a PDF file named after the patient and the bill, in PDFFolder, or on
+    ''' the Desktop when that is "desktop" or does not exist, as the report's PrintToPDF does.
+    ''' </summary>
+    Private Sub PrintNewToFile()
+        Dim Doc As Printing.PrintDocument = LaserBill()
         Dim Folder As String = mdiform.PDFFolder
         If Folder Is Nothing OrElse Folder.ToLower = "desktop" OrElse Not System.IO.Directory.Exists(Folder) Then Folder = My.Computer.FileSystem.SpecialDirectories.Desktop
         ' Path.Combine, as the printer (not .NET) writes the file.
@@ -372,12 +375,6 @@ Partial Public Class FrmBill
             Doc.PrinterSettings.PrinterName = "Microsoft Print to PDF"
         Else
             Doc.PrinterSettings.PrinterName = mdiform.BillPrinter
-        End If
-        Doc.DefaultPageSettings.Landscape = mdiform.BillLandScape
-        If mdiform.BillPaperSize = "a5" Then
-            Doc.DefaultPageSettings.PaperSize = New Printing.PaperSize("custom", 580, 830)
-        Else
-            Doc.DefaultPageSettings.PaperSize = New Printing.PaperSize("custom", 830, 1170)
         End If
         Doc.PrinterSettings.PrintToFile = True
         Doc.PrinterSettings.PrintFileName = filefullpath
