@@ -84,6 +84,7 @@ Public Class BillDetailsTests
     <Fact>
     Public Sub ExportSavesTheAddedTestAndPaymentAndWritesThePdf()
         Dim pdf As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Desktop), "Mr.ARUN EXPORT_940302.pdf")
+        Directory.CreateDirectory(Path.GetDirectoryName(pdf))
         File.Delete(pdf)
         Dim f = Open("940302")
         Ui.Run(Sub()

@@ -121,6 +121,7 @@ Public Class StatementsTests
     Public Sub ClinicExportsThePdfToTheDesktop()
         Dim f = Clinic()
         Dim file As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Desktop), "DAILY STATEMENT-10-Mar-2025-To-12-Mar-2025.pdf")
+        IO.Directory.CreateDirectory(Path.GetDirectoryName(file))
         IO.File.Delete(file)
         Ui.Run(Sub()
                    f.cboType.Text = "DAILY STATEMENT"
