@@ -79,15 +79,15 @@ Partial Public Class Clinic_Billdetails
         BtnBarcode.Visible = True
         If mdiform.BarcodePrinting = "no" Then BtnBarcode.Visible = False
 
-        DgPAY.DefaultCellStyle.Font = New Font(DgPAY.DefaultCellStyle.Font.Size, Me.Font.Size.ToString("9"))
-        DgPAY.ColumnHeadersDefaultCellStyle.Font = New Font(DgPAY.ColumnHeadersDefaultCellStyle.Font.Size, Me.Font.Size.ToString("9"))
+        DgPAY.DefaultCellStyle.Font = New Font(DgPAY.DefaultCellStyle.Font.FontFamily, 9)
+        DgPAY.ColumnHeadersDefaultCellStyle.Font = New Font(DgPAY.ColumnHeadersDefaultCellStyle.Font.FontFamily, 9)
 
-        DGW1.DefaultCellStyle.Font = New Font(DGW1.DefaultCellStyle.Font.Size, Me.Font.Size.ToString("9"))
-        DGW1.ColumnHeadersDefaultCellStyle.Font = New Font(DGW1.ColumnHeadersDefaultCellStyle.Font.Size, Me.Font.Size.ToString("9"))
+        DGW1.DefaultCellStyle.Font = New Font(DGW1.DefaultCellStyle.Font.FontFamily, 9)
+        DGW1.ColumnHeadersDefaultCellStyle.Font = New Font(DGW1.ColumnHeadersDefaultCellStyle.Font.FontFamily, 9)
 
 
-        DgwTests.DefaultCellStyle.Font = New Font(DgwTests.DefaultCellStyle.Font.Size, Me.Font.Size.ToString("9"))
-        DgwTests.ColumnHeadersDefaultCellStyle.Font = New Font(DgwTests.ColumnHeadersDefaultCellStyle.Font.Size, Me.Font.Size.ToString("9"))
+        DgwTests.DefaultCellStyle.Font = New Font(DgwTests.DefaultCellStyle.Font.FontFamily, 9)
+        DgwTests.ColumnHeadersDefaultCellStyle.Font = New Font(DgwTests.ColumnHeadersDefaultCellStyle.Font.FontFamily, 9)
 
 
         ' Feature levels: "1" disables barcode, notes and btnTR, "2" enables only btnTR, "3"
