@@ -145,8 +145,13 @@ Partial Public Class Clinic_Billdetails
                         cn.Dispose()
                     End Try
                 Else
-                    ' New receipt rows store the current bill balance, and the bill status is not
-                    ' changed in this branch.
+                    ' As in the update above, only the row at Count - 2 stores the current
+                    ' balance, and the bill status is not changed in this branch.
+                    If iCount = (DgPAY.Rows.Count - 2) Then
+                        Balance = Str(Convert.ToDecimal(TxtBalance.Text))
+                    Else
+                        Balance = "0.00"
+                    End If
                     Query = "INSERT INTO  `" & mdiform.ClientID & "`.`clinic_billreceipt`(`Date`,`Tech`,`cID`,`Amount`,`Discount`,`Balance`,`Recieved`,`BillNo`)VALUES(@Date,@Tech,@cID,@Amount,@Discount,@Balance,@Recieved,@BillNo)"
 
                     Try
@@ -157,7 +162,7 @@ Partial Public Class Clinic_Billdetails
                         cmd.Parameters.AddWithValue("@cID", LblCid.Text)
                         cmd.Parameters.AddWithValue("@Amount", Str(Convert.ToDecimal(TxtTotal.Text)))
                         cmd.Parameters.AddWithValue("@Discount", Str(Convert.ToDecimal(TxtDiscount.Text)))
-                        cmd.Parameters.AddWithValue("@Balance", Str(Convert.ToDecimal(TxtBalance.Text)))
+                        cmd.Parameters.AddWithValue("@Balance", Balance)
                         cmd.Parameters.AddWithValue("@Recieved", Str(Convert.ToDecimal(DgPAY.Rows(iCount).Cells(1).Value)))
                         cmd.Parameters.AddWithValue("@BillNo", BillNumber)
                         Dim iRead As Integer = cmd.ExecuteNonQuery
@@ -228,6 +233,10 @@ Partial Public Class Clinic_Billdetails
                 ' With nothing selected, a single search match is added directly. Otherwise Enter
                 ' moves focus to Save.
                 If DgwTests.Visible = True And DgwTests.RowCount = 1 Then
+                    If DateDiff(DateInterval.Hour, Date.Parse(LblDate.Text), Date.Parse(Now)) >= Val(mdiform.OldBillEditHours) Then
+                        MsgBox("Cannot Modify Old Bills")
+                        Exit Sub
+                    End If
                     AddTests(DgwTests.Rows(0).Cells(0).Value)
                     updateTotal()
                     If mdiform.AutoRecieve.ToLower = "yes" And newBill = True Then
