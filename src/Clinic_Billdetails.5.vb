@@ -378,6 +378,9 @@ Partial Public Class Clinic_Billdetails
         ' Using disposes cn1 when the block ends, so cn1 must hold a new connection before each
         ' call.
         Using cn1
+            Dim retry As Boolean
+            Do
+            retry = False
             Try
                 cn1.Open()
                 Dim Cmd1 As New MySqlCommand(Query1, cn1)
@@ -395,8 +398,10 @@ Partial Public Class Clinic_Billdetails
                 End If
                 cn1.Close()
             Catch myerror As MySql.Data.MySqlClient.MySqlException
-                MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+                cn1.Close()
+                retry = MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation) = DialogResult.Retry
             End Try
+            Loop While retry
         End Using
 
     End Sub
