@@ -41,7 +41,11 @@ Partial Public Class Clinic_Billdetails
         End If
         ' The label text is always built, but nothing is sent for a count of 0 or less.
         If sCount > 0 Then
-            RawPrinter.SendToPrinter("zebra printing", sSample.ToString(), mdiform.BcodePrinter)
+            Try
+                RawPrinter.SendToPrinter("zebra printing", sSample.ToString(), mdiform.BcodePrinter)
+            Catch ex As Exception
+                MsgBox("The Selected Printer " & mdiform.BcodePrinter & " Not Find", MsgBoxStyle.Critical)
+            End Try
         End If
     End Sub
     ''' <summary>

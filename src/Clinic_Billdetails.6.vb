@@ -22,7 +22,9 @@ Partial Public Class Clinic_Billdetails
                 ' If the lab name is wider than 500 units, NFont is replaced by bold FontSize + 4.
                 ' The field keeps this font for later pages and later prints.
                 If x > 500 Then
+                    Dim OldFont As Font = NFont
                     NFont = New Font(HFontName, FontSize + 4, FontStyle.Bold)
+                    If Not IsNothing(OldFont) Then OldFont.Dispose()
                 End If
                 Sze = e.Graphics.MeasureString(mdiform.LabName.Replace("|", " "), NFont)
                 ' Centres text in a 585-wide band from lm. 585 \ 2 is integer division, giving
@@ -40,7 +42,9 @@ Partial Public Class Clinic_Billdetails
                 If Not IsNothing(Header) Then
                     ' The header image sits at y = 20 with height tMargin + 50, so it ends at
                     ' tMargin + 70, where the bill frame starts.
-                    e.Graphics.DrawImage(Image.FromStream(Header), lm + 40, 20, 480, tMargin + 50)
+                    Using img As Image = Image.FromStream(Header)
+                        e.Graphics.DrawImage(img, lm + 40, 20, 480, tMargin + 50)
+                    End Using
                 End If
             Else
                 tMargin = Val(mdiform.BillTopMargin)
@@ -59,7 +63,9 @@ Partial Public Class Clinic_Billdetails
             ElseIf mdiform.BillFooter = "image" Then
                 SetHeaderNFooter()
                 If Not IsNothing(Footer) Then
-                    e.Graphics.DrawImage(Image.FromStream(Footer), lm + 40, 740, 480, 50)
+                    Using img As Image = Image.FromStream(Footer)
+                        e.Graphics.DrawImage(img, lm + 40, 740, 480, 50)
+                    End Using
                 End If
             Else
                 BMargin = Val(mdiform.BillBottomMargin)
@@ -104,9 +110,8 @@ Partial Public Class Clinic_Billdetails
             e.Graphics.DrawString(mdiform.Amount, bFont, Brushes.Black, lm + 440, tMargin + 145)
             e.Graphics.DrawLine(Pens.Black, lm + 40, tMargin + 170, lm + 520, tMargin + 170)
             Dim ystart As Integer = tMargin + 160, rInc As Integer
-            ' Row spacing depends on the row count: under 6 rows use 25, 6 to 9 use 18, and 10 to
-            ' 29 use 15. With 30 or more rows the bill runs over pages, so spacing goes back to
-            ' 25.
+            ' Row spacing depends on the row count: under 6 rows use 25, 6 to 9 use 18, and 10 or
+            ' more use 15. With 30 or more rows the bill runs over pages at the same spacing.
             If DGW1.RowCount < 6 Then
                 rInc = 25
             ElseIf (DGW1.RowCount >= 6) And (DGW1.RowCount < 10) Then
@@ -114,7 +119,7 @@ Partial Public Class Clinic_Billdetails
             ElseIf (DGW1.RowCount >= 10) And (DGW1.RowCount < 30) Then
                 rInc = 15
             Else
-                rInc = 25
+                rInc = 15
             End If
             Dim ab As Integer = 0
             For i As Integer = StartTest To DGW1.RowCount - 1
@@ -125,10 +130,11 @@ Partial Public Class Clinic_Billdetails
                 e.Graphics.DrawString(DGW1.Rows(i).Cells(1).Value, pFont, Brushes.Black, lm + 50, ystart)
                 e.Graphics.DrawString(DGW1.Rows(i).Cells(2).Value, pFont, Brushes.Black, lm + 120, ystart)
                 e.Graphics.DrawString(DGW1.Rows(i).Cells(3).Value, pFont, Brushes.Black, lm + 500 - e.Graphics.MeasureString(DGW1.Rows(i).Cells(3).Value, pFont).Width, ystart)
-                ' After the 31st row of a page the loop stops, and the next page starts at row i +
-                ' 1. The frame, column lines and totals after the loop are still drawn on every
+                ' After the 31st row of a page, or when the next row would reach the totals line
+                ' at 677 - BMargin, the loop stops if rows remain, and the next page starts at row
+                ' i + 1. The frame, column lines and totals after the loop are still drawn on every
                 ' page.
-                If ab > 30 Then
+                If (ab > 30 OrElse ystart + 2 * rInc > 677 - BMargin) AndAlso i < DGW1.RowCount - 1 Then
                     ab = 0
                     StartTest = i + 1
                     e.HasMorePages = True
@@ -138,24 +144,24 @@ Partial Public Class Clinic_Billdetails
             e.Graphics.DrawLine(Pens.Black, lm + 40, 677 - BMargin, lm + 520, 677 - BMargin)
             ystart = 680 - BMargin
             e.Graphics.DrawString(mdiform.Total, bFont, Brushes.Black, lm + 320, ystart)
-            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, lm + 500 - e.Graphics.MeasureString(TxtTotal.Text, pFont).Width, ystart)
+            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, lm + 500 - e.Graphics.MeasureString(TxtTotal.Text, bFont).Width, ystart)
             ' With a discount, the discount and grand total take the right column. Advance and
             ' balance then move left, right-aligned at lm + 280. With no discount, advance and
             ' balance fill the right column instead.
             If Val(TxtDiscount.Text) > 0 Then
                 e.Graphics.DrawString(mdiform.Discount, bFont, Brushes.Black, lm + 320, ystart + 20)
-                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, lm + 500 - e.Graphics.MeasureString(TxtDiscount.Text, pFont).Width, ystart + 20)
+                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, lm + 500 - e.Graphics.MeasureString(TxtDiscount.Text, bFont).Width, ystart + 20)
                 e.Graphics.DrawString(mdiform.GTotal, bFont, Brushes.Black, lm + 320, ystart + 40)
-                e.Graphics.DrawString(Gtotal.Text, bFont, Brushes.Black, lm + 500 - e.Graphics.MeasureString(Gtotal.Text, pFont).Width, ystart + 40)
+                e.Graphics.DrawString(Gtotal.Text, bFont, Brushes.Black, lm + 500 - e.Graphics.MeasureString(Gtotal.Text, bFont).Width, ystart + 40)
                 e.Graphics.DrawString(mdiform.Advance, bFont, Brushes.Black, lm + 100, ystart + 20)
-                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, lm + 280 - e.Graphics.MeasureString(txtAdv.Text, pFont).Width, ystart + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, lm + 280 - e.Graphics.MeasureString(txtAdv.Text, bFont).Width, ystart + 20)
                 e.Graphics.DrawString(mdiform.Balance, bFont, Brushes.Black, lm + 100, ystart + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, lm + 280 - e.Graphics.MeasureString(TxtBalance.Text, pFont).Width, ystart + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, lm + 280 - e.Graphics.MeasureString(TxtBalance.Text, bFont).Width, ystart + 40)
             Else
                 e.Graphics.DrawString(mdiform.Advance, bFont, Brushes.Black, lm + 320, ystart + 20)
-                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, lm + 500 - e.Graphics.MeasureString(txtAdv.Text, pFont).Width, ystart + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, lm + 500 - e.Graphics.MeasureString(txtAdv.Text, bFont).Width, ystart + 20)
                 e.Graphics.DrawString(mdiform.Balance, bFont, Brushes.Black, lm + 320, ystart + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, lm + 500 - e.Graphics.MeasureString(TxtBalance.Text, pFont).Width, ystart + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, lm + 500 - e.Graphics.MeasureString(TxtBalance.Text, bFont).Width, ystart + 40)
             End If
             ' ToLower accepts any casing here, while BillHeader and BillFooter must match exactly.
             If mdiform.PrintTechInBill.ToLower = "yes" Then e.Graphics.DrawString(mdiform.Technician, sFont, Brushes.Black, lm + 40, ystart + 55)
@@ -183,13 +189,13 @@ Public Class RawPrinter
 
     End Structure
 
-    <DllImport("winspool.drv", EntryPoint:="OpenPrinter", CharSet:=CharSet.Unicode,
+    <DllImport("winspool.drv", EntryPoint:="OpenPrinter", CharSet:=CharSet.Unicode, SetLastError:=True,
        ExactSpelling:=False, CallingConvention:=CallingConvention.StdCall)>
     Private Shared Function OpenPrinter(ByVal pPrinterName As String, ByRef phPrinter As IntPtr,
       ByVal pDefault As Int32) As Int64
     End Function
 
-    <DllImport("winspool.drv", EntryPoint:="StartDocPrinter", CharSet:=CharSet.Unicode,
+    <DllImport("winspool.drv", EntryPoint:="StartDocPrinter", CharSet:=CharSet.Unicode, SetLastError:=True,
        ExactSpelling:=False, CallingConvention:=CallingConvention.StdCall)>
     Private Shared Function StartDocPrinter(ByVal hPrinter As IntPtr, ByVal Level As Int32,
       ByRef pDocInfo As DOCINFO) As Int64
@@ -228,8 +234,8 @@ Public Class RawPrinter
 
     ''' <summary>
     ''' The calls must keep this order: open, start document, start page, write, end page, end
-    ''' document, close. No result is checked, so a failed call raises nothing and the later calls
-    ''' still run.
+    ''' document, close. A failed open or start document raises a Win32Exception; later results
+    ''' are not checked.
     ''' </summary>
     Public Shared Sub SendToPrinter(ByVal printerJobName As String, ByVal rawStringToSendToThePrinter As String,
       ByVal printerNameAsDescribedByPrintManager As String)
@@ -243,9 +249,15 @@ Public Class RawPrinter
         docInfo.DataType = Nothing
         docInfo.OutputFile = Nothing
 
-        OpenPrinter(printerNameAsDescribedByPrintManager, dataExternalPrinterAPI, 0)
+        If (OpenPrinter(printerNameAsDescribedByPrintManager, dataExternalPrinterAPI, 0) And &HFFFFFFFFL) = 0 Then
+            Throw New System.ComponentModel.Win32Exception(Marshal.GetLastWin32Error())
+        End If
         ' Level 1 tells the spooler that docInfo has the DOC_INFO_1 layout.
-        StartDocPrinter(dataExternalPrinterAPI, 1, docInfo)
+        If (StartDocPrinter(dataExternalPrinterAPI, 1, docInfo) And &HFFFFFFFFL) = 0 Then
+            Dim errCode As Integer = Marshal.GetLastWin32Error()
+            ClosePrinter(dataExternalPrinterAPI)
+            Throw New System.ComponentModel.Win32Exception(errCode)
+        End If
         StartPagePrinter(dataExternalPrinterAPI)
         WritePrinter(dataExternalPrinterAPI, rawStringToSendToThePrinter, rawStringToSendToThePrinter.Length, lngFile)
         EndPagePrinter(dataExternalPrinterAPI)
