@@ -242,7 +242,7 @@ Partial Public Class Clinic_Billing
             MsgBox("The Email ID entered Seems Wrong. Please Correct")
             CusEmail.BackColor = Color.OrangeRed
             CusEmail.Focus()
-            VerifyData = False
+            Return False
         Else
             VerifyData = True
         End If
@@ -391,7 +391,7 @@ Partial Public Class Clinic_Billing
             read = SQLcommand.ExecuteReader
             If read.HasRows Then
                 While read.Read
-                    SendMessage = SendMessage & Trim(read.Item("TotalCollection"))
+                    SendMessage = SendMessage & Trim(read.Item("TotalCollection").ToString)
                 End While
             End If
             ' The closing text is added only when the query succeeds. On a database error the
@@ -635,10 +635,10 @@ Partial Public Class Clinic_Billing
 
     Private Sub DGW1_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGW1.CellEndEdit
 
-        ' Column 3 holds amounts. Text such as "12.5" is shown as "12.50", and an empty cell
-        ' becomes "0.00". Non-numeric text makes CDbl throw.
+        ' Column 3 holds amounts. Text such as "12.5" is shown as "12.50", and an empty
+        ' or non-numeric cell becomes "0.00".
         If DGW1.CurrentCell.ColumnIndex = 3 And DGW1.CurrentCell.RowIndex < DGW1.RowCount Then
-            If DGW1.CurrentCell.Value <> "" Then
+            If IsNumeric(DGW1.CurrentCell.Value) Then
                 DGW1.CurrentCell.Value = FormatNumber(CDbl(DGW1.CurrentCell.Value), 2)
             Else
                 DGW1.CurrentCell.Value = "0.00"
