@@ -15,6 +15,7 @@ Partial Public Class Clinic_Billing
 
 
     Private Sub DGW1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DGW1.KeyDown
+        If DGW1.CurrentRow Is Nothing Then Exit Sub
         If e.KeyCode = Keys.Enter Then
 
             If DGW1.CurrentRow.Index = DGW1.Rows.Count - 1 Then
@@ -39,7 +40,7 @@ Partial Public Class Clinic_Billing
             ' With auto-receive on, the advance is set to total minus discount, so the balance
             ' comes out as zero.
             If mdiform.AutoRecieve.ToLower = "yes" Then
-                txtAdv.Text = FormatNumber((CDbl(TxtTotal.Text) - CDbl(TxtDiscount.Text)), 2)
+                txtAdv.Text = FormatNumber((CDbl(TxtTotal.Text) - Val(TxtDiscount.Text.Replace(",", ""))), 2)
                 updateBalance()
 
             End If
@@ -142,14 +143,18 @@ Partial Public Class Clinic_Billing
         If Val(TxtDiscount.Text) > 0 Then
             D = Convert.ToDecimal(TxtDiscount.Text)
         End If
-        ' Grand total and balance are only recalculated while the total is positive. For example,
+        ' Grand total and balance are only recalculated while the total is positive; otherwise
+        ' both show zero. For example,
         ' total 1,000, discount 100 and advance 500 give a grand total of 900.00 and a balance of
         ' 400.00.
         If Val(TxtTotal.Text) > 0 Then
-            ' txtAdv must hold a number here.
-            Dim a As Decimal = Convert.ToDecimal(txtAdv.Text)
+            ' An empty advance counts as zero.
+            Dim a As Decimal = CDec(Val(txtAdv.Text.Replace(",", "")))
             GTotal.Text = FormatNumber(CDbl(Trim(Str(Decimal.Subtract(Convert.ToDecimal(TxtTotal.Text), D)))), 2)
             TxtBalance.Text = FormatNumber(CDbl(Trim(Str(Decimal.Subtract(Decimal.Subtract(Convert.ToDecimal(TxtTotal.Text), D), a)))), 2)
+        Else
+            GTotal.Text = "0.00"
+            TxtBalance.Text = "0.00"
         End If
     End Sub
 
@@ -180,7 +185,7 @@ Partial Public Class Clinic_Billing
                 AddTests(CStr(DgwTests.Rows(0).Cells(0).Value))
                 updateTotal()
                 If mdiform.AutoRecieve.ToLower = "yes" Then
-                    txtAdv.Text = FormatNumber((CDbl(TxtTotal.Text) - CDbl(TxtDiscount.Text)), 2)
+                    txtAdv.Text = FormatNumber((CDbl(TxtTotal.Text) - Val(TxtDiscount.Text.Replace(",", ""))), 2)
                     updateBalance()
                 End If
                 TxtTests.Text = ""
@@ -228,7 +233,7 @@ Partial Public Class Clinic_Billing
         AddTests(CStr(DgwTests.CurrentRow.Cells(0).Value))
         updateTotal()
         If mdiform.AutoRecieve.ToLower = "yes" Then
-            txtAdv.Text = FormatNumber((CDbl(TxtTotal.Text) - CDbl(TxtDiscount.Text)), 2)
+            txtAdv.Text = FormatNumber((CDbl(TxtTotal.Text) - Val(TxtDiscount.Text.Replace(",", ""))), 2)
             updateBalance()
         End If
         TxtTests.Text = ""
@@ -280,14 +285,18 @@ Partial Public Class Clinic_Billing
             DgwTests.Visible = False
 
             TxtTests.Text = ""
-            ReposTestText(DGW1.Rows(DGW1.Rows.Count - 1).Index)
+            If DGW1.Rows.Count > 0 Then
+                ReposTestText(DGW1.Rows(DGW1.Rows.Count - 1).Index)
+            Else
+                TxtTests.Focus()
+            End If
         End If
 
         If e.KeyCode = Keys.Enter Then
             AddTests(CStr(DgwTests.CurrentRow.Cells(0).Value))
             updateTotal()
             If mdiform.AutoRecieve.ToLower = "yes" Then
-                txtAdv.Text = FormatNumber((CDbl(TxtTotal.Text) - CDbl(TxtDiscount.Text)), 2)
+                txtAdv.Text = FormatNumber((CDbl(TxtTotal.Text) - Val(TxtDiscount.Text.Replace(",", ""))), 2)
                 updateBalance()
             End If
             TxtTests.Text = ""
@@ -648,7 +657,11 @@ Partial Public Class Clinic_Billing
         sSample.AppendLine("TEXT 15,180,""3"",0,1,1,""SID : " & Trim(TxtBill.Text) & """")
         sSample.AppendLine("PRINT" & Str(sCount))
         If sCount > 0 Then
-            RawPrinter.SendToPrinter("zebra printing", sSample.ToString(), mdiform.BcodePrinter)
+            Try
+                RawPrinter.SendToPrinter("zebra printing", sSample.ToString(), mdiform.BcodePrinter)
+            Catch ex As Exception
+                MsgBox("The Selected Printer " & mdiform.BcodePrinter & " Not Find", MsgBoxStyle.Critical)
+            End Try
         End If
     End Sub
 
