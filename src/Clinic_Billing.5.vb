@@ -110,7 +110,7 @@ Partial Public Class Clinic_Billing
                 RowLimit = 25
             ElseIf DGW1.RowCount > 6 And DGW1.RowCount < 10 Then
                 RowLimit = 18
-            ElseIf DGW1.RowCount > 10 And DGW1.RowCount < 30 Then
+            ElseIf DGW1.RowCount > 10 Then
                 RowLimit = 15
             Else
                 RowLimit = 25
@@ -141,7 +141,7 @@ Partial Public Class Clinic_Billing
 
             y = 680
             e.Graphics.DrawString("Total", bFont, Brushes.Black, 320, y)
-            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, 500 - (e.Graphics.MeasureString(TxtTotal.Text, pFont).Width), y)
+            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, 500 - (e.Graphics.MeasureString(TxtTotal.Text, bFont).Width), y)
             ' With a discount, Advance and Balance move to a left column aligned on x = 280. This
             ' leaves room for Discount and G.Total on the right. Without one, everything stays in
             ' the right column.
@@ -149,23 +149,23 @@ Partial Public Class Clinic_Billing
 
 
                 e.Graphics.DrawString("Discount", bFont, Brushes.Black, 320, y + 20)
-                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, 500 - (e.Graphics.MeasureString(TxtDiscount.Text, pFont).Width), y + 20)
+                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, 500 - (e.Graphics.MeasureString(TxtDiscount.Text, bFont).Width), y + 20)
 
                 e.Graphics.DrawString("G.Total", bFont, Brushes.Black, 320, y + 40)
-                e.Graphics.DrawString(GTotal.Text, bFont, Brushes.Black, 500 - (e.Graphics.MeasureString(GTotal.Text, pFont).Width), y + 40)
+                e.Graphics.DrawString(GTotal.Text, bFont, Brushes.Black, 500 - (e.Graphics.MeasureString(GTotal.Text, bFont).Width), y + 40)
 
                 e.Graphics.DrawString("Advance", bFont, Brushes.Black, 100, y + 20)
-                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, 280 - (e.Graphics.MeasureString(txtAdv.Text, pFont).Width), y + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, 280 - (e.Graphics.MeasureString(txtAdv.Text, bFont).Width), y + 20)
 
                 e.Graphics.DrawString("Balance", bFont, Brushes.Black, 100, y + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 280 - (e.Graphics.MeasureString(TxtBalance.Text, pFont).Width), y + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 280 - (e.Graphics.MeasureString(TxtBalance.Text, bFont).Width), y + 40)
             Else
 
                 e.Graphics.DrawString("Advance", bFont, Brushes.Black, 320, y + 20)
-                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, 500 - (e.Graphics.MeasureString(txtAdv.Text, pFont).Width), y + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, 500 - (e.Graphics.MeasureString(txtAdv.Text, bFont).Width), y + 20)
 
                 e.Graphics.DrawString("Balance", bFont, Brushes.Black, 320, y + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 500 - (e.Graphics.MeasureString(TxtBalance.Text, pFont).Width), y + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 500 - (e.Graphics.MeasureString(TxtBalance.Text, bFont).Width), y + 40)
             End If
 
             e.Graphics.PageUnit() = GraphicsUnit.Inch
@@ -246,12 +246,12 @@ Partial Public Class Clinic_Billing
                 strSex = "Female"
             End If
             If Val(Trim(CusAge.Text)) <> 0 Then
-                strAge = Trim(CusAge.Text)
+                strAge = Trim(CusAge.Text) & "Yrs"
             Else
                 strAge = ""
             End If
             If Trim(CusMonth.Text) <> "" Then
-                strMonth = Trim(CusMonth.Text)
+                strMonth = " " & Trim(CusMonth.Text)
             Else
                 strMonth = ""
             End If
@@ -259,8 +259,6 @@ Partial Public Class Clinic_Billing
             If Val(CusAge.Text) <= 10 Then
                 IsChild = True
             End If
-            ' The slip prints the age and month with no "Yrs" and no space between them, unlike
-            ' the bill.
             e.Graphics.DrawString(":" & strAge & strMonth & "/" & strSex, pFont, Brushes.Black, 410, tMargin + 100)
 
             e.Graphics.DrawLine(Pens.Black, 40, tMargin + 140, 520, tMargin + 140)
