@@ -11,6 +11,7 @@ Partial Public Class Clinic_Billing
         ' Backticks in the client schema name are doubled so they stay inside the quoted
         ' identifier. Only the row with ID 'A01' is read.
         Query = "SELECT `Header`, `Footer` FROM `" & Replace(mdiform.ClientID, "`", "``") & "`.`Client` WHERE `ID` ='A01';"
+        Dim retry As Boolean = False
         Try
             cn.Open()
             Dim cmd As New MySqlCommand(Query, cn)
@@ -34,10 +35,11 @@ Partial Public Class Clinic_Billing
             End If
             cn.Close()
         Catch myerror As MySqlException
-            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+            If MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation) = DialogResult.Retry Then retry = True
         Finally
             cn.Dispose()
         End Try
+        If retry Then SetHeaderNFooter()
     End Sub
 
     Private Sub PrintLaserBill_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintLaserBill.PrintPage
@@ -52,7 +54,11 @@ Partial Public Class Clinic_Billing
                 a = Convert.ToSingle(size.Width)
                 ' A name wider than 500 units swaps NFont for a bold FontSize+4 font and is
                 ' measured again. NFont is a field, so later pages keep this font.
-                If a > 500 Then NFont = New Font(HFontName, FontSize + 4, FontStyle.Bold)
+                If a > 500 Then
+                    Dim OldFont As Font = NFont
+                    NFont = New Font(HFontName, FontSize + 4, FontStyle.Bold)
+                    If Not IsNothing(OldFont) Then OldFont.Dispose()
+                End If
                 ' Centres the text on LM+292 by starting half its width to the left. A
                 ' 200-unit-wide name starts at LM+192.
                 a = Convert.ToSingle(292 - e.Graphics.MeasureString(mdiform.LabName.Replace("|", " "), NFont).Width / 2)
@@ -66,7 +72,11 @@ Partial Public Class Clinic_Billing
                 SetHeaderNFooter()
                 ' The header image starts at y 20 and is tMargin+50 high, so it ends at
                 ' tMargin+70, where the bill box begins.
-                If Not IsNothing(Header) Then e.Graphics.DrawImage(Image.FromStream(Header), LM + 40, 20, 480, tMargin + 50)
+                If Not IsNothing(Header) Then
+                    Using img As Image = Image.FromStream(Header)
+                        e.Graphics.DrawImage(img, LM + 40, 20, 480, tMargin + 50)
+                    End Using
+                End If
             Else
                 ' Only the margin-only mode reloads tMargin from settings. The "yes" and "image"
                 ' modes keep the current tMargin.
@@ -87,7 +97,11 @@ Partial Public Class Clinic_Billing
                 SetHeaderNFooter()
                 ' The footer image sits at a fixed y of 740, just under the box bottom when
                 ' BMargin is 0.
-                If Not IsNothing(Footer) Then e.Graphics.DrawImage(Image.FromStream(Footer), LM + 40, 740, 480, 50)
+                If Not IsNothing(Footer) Then
+                    Using img As Image = Image.FromStream(Footer)
+                        e.Graphics.DrawImage(img, LM + 40, 740, 480, 50)
+                    End Using
+                End If
             Else
                 ' As with the header, only this mode reloads BMargin from settings.
                 BMargin = Val(mdiform.BillBottomMargin)
@@ -167,20 +181,20 @@ Partial Public Class Clinic_Billing
             Dim tMgn As Integer = tMargin + 160
             Dim r As Integer
             ' Row spacing shrinks as the row count grows: under 6 rows gives 25, 7 to 9 gives 18,
-            ' and 11 to 29 gives 15. Counts of exactly 6 or 10, and of 30 or more, use 25.
+            ' and 11 or more gives 15. Counts of exactly 6 or 10 use 25.
             If DGW1.RowCount < 6 Then
                 r = 25
             ElseIf DGW1.RowCount > 6 And DGW1.RowCount < 10 Then
                 r = 18
-            ElseIf DGW1.RowCount > 10 And DGW1.RowCount < 30 Then
+            ElseIf DGW1.RowCount > 10 Then
                 r = 15
             Else
                 r = 25
             End If
             b = 0
-            ' StartTest is the first grid row for this page. A page holds at most 31 rows. When
-            ' the 31st row is drawn, the next index is saved and another page is requested. With
-            ' 70 rows, page one prints rows 0 to 30 and page two starts at row 31.
+            ' StartTest is the first grid row for this page. A page holds at most 31 rows, fewer
+            ' when the next row would reach the totals line at 677 - BMargin. When the limit is
+            ' reached and rows remain, the next index is saved and another page is requested.
             For c = StartTest To DGW1.RowCount - 1
                 b += 1
                 tMgn += r
@@ -189,7 +203,7 @@ Partial Public Class Clinic_Billing
                 ' Amounts are right-aligned on LM+500 by subtracting their measured width.
                 e.Graphics.DrawString(DGW1.Rows(c).Cells(3).Value, pFont, Brushes.Black, LM + 500 - e.Graphics.MeasureString(DGW1.Rows(c).Cells(3).Value, pFont).Width, tMgn)
 
-                If b > 30 Then
+                If (b > 30 OrElse tMgn + 2 * r > 677 - BMargin) AndAlso c < DGW1.RowCount - 1 Then
                     b = 0
                     StartTest = c + 1
                     e.HasMorePages = True
@@ -203,30 +217,30 @@ Partial Public Class Clinic_Billing
             ' printed.
             tMgn = 680 - BMargin
             e.Graphics.DrawString(mdiform.Total, bFont, Brushes.Black, LM + 320, tMgn)
-            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, LM + 500 - e.Graphics.MeasureString(TxtTotal.Text, pFont).Width, tMgn)
+            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, LM + 500 - e.Graphics.MeasureString(TxtTotal.Text, bFont).Width, tMgn)
             ' With a discount, discount and grand total take the right column, and advance and
             ' balance move to a left column right-aligned at LM+280. Without one, advance and
             ' balance take the right column.
             If Val(TxtDiscount.Text) > 0 Then
                 e.Graphics.DrawString(mdiform.Discount, bFont, Brushes.Black, LM + 320, tMgn + 20)
-                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, LM + 500 - e.Graphics.MeasureString(TxtDiscount.Text, pFont).Width, tMgn + 20)
+                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, LM + 500 - e.Graphics.MeasureString(TxtDiscount.Text, bFont).Width, tMgn + 20)
 
                 e.Graphics.DrawString(mdiform.GTotal, bFont, Brushes.Black, LM + 320, tMgn + 40)
-                e.Graphics.DrawString(GTotal.Text, bFont, Brushes.Black, LM + 500 - e.Graphics.MeasureString(GTotal.Text, pFont).Width, tMgn + 40)
+                e.Graphics.DrawString(GTotal.Text, bFont, Brushes.Black, LM + 500 - e.Graphics.MeasureString(GTotal.Text, bFont).Width, tMgn + 40)
 
                 e.Graphics.DrawString(mdiform.Advance, bFont, Brushes.Black, LM + 100, tMgn + 20)
-                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, LM + 280 - e.Graphics.MeasureString(txtAdv.Text, pFont).Width, tMgn + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, LM + 280 - e.Graphics.MeasureString(txtAdv.Text, bFont).Width, tMgn + 20)
 
                 e.Graphics.DrawString(mdiform.Balance, bFont, Brushes.Black, LM + 100, tMgn + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, LM + 280 - e.Graphics.MeasureString(TxtBalance.Text, pFont).Width, tMgn + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, LM + 280 - e.Graphics.MeasureString(TxtBalance.Text, bFont).Width, tMgn + 40)
 
             Else
 
                 e.Graphics.DrawString(mdiform.Advance, bFont, Brushes.Black, LM + 320, tMgn + 20)
-                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, LM + 500 - e.Graphics.MeasureString(txtAdv.Text, pFont).Width, tMgn + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, LM + 500 - e.Graphics.MeasureString(txtAdv.Text, bFont).Width, tMgn + 20)
 
                 e.Graphics.DrawString(mdiform.Balance, bFont, Brushes.Black, LM + 320, tMgn + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, LM + 500 - e.Graphics.MeasureString(TxtBalance.Text, pFont).Width, tMgn + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, LM + 500 - e.Graphics.MeasureString(TxtBalance.Text, bFont).Width, tMgn + 40)
             End If
 
             ' This setting is compared case-insensitively, unlike BillHeader and BillFooter.
@@ -290,7 +304,7 @@ Partial Public Class Clinic_Billing
             y = tMargin + 160
             If DGW1.RowCount < 6 Then
                 TotHt = 25
-            ElseIf DGW1.RowCount > 6 And DGW1.RowCount < 10 Then
+            ElseIf DGW1.RowCount >= 6 And DGW1.RowCount < 10 Then
                 TotHt = 18
             Else
                 TotHt = 15
@@ -306,7 +320,7 @@ Partial Public Class Clinic_Billing
                 e.Graphics.DrawString("0.00", pFont, Brushes.Black, 670 - (e.Graphics.MeasureString("0.00", pFont)).Width, y)
                 e.Graphics.DrawString(DGW1.Rows(i).Cells(3).Value, pFont, Brushes.Black, 580 - (e.Graphics.MeasureString(DGW1.Rows(i).Cells(3).Value, pFont)).Width, y)
                 ' 17 rows go on a page; the rest continue on the next one.
-                If count > 16 Then
+                If count > 16 And i < DGW1.RowCount - 1 Then
                     count = 0
                     StartTest = i + 1
                     e.HasMorePages = True
@@ -317,25 +331,25 @@ Partial Public Class Clinic_Billing
             e.Graphics.DrawLine(Pens.Black, 40, 460, 770, 460)
             y = 470
             e.Graphics.DrawString(mdiform.Total, bFont, Brushes.Black, 430, y)
-            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtTotal.Text, pFont)).Width, y)
-            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, 580 - (e.Graphics.MeasureString(TxtTotal.Text, pFont)).Width, y)
-            e.Graphics.DrawString("0.00", bFont, Brushes.Black, 670 - (e.Graphics.MeasureString("0.00", pFont)).Width, y)
+            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtTotal.Text, bFont)).Width, y)
+            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, 580 - (e.Graphics.MeasureString(TxtTotal.Text, bFont)).Width, y)
+            e.Graphics.DrawString("0.00", bFont, Brushes.Black, 670 - (e.Graphics.MeasureString("0.00", bFont)).Width, y)
             If Val(TxtDiscount.Text) > 0 Then
                 e.Graphics.DrawString("Special Discount", bFont, Brushes.Black, 540, y + 20)
-                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtDiscount.Text, pFont)).Width, y + 20)
+                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtDiscount.Text, bFont)).Width, y + 20)
                 e.Graphics.DrawString(mdiform.GTotal, bFont, Brushes.Black, 430, y + 40)
-                e.Graphics.DrawString(GTotal.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(GTotal.Text, pFont)).Width, y + 40)
+                e.Graphics.DrawString(GTotal.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(GTotal.Text, bFont)).Width, y + 40)
                 e.Graphics.DrawString(mdiform.Advance, bFont, Brushes.Black, 150, y + 20)
-                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, 360 - (e.Graphics.MeasureString(txtAdv.Text, pFont)).Width, y + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, 360 - (e.Graphics.MeasureString(txtAdv.Text, bFont)).Width, y + 20)
                 e.Graphics.DrawString(mdiform.Balance, bFont, Brushes.Black, 150, y + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 360 - (e.Graphics.MeasureString(TxtBalance.Text, pFont)).Width, y + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 360 - (e.Graphics.MeasureString(TxtBalance.Text, bFont)).Width, y + 40)
                 e.Graphics.DrawLine(Pens.Black, 260, 460, 260, 540)
                 e.Graphics.DrawLine(Pens.Black, 380, 460, 380, 540)
             Else
                 e.Graphics.DrawString(mdiform.Advance, bFont, Brushes.Black, 430, y + 20)
-                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(txtAdv.Text, pFont)).Width, y + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(txtAdv.Text, bFont)).Width, y + 20)
                 e.Graphics.DrawString(mdiform.Balance, bFont, Brushes.Black, 430, y + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtBalance.Text, pFont)).Width, y + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtBalance.Text, bFont)).Width, y + 40)
             End If
             If mdiform.PrintTechInBill.ToLower = "yes" Then e.Graphics.DrawString(mdiform.Technician, sFont, Brushes.Black, 40, y + 55)
             e.Graphics.PageUnit = GraphicsUnit.Inch
@@ -347,7 +361,7 @@ Partial Public Class Clinic_Billing
 #Region "Form1.designer.vb"
     Partial Public Class RawPrinter
         ' API declarations:
-        <DllImport("winspool.drv", CharSet:=CharSet.Unicode, CallingConvention:=CallingConvention.StdCall)> _
+        <DllImport("winspool.drv", CharSet:=CharSet.Unicode, SetLastError:=True, CallingConvention:=CallingConvention.StdCall)> _
         Private Shared Function OpenPrinter(ByVal pPrinterName As String, ByRef phPrinter As IntPtr, ByVal pDefault As Int32) As Int64
         End Function
 
@@ -385,8 +399,8 @@ Partial Public Class Clinic_Billing
             di.OutputFile = Nothing
 
             ' The spooler calls must run in this nesting order: open, start document, start page,
-            ' write, then close each in reverse.
-            Call OpenPrinter(printerNameAsDescribedByPrintManager, hPrinter, 0)
+            ' write, then close each in reverse. A failed open raises a Win32Exception.
+            If (OpenPrinter(printerNameAsDescribedByPrintManager, hPrinter, 0) And &HFFFFFFFFL) = 0 Then Throw New System.ComponentModel.Win32Exception(Marshal.GetLastWin32Error())
             Call StartDocPrinter(hPrinter, 1, di)
             Call StartPagePrinter(hPrinter)
             Call WritePrinter(hPrinter, rawStringToSendToThePrinter, rawStringToSendToThePrinter.Length, dwBytesWritten)
