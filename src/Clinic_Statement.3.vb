@@ -140,7 +140,7 @@ Partial Public Class Clinic_Statement
             ' Break once the row line reaches 540 points, which keeps the last box inside the
             ' 595-point landscape A4 height. The first page's rows run from 35 to 545, so it holds
             ' 35 rows; later pages restart at 40, so they run from 55 to 550 and hold 34 rows.
-            If yPos >= 540 Then 'Footer
+            If yPos >= 540 AndAlso i < DataGridView1.Rows.Count - 1 Then 'Footer
                 yPos = 40 'Row counter
                 objPage = objDoc.AddPage()
                 objPage.Size = PdfSharp.PageSize.A4
@@ -152,7 +152,7 @@ Partial Public Class Clinic_Statement
         If cboParty.Text <> "" Then
             ' A selected party takes precedence over the type. Only the text before the first "|"
             ' goes into the file name, followed by the date range.
-            pdfFilename = My.Computer.FileSystem.SpecialDirectories.Desktop & "\" & cboParty.Text.Split("|")(0) & "-" & Format(DtpFromDate.Value, "dd-MMM-yyyy") & "-To-" & Format(DtpToDate.Value, "dd-MMM-yyyy") & ".pdf"
+            pdfFilename = My.Computer.FileSystem.SpecialDirectories.Desktop & "\" & String.Join("_", cboParty.Text.Split("|")(0).Split(Path.GetInvalidFileNameChars())) & "-" & Format(DtpFromDate.Value, "dd-MMM-yyyy") & "-To-" & Format(DtpToDate.Value, "dd-MMM-yyyy") & ".pdf"
             objDoc.Save(pdfFilename)
         Else
             pdfFilename = My.Computer.FileSystem.SpecialDirectories.Desktop & "\" & cboType.Text.Split("|")(0) & "-" & Format(DtpFromDate.Value, "dd-MMM-yyyy") & "-To-" & Format(DtpToDate.Value, "dd-MMM-yyyy") & ".pdf"
