@@ -32,6 +32,20 @@ Partial Public Class Clinic_Statement
         For I = x To DataGridView1.Rows.Count - 1
             yPos += 18
 
+            ' The row that reaches the limit is saved in x and is printed again at the top of the
+            ' next page.
+            If yPos >= 1020 Then
+
+                x = I
+                e.HasMorePages = True
+                Return
+            Else
+                ' This is reset on every row, so the value left after the last row ends the job.
+                e.HasMorePages = False
+            End If
+
+            If pFont IsNot Nothing Then pFont.Dispose()
+
             If DataGridView1.Rows(I).DefaultCellStyle.BackColor = Color.DimGray Then
                 pFont = New Font(FontName, FontSize, FontStyle.Bold)
                 rec = New Rectangle(20, CInt(yPos - 2), 740, 18)
@@ -49,18 +63,6 @@ Partial Public Class Clinic_Statement
                 pFont = New Font(FontName, FontSize)
 
                 e.Graphics.DrawRectangle(Pens.Black, 20, yPos - 2, 740, 18)
-            End If
-
-            ' The row that reaches the limit is saved in x and is printed again at the top of the
-            ' next page.
-            If yPos >= 1020 Then
-
-                x = I
-                e.HasMorePages = True
-                Return
-            Else
-                ' This is reset on every row, so the value left after the last row ends the job.
-                e.HasMorePages = False
             End If
 
             For J = 0 To DataGridView1.ColumnCount - 1
@@ -147,7 +149,7 @@ Partial Public Class Clinic_Statement
 
     Private Sub btnXL_Click(sender As Object, e As EventArgs) Handles btnXL.Click
 
-        Dim excelPackage As New OfficeOpenXml.ExcelPackage
+        Using excelPackage As New OfficeOpenXml.ExcelPackage
 
         With excelPackage.Workbook.Properties
             .Author = "Northwind Labware"
@@ -273,6 +275,7 @@ Partial Public Class Clinic_Statement
                 MsgBox("No File Name Selected")
             End If
         End If
+        End Using
 
     End Sub
 
@@ -301,10 +304,14 @@ Partial Public Class Clinic_Statement
                 mdiform.UpdateLog(Mid(mdiform.Technician, 1, 10), mdiform.TechID, 130)
             Else
                 Query = "INSERT INTO  `" & mdiform.ClientID & "`.`clinic_opbalance`(`Date`,`Amount`)VALUES(@Date,@Amount)"
-                ' Convert.ToDecimal throws FormatException on non-numeric text, and the Catch
-                ' below only handles MySqlException. Str puts a leading space before a positive
-                ' value, for example 250 becomes " 250".
-                Amount = Str(Convert.ToDecimal(TxtOpBalance.Text))
+                ' Non-numeric text is refused here and the box stays in edit mode. Str puts a
+                ' leading space before a positive value, for example 250 becomes " 250".
+                Dim OpAmount As Decimal
+                If Not Decimal.TryParse(TxtOpBalance.Text, OpAmount) Then
+                    MsgBox("Enter a valid amount", MsgBoxStyle.OkOnly)
+                    Return
+                End If
+                Amount = Str(OpAmount)
                 mdiform.UpdateLog(Mid(mdiform.Technician, 1, 10), mdiform.TechID, 129)
             End If
             Try
