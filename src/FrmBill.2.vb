@@ -77,6 +77,11 @@ Partial Public Class FrmBill
                         cn.Dispose()
                     End Try
                 Else
+                    If i = DgPAY.Rows.Count - 2 Then
+                        Balance = Str(Convert.ToDecimal(TxtBalance.Text))
+                    Else
+                        Balance = "0.00"
+                    End If
                     Query = "INSERT INTO  `" + mdiform.ClientID + "`.`BillReceipt`(`Date`,`Tech`,`cID`,`Amount`,`Discount`,`Balance`,`Card`,`Recieved`,`BillNo`)VALUES("
                     Query = Query & "@Date,@Tech,@cID,@Amount,@Discount,@Balance,@Card,@Recieved,@BillNo)"
                     Dim cm As New MySqlCommand(Query, cn)
@@ -85,7 +90,7 @@ Partial Public Class FrmBill
                     cm.Parameters.AddWithValue("@cID", LblCid.Text)
                     cm.Parameters.AddWithValue("@Amount", Str(Convert.ToDecimal(TxtTotal.Text)))
                     cm.Parameters.AddWithValue("@Discount", Str(Convert.ToDecimal(TxtDiscount.Text)))
-                    cm.Parameters.AddWithValue("@Balance", Str(Convert.ToDecimal(TxtBalance.Text)))
+                    cm.Parameters.AddWithValue("@Balance", Balance)
                     cm.Parameters.AddWithValue("@Card", Str(Convert.ToDecimal(DgPAY.Rows(i).Cells(2).Value)))
                     cm.Parameters.AddWithValue("@Recieved", Str(Convert.ToDecimal(DgPAY.Rows(i).Cells(1).Value)))
                     cm.Parameters.AddWithValue("@BillNo", If(BillNumber, ""))
@@ -165,6 +170,12 @@ Partial Public Class FrmBill
                 ' OldBillEditHours. Val gives 0 for an empty or non-numeric setting, which blocks
                 ' every edit.
                 If DateDiff(DateInterval.Hour, DateTime.Parse(LblDate.Text), DateTime.Parse(Now)) < Val(mdiform.OldBillEditHours) Then
+                    If FindDuplicateTests(DgwTests.CurrentRow.Cells(1).Value) Then
+                        MsgBox("The Test already added before")
+                        TxtTests.Text = ""
+                        DgwTests.Visible = False
+                        Exit Sub
+                    End If
                     AddTests(DgwTests.CurrentRow.Cells(0).Value, DgwTests.CurrentRow.Cells(3).Value)
                     updateTotal()
                     TestChanged = True
@@ -181,6 +192,10 @@ Partial Public Class FrmBill
 
                 End If
             ElseIf DgwTests.Visible = True And DgwTests.RowCount = 1 Then
+                If DateDiff(DateInterval.Hour, DateTime.Parse(LblDate.Text), DateTime.Parse(Now)) >= Val(mdiform.OldBillEditHours) Then
+                    MsgBox("Cannot Modify Old Bills")
+                    Exit Sub
+                End If
                 If Not FindDuplicateTests(DgwTests.CurrentRow.Cells(1).Value) Then
                     AddTests(DgwTests.Rows(0).Cells(0).Value, DgwTests.Rows(0).Cells(3).Value)
                     updateTotal()
@@ -769,6 +784,8 @@ Partial Public Class FrmBill
     ''' ones, so results already entered stay.
     ''' </summary>
     Private Sub SaveBILL(ByVal BillNo As String)
+        ' A blank or non-numeric discount is saved as the value the balance was worked out with.
+        If Not IsNumeric(TxtDiscount.Text) Then TxtDiscount.Text = FormatNumber(Val(TxtDiscount.Text.Replace(",", "")), 2)
         updateTotal()
         Try
             cn.Open()
@@ -920,6 +937,7 @@ Partial Public Class FrmBill
 
     Private Sub SetHeaderNFooter()
         Query1 = "SELECT `Header`, `Footer` FROM `" & mdiform.ClientID & "`.`Client` WHERE `ID` ='A01';"
+        Dim retry As Boolean = False
         Try
             cn1.Open()
             Dim Cmd1 As New MySqlCommand(Query1, cn1)
@@ -935,9 +953,10 @@ Partial Public Class FrmBill
             End If
             cn1.Close()
         Catch myerror As MySqlException
-            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+            If MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation) = DialogResult.Retry Then retry = True
         Finally
             cn1.Dispose()
         End Try
+        If retry Then SetHeaderNFooter()
     End Sub
 End Class
