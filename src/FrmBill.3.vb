@@ -84,7 +84,11 @@ Partial Public Class FrmBill
                     PrintTrThermal.DefaultPageSettings.PaperSize = New Printing.PaperSize("custom", 320, 150 + (TestsToRequest.Split("|").Count * 20))
                     PrintTrThermal.Print()
                 ElseIf mdiform.PrinterType.ToLower = "dotmatrix" Then
-                    PrintRawData()
+                    Try
+                        PrintRawData()
+                    Catch ex As Exception
+                        MsgBox("The Selected Printer " & mdiform.BillPrinter & " Not Find", MsgBoxStyle.Critical)
+                    End Try
                 End If
             End If
         End If
@@ -215,6 +219,7 @@ Partial Public Class FrmBill
         Dim Lpos As Integer, Cx, TWidth, TStartPos As Single
         Lpos = mdiform.BillLeftMargin
         If mdiform.BillHeader = "yes" Then
+            tMargin = 20
             TWidth = 300
             Cx = e.Graphics.MeasureString("TEST REQUEST FORM", NFont).Width
             ' Centres the title on x = 300 from the left margin; a 200-wide title starts at 300 -
