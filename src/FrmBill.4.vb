@@ -194,11 +194,11 @@ Partial Public Class FrmBill
             X = e.PageBounds.Width / 2 - (e.Graphics.MeasureString(mdiform.LabTime, bFont)).Width / 2
             e.Graphics.DrawString(mdiform.LabTime, bFont, Brushes.Black, X, 540)
             y = tMargin + 160
-            ' Row spacing shrinks as the test list grows. Exactly 6 or 10 rows, and more than 16,
-            ' all fall to the Else value of 15.
+            ' Row spacing shrinks as the test list grows. Exactly 10 rows, and more than 16,
+            ' fall to the Else value of 15.
             If DGW1.RowCount < 6 Then
                 TotHt = 25
-            ElseIf DGW1.RowCount > 6 And DGW1.RowCount < 10 Then
+            ElseIf DGW1.RowCount >= 6 And DGW1.RowCount < 10 Then
                 TotHt = 18
             ElseIf DGW1.RowCount > 10 And DGW1.RowCount < 17 Then
                 TotHt = 15
@@ -222,9 +222,9 @@ Partial Public Class FrmBill
                 ' Cell 4 is the rate, right-aligned at 580.
                 e.Graphics.DrawString(DGW1.Rows(i).Cells(4).Value, pFont, Brushes.Black, 580 - (e.Graphics.MeasureString(DGW1.Rows(i).Cells(4).Value, pFont)).Width, y)
 
-                ' After the 17th row on a page, the position after it is saved and another page is
+                ' After the 17th row on a page, if rows remain, the position after it is saved and another page is
                 ' requested. The header, box and totals below are still drawn on every page.
-                If count > 16 Then
+                If count > 16 And i < DGW1.RowCount - 1 Then
                     count = 0
                     StartTest = i + 1
                     e.HasMorePages = True
@@ -236,30 +236,30 @@ Partial Public Class FrmBill
             y = 470
             e.Graphics.DrawString(mdiform.Total, bFont, Brushes.Black, 430, y)
 
-            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtTotal.Text, pFont)).Width, y)
-            e.Graphics.DrawString(tMRate.Text, bFont, Brushes.Black, 580 - (e.Graphics.MeasureString(tMRate.Text, pFont)).Width, y)
+            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtTotal.Text, bFont)).Width, y)
+            e.Graphics.DrawString(tMRate.Text, bFont, Brushes.Black, 580 - (e.Graphics.MeasureString(tMRate.Text, bFont)).Width, y)
             ' Subtracting the two text boxes converts them to numbers, so non-numeric text throws.
             ' A rate total of 1200 and a total of 1000 print 200.00.
-            e.Graphics.DrawString(FormatNumber(tMRate.Text - TxtTotal.Text, 2), bFont, Brushes.Black, 670 - (e.Graphics.MeasureString(FormatNumber(tMRate.Text - TxtTotal.Text, 2), pFont)).Width, y)
+            e.Graphics.DrawString(FormatNumber(tMRate.Text - TxtTotal.Text, 2), bFont, Brushes.Black, 670 - (e.Graphics.MeasureString(FormatNumber(tMRate.Text - TxtTotal.Text, 2), bFont)).Width, y)
             ' With a discount, advance and balance move to a left-hand block fenced by the lines
             ' at x 260 and 380. Without one, they stack under Total on the right.
             If Val(TxtDiscount.Text) > 0 Then
                 e.Graphics.DrawString("Special Discount", bFont, Brushes.Black, 540, y + 20)
-                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtDiscount.Text, pFont)).Width, y + 20)
+                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtDiscount.Text, bFont)).Width, y + 20)
                 e.Graphics.DrawString(mdiform.GTotal, bFont, Brushes.Black, 430, y + 40)
-                e.Graphics.DrawString(Gtotal.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(Gtotal.Text, pFont)).Width, y + 40)
+                e.Graphics.DrawString(Gtotal.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(Gtotal.Text, bFont)).Width, y + 40)
                 e.Graphics.DrawString(mdiform.Advance, bFont, Brushes.Black, 150, y + 20)
-                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, 360 - (e.Graphics.MeasureString(txtAdv.Text, pFont)).Width, y + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, 360 - (e.Graphics.MeasureString(txtAdv.Text, bFont)).Width, y + 20)
                 e.Graphics.DrawString(mdiform.Balance, bFont, Brushes.Black, 150, y + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 360 - (e.Graphics.MeasureString(TxtBalance.Text, pFont)).Width, y + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 360 - (e.Graphics.MeasureString(TxtBalance.Text, bFont)).Width, y + 40)
 
                 e.Graphics.DrawLine(Pens.Black, 260, 460, 260, 540)
                 e.Graphics.DrawLine(Pens.Black, 380, 460, 380, 540)
             Else
                 e.Graphics.DrawString(mdiform.Advance, bFont, Brushes.Black, 430, y + 20)
-                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(txtAdv.Text, pFont)).Width, y + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(txtAdv.Text, bFont)).Width, y + 20)
                 e.Graphics.DrawString(mdiform.Balance, bFont, Brushes.Black, 430, y + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtBalance.Text, pFont)).Width, y + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtBalance.Text, bFont)).Width, y + 40)
             End If
 
             If mdiform.PrintTechInBill.ToLower = "yes" Then
