@@ -89,7 +89,7 @@ Partial Public Class FrmMultiTests
             End If
             read.Close()
             'Get Lab Technician Details
-            Query = "SELECT `UserName`, `Designation`  from `labsoft_out`.`login` where `Id`=(Select distinct `tech` FROM labsoft_out.tests where `BillNo`=@BillNo)"
+            Query = "SELECT `UserName`, `Designation`  from `labsoft_out`.`login` where `Id` IN (Select distinct `tech` FROM labsoft_out.tests where `BillNo`=@BillNo)"
             cmd = New MySqlCommand(Query, cn)
             ' This binds the form's ThisBillNo field, not the BillNo argument.
             cmd.Parameters.AddWithValue("@BillNo", ThisBillNo)
@@ -111,6 +111,7 @@ Partial Public Class FrmMultiTests
     Private Sub SetHeaderNFooter()
         ' Only the client row with ID 'A01' supplies the images.
         Query1 = "SELECT `Header`, `Footer` FROM `" & mdiform.ClientID & "`.`Client` WHERE `ID` ='A01';"
+        Dim retry As Boolean = False
         Try
             cn1.Open()
             Dim cmd As New MySqlCommand(Query1, cn1)
@@ -135,10 +136,11 @@ Partial Public Class FrmMultiTests
             End If
             cn1.Close()
         Catch myerror As MySqlException
-            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning)
+            If MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning) = DialogResult.Retry Then retry = True
         Finally
             cn1.Dispose()
         End Try
+        If retry Then SetHeaderNFooter()
     End Sub
     ''''''''''''''Get Technician Sign'''''''''''''''''''''
     Private Sub SetSignDetails()
