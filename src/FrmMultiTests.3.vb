@@ -51,8 +51,16 @@ Partial Public Class FrmMultiTests
                 SetHeaderNFooter()
                 ' The header ends 15 points above TMargin, where the patient block starts. The
                 ' footer fills the BMargin points that start at y = 850 - BMargin.
-                If Not IsNothing(Header) Then gfx.DrawImage(System.Drawing.Image.FromStream(Header), 0, 0, 600, TMargin - 15)
-                If Not IsNothing(Footer) Then gfx.DrawImage(System.Drawing.Image.FromStream(Footer), 0, 850 - BMargin, 600, BMargin)
+                If Not IsNothing(Header) Then
+                    Using HeaderImage As System.Drawing.Image = System.Drawing.Image.FromStream(Header)
+                        gfx.DrawImage(HeaderImage, 0, 0, 600, TMargin - 15)
+                    End Using
+                End If
+                If Not IsNothing(Footer) Then
+                    Using FooterImage As System.Drawing.Image = System.Drawing.Image.FromStream(Footer)
+                        gfx.DrawImage(FooterImage, 0, 850 - BMargin, 600, BMargin)
+                    End Using
+                End If
             End If
             ' Only these four ResultStyle values draw the patient block. Any other value leaves it
             ' blank, but the column headings are still drawn.
@@ -241,8 +249,16 @@ Partial Public Class FrmMultiTests
                     ' Continuation pages reuse the Header and Footer already loaded for the first
                     ' page, because SetHeaderNFooter is not called again.
                     If ShowHead = True Then
-                        If Not IsNothing(Header) Then gfx.DrawImage(System.Drawing.Image.FromStream(Header), 0, 0, 600, TMargin - 15)
-                        If Not IsNothing(Footer) Then gfx.DrawImage(System.Drawing.Image.FromStream(Footer), 0, 850 - BMargin, 600, BMargin)
+                        If Not IsNothing(Header) Then
+                            Using HeaderImage As System.Drawing.Image = System.Drawing.Image.FromStream(Header)
+                                gfx.DrawImage(HeaderImage, 0, 0, 600, TMargin - 15)
+                            End Using
+                        End If
+                        If Not IsNothing(Footer) Then
+                            Using FooterImage As System.Drawing.Image = System.Drawing.Image.FromStream(Footer)
+                                gfx.DrawImage(FooterImage, 0, 850 - BMargin, 600, BMargin)
+                            End Using
+                        End If
                     End If
                     If mdiform.ResultStyle = "Normal" Or mdiform.ResultStyle = "Normal With Lines" Then
 
@@ -320,7 +336,7 @@ Partial Public Class FrmMultiTests
                                 gfx.DrawString(item.Replace(vbCr, ""), myFont2, Brushes.Black, 40, Oy + Z1 * 15)
                                 Z1 = Z1 + 1
                             Next
-                            Oy = Oy + 15
+                            Oy = Oy + Z1 * 15
                             LineHeight = w1 + (Z1 * 15) + 10
                         End If
                         Oy = Oy + 10
@@ -396,7 +412,7 @@ Partial Public Class FrmMultiTests
                             gfx.DrawString(ieb.Replace(vbCr, ""), myFont5, Brushes.Black, 40, Oy + ib * 15)
                             ib = ib + 1
                         Next
-                        Oy = Oy + 15
+                        Oy = Oy + ib * 15
                         LineHeight = w1 + (ib * 15) + 10
                     End If
                     Oy = Oy + 10
