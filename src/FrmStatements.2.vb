@@ -201,7 +201,7 @@ Partial Public Class FrmStatements
 
             ' The page breaks after the row is drawn, once its baseline reaches 540 of the
             ' 595-point landscape height. The next row then starts at 55.
-            If yPos >= 540 Then
+            If yPos >= 540 AndAlso r < DataGridView1.Rows.Count - 1 Then
                 yPos = 40
                 p = doc.AddPage()
                 p.Size = PageSize.A4
@@ -213,7 +213,7 @@ Partial Public Class FrmStatements
         If cboParty.Text <> "" Then
             ' The file goes to the desktop and is named after the party, or after the type when no
             ' party is chosen, followed by both dates.
-            filename = My.Computer.FileSystem.SpecialDirectories.Desktop & "\" & cboParty.Text & "-" & Format(DtpFromDate.Value, "dd-MMM-yyyy") & "-To-" & Format(DtpToDate.Value, "dd-MMM-yyyy") & ".pdf"
+            filename = My.Computer.FileSystem.SpecialDirectories.Desktop & "\" & String.Join("_", cboParty.Text.Split(Path.GetInvalidFileNameChars())) & "-" & Format(DtpFromDate.Value, "dd-MMM-yyyy") & "-To-" & Format(DtpToDate.Value, "dd-MMM-yyyy") & ".pdf"
         Else
             filename = My.Computer.FileSystem.SpecialDirectories.Desktop & "\" & cboType.Text & "-" & Format(DtpFromDate.Value, "dd-MMM-yyyy") & "-To-" & Format(DtpToDate.Value, "dd-MMM-yyyy") & ".pdf"
 
