@@ -42,8 +42,8 @@ Partial Public Class FrmStatements
             ' means a bill with no receipt row is not listed.
             Query += "from `" & mdiform.ClientID & "`.`Bill` Inner join `customer` on `bill`.`cid`= `customer`.`cid` inner join `billreceipt`	on `bill`.`billno` = `BillReceipt`.`billno` Inner join `labs` on `customer`.`Location`= `labs`.`Name`"
             ' Subtotal breaks fire on any change of location between consecutive rows. They depend
-            ' on this ordering by location, then date, then bill number.
-            Query += "where date(`bill`.`Date`) between date(@fromDate) and date(@toDate) and bill.`status` <>'-1' group by `BillReceipt`.`billno` order by `customer`.`location`, `date`, `BillNo`;"
+            ' on this ordering by agent, then location, then date, then bill number.
+            Query += "where date(`bill`.`Date`) between date(@fromDate) and date(@toDate) and bill.`status` <>'-1' group by `BillReceipt`.`billno` order by `labs`.`Agent`, `customer`.`location`, `date`, `BillNo`;"
 
             Dim cmd2 As New MySqlCommand(Query, cn)
             ' Dates are sent as yyyy-MM-dd text and compared with date() on both sides. BETWEEN
@@ -113,7 +113,7 @@ Partial Public Class FrmStatements
                                 DataGridView1.Rows.Add(raw)
                                 DataGridView1.Rows(DataGridView1.Rows.Count - 1).DefaultCellStyle.BackColor = Color.DimGray
                                 DataGridView1.Rows(DataGridView1.Rows.Count - 1).DefaultCellStyle.ForeColor = Color.White
-                                DataGridView1.Rows(0).DefaultCellStyle.Font = New Font("Microsoft Sans Serif", 12, FontStyle.Bold)
+                                DataGridView1.Rows(DataGridView1.Rows.Count - 1).DefaultCellStyle.Font = New Font("Microsoft Sans Serif", 12, FontStyle.Bold)
                             End If
 
                             ' LoadBillTests returns "|"-separated entries of the form name^price.
@@ -196,7 +196,7 @@ Partial Public Class FrmStatements
                                 DataGridView1.Rows.Add(raw)
                                 DataGridView1.Rows(DataGridView1.Rows.Count - 1).DefaultCellStyle.BackColor = Color.DimGray
                                 DataGridView1.Rows(DataGridView1.Rows.Count - 1).DefaultCellStyle.ForeColor = Color.White
-                                DataGridView1.Rows(0).DefaultCellStyle.Font = New Font("Microsoft Sans Serif", 12, FontStyle.Bold)
+                                DataGridView1.Rows(DataGridView1.Rows.Count - 1).DefaultCellStyle.Font = New Font("Microsoft Sans Serif", 12, FontStyle.Bold)
                             End If
 
                             ' In unfiltered mode, each lab change writes a lab header, after the
@@ -206,7 +206,7 @@ Partial Public Class FrmStatements
                             DataGridView1.Rows.Add(raw)
                             DataGridView1.Rows(DataGridView1.Rows.Count - 1).DefaultCellStyle.BackColor = Color.DimGray
                             DataGridView1.Rows(DataGridView1.Rows.Count - 1).DefaultCellStyle.ForeColor = Color.White
-                            DataGridView1.Rows(0).DefaultCellStyle.Font = New Font("Microsoft Sans Serif", 12, FontStyle.Bold)
+                            DataGridView1.Rows(DataGridView1.Rows.Count - 1).DefaultCellStyle.Font = New Font("Microsoft Sans Serif", 12, FontStyle.Bold)
                         End If
 
                         str = LoadBillTests(read.Item("BillNo"))
