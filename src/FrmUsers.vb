@@ -141,6 +141,7 @@ Public Class FrmUsers
 
     Private Sub BtnSave_Click(sender As System.Object, e As System.EventArgs) Handles BtnSave.Click
         Try
+            If da Is Nothing Then Exit Sub
             DGW1.EndEdit()
             ' A row left in edit (the grid's current row) keeps its change from da.Update until this ends it.
             BindingContext(DT).EndCurrentEdit()
@@ -188,7 +189,7 @@ Public Class FrmUsers
                 Using Picture As Image = Image.FromFile(OFD.FileName)
                     Using ms As New MemoryStream
                         Picture.Save(ms, System.Drawing.Imaging.ImageFormat.Jpeg)
-                        Cmd.Parameters.AddWithValue("@Picture", ms.GetBuffer)
+                        Cmd.Parameters.AddWithValue("@Picture", ms.ToArray)
                     End Using
                 End Using
 
@@ -231,12 +232,14 @@ Public Class FrmUsers
     End Sub
 
     Private Sub DGW1_CellEnter(sender As System.Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGW1.CellEnter
-        If Not IsDBNull(DT.Rows(DGW1.CurrentRow.Index)("Signature")) Then
-            Dim imgbyarray() As Byte = DT.Rows(DGW1.CurrentRow.Index)("Signature")
-            Dim ms As New MemoryStream(imgbyarray)
-            PctSign.Image = Image.FromStream(ms)
+        If Not DGW1.CurrentRow.IsNewRow AndAlso Not IsDBNull(CType(DGW1.CurrentRow.DataBoundItem, DataRowView)("Signature")) Then
+            Dim imgbyarray() As Byte = CType(DGW1.CurrentRow.DataBoundItem, DataRowView)("Signature")
+            Using ms As New MemoryStream(imgbyarray)
+                Using tmp As Image = Image.FromStream(ms)
+                    PctSign.Image = New Bitmap(tmp)
+                End Using
+            End Using
             PctSign.SizeMode = PictureBoxSizeMode.StretchImage
-            ms.Close()
 
         Else : PctSign.Image = Nothing
         End If
