@@ -82,10 +82,10 @@ Public Class ItemMaster
             cn.Open()
             Dim cmd As New MySqlCommand(Query, cn)
             cmd.Parameters.AddWithValue("@Name", Item)
-            ' Set before the insert runs, so the next Save logs the add.
-            ClinicItem = "CItemAdded"
             Dim InsertedItem As Integer = cmd.ExecuteNonQuery()
             If InsertedItem > 0 Then
+                ' Set once the insert succeeds, so the next Save logs the add.
+                ClinicItem = "CItemAdded"
                 MsgBox("Item Added Successfully")
                 InsertDone = True
             Else
@@ -111,15 +111,23 @@ Public Class ItemMaster
     End Sub
 
     Private Sub BtnDeleteItem_Click(sender As System.Object, e As System.EventArgs) Handles BtnDeleteItem.Click
+        If DGW2.CurrentRow Is Nothing OrElse DGW2.CurrentRow.IsNewRow OrElse da Is Nothing Then Exit Sub
         Dim MyV As Object = InputBox("Type " & Chr(34) & "YES" & Chr(34) & " to delete the below item: " & vbCrLf & vbCrLf & DGW2.CurrentRow.Cells(1).Value, "Delete Item", "NO")
         ' The match ignores case, so "yes" also confirms; the default "NO" does not.
         If Trim(MyV).ToLower = "YES".ToLower Then
-            ' The current row's DataRow is marked deleted (Mono's grid only hides a bound row that
+            ' The current row's DataRow, taken through the view so that sorting or hidden deleted
+            ' rows cannot shift it, is marked deleted (Mono's grid only hides a bound row that
             ' Rows.Remove takes), and da.Update sends the DELETE at once; only the log entry waits
-            ' for Save.
-            DT.Rows(DGW2.CurrentRow.Index).Delete()
-            da.Update(DT)
-            ClinicItem = "CItemDeleted"
+            ' for Save. A refused DELETE brings the row back.
+            Dim DelRow As DataRow = CType(DGW2.CurrentRow.DataBoundItem, DataRowView).Row
+            DelRow.Delete()
+            Try
+                da.Update(DT)
+                ClinicItem = "CItemDeleted"
+            Catch myerror As MySqlException
+                DelRow.RejectChanges()
+                MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            End Try
         End If
     End Sub
 
@@ -188,6 +196,7 @@ Public Class ItemMaster
     ''' </summary>
     Private Sub BtnSave_Click(sender As System.Object, e As System.EventArgs) Handles BtnSave.Click
         Try
+            If da Is Nothing Then Exit Sub
             ' Commits the cell still being edited into DT, or da.Update would not send it.
             DGW2.EndEdit()
             ' A row left in edit (the grid's current row) keeps its change from da.Update until this ends it.
@@ -195,6 +204,7 @@ Public Class ItemMaster
             ' Null fields become "" for string columns and 0 for all others before the update is
             ' sent.
             For Each row As Data.DataRow In DT.Rows
+                If row.RowState = DataRowState.Deleted Then Continue For
                 For Each column As Data.DataColumn In DT.Columns
                     If row.IsNull(column) Then
                         If column.DataType Is System.Type.GetType("System.String") Then
