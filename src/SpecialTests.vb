@@ -52,7 +52,7 @@ Public Class SpecialTests
             cmd = Nothing
             cn.Close()
         Catch myerror As MySqlException
-            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning)
+            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Finally
             cn.Dispose()
         End Try
@@ -61,6 +61,7 @@ Public Class SpecialTests
 
     Private Sub BtnSave_Click(sender As System.Object, e As System.EventArgs) Handles BtnSave.Click
         Try
+            If da Is Nothing Then Exit Sub
             ' Commits the cell still being edited into DT; without it the last typed value would
             ' not be saved.
             DGW1.EndEdit() 'end edit datagridview value
@@ -70,6 +71,7 @@ Public Class SpecialTests
             'this loop replaces all NULLs with string.empty value:
 
             For Each r As DataRow In DT.Rows
+                If r.RowState = DataRowState.Deleted Then Continue For
 
                 ' String columns get an empty string and every other column type gets 0, so no
                 ' NULL is sent to the database.
@@ -96,6 +98,7 @@ Public Class SpecialTests
 
     Private Sub BtnDelete_Click(sender As System.Object, e As System.EventArgs) Handles BtnDelete.Click
 
+        If DGW1.CurrentRow Is Nothing OrElse DGW1.CurrentRow.IsNewRow OrElse IsDBNull(DGW1.CurrentRow.Cells(0).Value) Then Exit Sub
         Dim id As String = Str(DGW1.CurrentRow.Cells(0).Value)
         Query = "Delete from  `" & mdiform.ClientID & "`.`SpTests` where `ID`=@ID; "
         Try
@@ -119,7 +122,7 @@ Public Class SpecialTests
 
     Private Sub BtnAdd_Click(sender As System.Object, e As System.EventArgs) Handles BtnAdd.Click
         Dim test As String
-        test = InputBox("Please Enter Test Code to Add. ", MsgBoxStyle.Information, "")
+        test = InputBox("Please Enter Test Code to Add. ", "Add Test", "")
         ' InputBox returns an empty string on Cancel, so Cancel and an empty entry both skip the
         ' insert.
         If test <> "" Then
