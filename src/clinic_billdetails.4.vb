@@ -70,12 +70,12 @@ Partial Public Class Clinic_Billdetails
             ' line at 677. For example, 8 rows at 18 each take 144 units.
             If DGW1.RowCount < 6 Then
                 LineWidth = 25
-            ElseIf DGW1.RowCount > 6 And DGW1.RowCount < 10 Then
+            ElseIf DGW1.RowCount >= 6 And DGW1.RowCount < 10 Then
                 LineWidth = 18
-            ElseIf DGW1.RowCount > 10 And DGW1.RowCount < 30 Then
+            ElseIf DGW1.RowCount >= 10 And DGW1.RowCount < 30 Then
                 LineWidth = 15
             Else
-                LineWidth = 25
+                LineWidth = 15
             End If
 
             Dim lntestcount As Integer = 0
@@ -109,7 +109,7 @@ Partial Public Class Clinic_Billdetails
             strLine = 680
 
             e.Graphics.DrawString("Total", bFont, Brushes.Black, 320, strLine)
-            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(TxtTotal.Text, pFont).Width)), strLine)
+            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(TxtTotal.Text, bFont).Width)), strLine)
 
 
             ' With a discount, Discount and G.Total take the right column, so Advance and Balance
@@ -117,22 +117,22 @@ Partial Public Class Clinic_Billdetails
             ' takes the Else branch.
             If Val(TxtDiscount.Text) > 0 Then
                 e.Graphics.DrawString("Discount", bFont, Brushes.Black, 320, strLine + 20)
-                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(TxtDiscount.Text, pFont).Width)), strLine + 20)
+                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(TxtDiscount.Text, bFont).Width)), strLine + 20)
 
                 e.Graphics.DrawString("G.Total", bFont, Brushes.Black, 320, strLine + 40)
-                e.Graphics.DrawString(Gtotal.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(Gtotal.Text, pFont).Width)), strLine + 40)
+                e.Graphics.DrawString(Gtotal.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(Gtotal.Text, bFont).Width)), strLine + 40)
 
                 e.Graphics.DrawString("Advance", bFont, Brushes.Black, 100, strLine + 20)
-                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, CSng(280 - (e.Graphics.MeasureString(txtAdv.Text, pFont).Width)), strLine + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, CSng(280 - (e.Graphics.MeasureString(txtAdv.Text, bFont).Width)), strLine + 20)
 
                 e.Graphics.DrawString("Balance", bFont, Brushes.Black, 100, strLine + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, CSng(280 - (e.Graphics.MeasureString(TxtBalance.Text, pFont).Width)), strLine + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, CSng(280 - (e.Graphics.MeasureString(TxtBalance.Text, bFont).Width)), strLine + 40)
             Else
                 e.Graphics.DrawString("Advance", bFont, Brushes.Black, 320, strLine + 20)
-                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(txtAdv.Text, pFont).Width)), strLine + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(txtAdv.Text, bFont).Width)), strLine + 20)
 
                 e.Graphics.DrawString("Balance", bFont, Brushes.Black, 320, strLine + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(TxtBalance.Text, pFont).Width)), strLine + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(TxtBalance.Text, bFont).Width)), strLine + 40)
             End If
             ' This is set after all drawing, so every coordinate above is in the page's default
             ' unit.
