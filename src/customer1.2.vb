@@ -527,7 +527,7 @@ Partial Public Class customer1
     Private Sub DGW1_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGW1.CellEndEdit
 
         If DGW1.CurrentCell.ColumnIndex = 3 And DGW1.CurrentCell.RowIndex < DGW1.RowCount Then
-            If DGW1.CurrentCell.Value <> "" Then
+            If DGW1.CurrentCell.Value <> "" And IsNumeric(DGW1.CurrentCell.Value) Then
                 DGW1.CurrentCell.Value = FormatNumber(CDbl(DGW1.CurrentCell.Value), 2)
             Else
                 DGW1.CurrentCell.Value = "0.00"
@@ -541,6 +541,7 @@ Partial Public Class customer1
     End Sub
 
     Private Sub DGW1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DGW1.KeyDown
+        If DGW1.CurrentRow Is Nothing Then Exit Sub
 
         If e.KeyCode = Keys.Enter Then
             If DGW1.CurrentRow.Index = DGW1.Rows.Count - 1 Then
