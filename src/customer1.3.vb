@@ -105,7 +105,9 @@ Partial Public Class customer1
             adv = Convert.ToDecimal(txtAdv.Text) + Convert.ToDecimal(txtCard.Text)
             GTotal.Text = FormatNumber(CDbl(Trim(Str(Convert.ToDecimal(TxtTotal.Text) - discount))), 2)
             TxtBalance.Text = FormatNumber(CDbl(Trim(Str(Convert.ToDecimal(TxtTotal.Text) - discount - adv))), 2)
-
+        Else
+            GTotal.Text = "0.00"
+            TxtBalance.Text = "0.00"
         End If
     End Sub
     Private Sub TxtTests_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TxtTests.KeyDown
@@ -238,7 +240,7 @@ Partial Public Class customer1
         If e.KeyCode = Keys.Escape Then
             DgwTests.Visible = False
             TxtTests.Text = ""
-            ReposTestText(DGW1.Rows(DGW1.Rows.Count - 1).Index)
+            If DGW1.Rows.Count > 0 Then ReposTestText(DGW1.Rows(DGW1.Rows.Count - 1).Index) Else TxtTests.Focus()
         End If
         If e.KeyCode = Keys.Enter Then
             If FindDuplicateTests(DgwTests.CurrentRow.Cells(1).Value) = False Then
@@ -334,7 +336,7 @@ Partial Public Class customer1
         ' A rate edited in column 3 is reformatted and flows into the totals through the
         ' updateTotal call that follows.
         If DGW1.CurrentCell.ColumnIndex = 3 And DGW1.CurrentCell.RowIndex < DGW1.RowCount Then
-            DGW1.CurrentCell.Value = FormatNumber(CDbl(DGW1.CurrentCell.Value), 2)
+            If IsNumeric(DGW1.CurrentCell.Value) Then DGW1.CurrentCell.Value = FormatNumber(CDbl(DGW1.CurrentCell.Value), 2) Else DGW1.CurrentCell.Value = "0.00"
         End If
         updateTotal()
         updateBalance()
