@@ -92,6 +92,7 @@ Partial Public Class customer1
             Dim lMargin As Integer = mdiform.BillLeftMargin ' Initializing the lef margin
             ' adding the report header
             If mdiform.BillHeader = "yes" Then
+                tMargin = 20
                 Dim TitleX As Single = Convert.ToSingle(300 - e.Graphics.MeasureString("TEST REQUEST FORM", NFont).Width / 2)
                 e.Graphics.DrawString("TEST REQUEST FORM", NFont, Brushes.Black, lMargin + TitleX, tMargin)
                 e.Graphics.DrawLine(Pens.Black, lMargin + 20, tMargin + 30, lMargin + 560, tMargin + 30)
@@ -109,9 +110,9 @@ Partial Public Class customer1
                 CusGender = "Male"
             Else : CusGender = "Female"
             End If
-            If Val(Trim(CusAge.Text)) <> 0 Then : AgeText = Trim(CusAge.Text) : Else : AgeText = ""
+            If Val(Trim(CusAge.Text)) <> 0 Then : AgeText = Trim(CusAge.Text) & "Yrs" : Else : AgeText = ""
             End If
-            If Trim(CusMonth.Text) <> "" Then : MonthText = Trim(CusMonth.Text) : Else : MonthText = ""
+            If Trim(CusMonth.Text) <> "" Then : MonthText = " " & Trim(CusMonth.Text) : Else : MonthText = ""
             End If
             ' Val of a blank age is 0, so a blank age also sets IsChild.
             If Val(CusAge.Text) <= 10 Then IsChild = True
@@ -162,14 +163,18 @@ Partial Public Class customer1
         If mdiform.PrescriptionHeader = "yes" Then
             ' NFont is a field, so the bold FontSize+4 replacement used for lab names wider than
             ' 500 units stays in effect for later pages that draw with NFont.
-            ts = CSng(e.Graphics.MeasureString(mdiform.LabName.Replace("|", " "), NFont).Width) : If ts > 500 Then NFont = New Font(HFontName, FontSize + 4, FontStyle.Bold)
+            ts = CSng(e.Graphics.MeasureString(mdiform.LabName.Replace("|", " "), NFont).Width) : If ts > 500 Then NFont.Dispose() : NFont = New Font(HFontName, FontSize + 4, FontStyle.Bold)
             e.Graphics.DrawString(mdiform.LabName.Replace("|", " "), NFont, Brushes.Black, lMargin + Convert.ToSingle(292 - e.Graphics.MeasureString(mdiform.LabName.Replace("|", " "), NFont).Width / 2), tMargin)
             e.Graphics.DrawString(mdiform.LabAddress, pFont, Brushes.Black, lMargin + Convert.ToSingle(292 - e.Graphics.MeasureString(mdiform.LabAddress, pFont).Width / 2), tMargin + 25)
             e.Graphics.DrawString(mdiform.LabTel, pFont, Brushes.Black, lMargin + Convert.ToSingle(292 - (e.Graphics.MeasureString(mdiform.LabTel, pFont)).Width / 2), tMargin + 45)
         ElseIf mdiform.PrescriptionHeader = "image" Then
             ' The header image is stretched to 480 wide and tMargin+50 high. It is drawn only when
             ' Header is set.
-            SetHeaderNFooter() : If Not IsNothing(Header) Then : e.Graphics.DrawImage(Image.FromStream(Header), lMargin + 40, 20, 480, tMargin + 50) : End If
+            SetHeaderNFooter() : If Not IsNothing(Header) Then
+                Using HeaderImage As Image = Image.FromStream(Header)
+                    e.Graphics.DrawImage(HeaderImage, lMargin + 40, 20, 480, tMargin + 50)
+                End Using
+            End If
         Else : tMargin = Val(mdiform.BillTopMargin)
         End If
 
@@ -181,7 +186,11 @@ Partial Public Class customer1
                 e.Graphics.DrawString(mdiform.LabTime.Split("|")(1), sFont, Brushes.Black, lMargin + Convert.ToSingle(292 - (e.Graphics.MeasureString(mdiform.LabTime.Split("|")(1), sFont)).Width / 2), 760 - BMargin)
             End If
         ElseIf mdiform.PrescriptionFooter = "image" Then
-            SetHeaderNFooter() : If Not IsNothing(Footer) Then : e.Graphics.DrawImage(Image.FromStream(Footer), lMargin + 40, 740, 480, 50) : End If
+            SetHeaderNFooter() : If Not IsNothing(Footer) Then
+                Using FooterImage As Image = Image.FromStream(Footer)
+                    e.Graphics.DrawImage(FooterImage, lMargin + 40, 740, 480, 50)
+                End Using
+            End If
         Else : BMargin = Val(mdiform.BillBottomMargin)
         End If
 
