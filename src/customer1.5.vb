@@ -63,7 +63,7 @@ Partial Public Class customer1
             End If
             Dim month As String
             If (Trim(CusMonth.Text) <> "") Then
-                month = Trim(CusMonth.Text)
+                month = " " & Trim(CusMonth.Text)
             Else
                 month = ""
             End If
@@ -134,13 +134,13 @@ Partial Public Class customer1
                 e.Graphics.DrawString(mdiform.Advance, bFont, Brushes.Black, 80, stm + 60)
                 ' Commas are stripped because Val stops at the first comma: "1,200" would read as
                 ' 1. The amount paid is cash plus card.
-                e.Graphics.DrawString(FormatNumber(Val(txtAdv.Text.Replace(",", "")) + Val(txtCard.Text.Replace(",", "")), 2), bFont, Brushes.Black, 280 - e.Graphics.MeasureString(FormatNumber(Val(txtAdv.Text.Replace(",", "")) + Val(txtCard.Text.Replace(",", "")), 2), pFont).Width, stm + 60)
+                e.Graphics.DrawString(FormatNumber(Val(txtAdv.Text.Replace(",", "")) + Val(txtCard.Text.Replace(",", "")), 2), bFont, Brushes.Black, 280 - e.Graphics.MeasureString(FormatNumber(Val(txtAdv.Text.Replace(",", "")) + Val(txtCard.Text.Replace(",", "")), 2), bFont).Width, stm + 60)
                 e.Graphics.DrawString(mdiform.Balance, bFont, Brushes.Black, 80, stm + 80)
                 e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 280 - e.Graphics.MeasureString(TxtBalance.Text, bFont).Width, stm + 80)
                 stm = stm + 100
             Else
                 e.Graphics.DrawString("Advance", bFont, Brushes.Black, 80, stm + 20)
-                e.Graphics.DrawString(FormatNumber(Val(txtAdv.Text.Replace(",", "")) + Val(txtCard.Text.Replace(",", "")), 2), bFont, Brushes.Black, 280 - e.Graphics.MeasureString(FormatNumber(Val(txtAdv.Text.Replace(",", "")) + Val(txtCard.Text.Replace(",", "")), 2), pFont).Width, stm + 20)
+                e.Graphics.DrawString(FormatNumber(Val(txtAdv.Text.Replace(",", "")) + Val(txtCard.Text.Replace(",", "")), 2), bFont, Brushes.Black, 280 - e.Graphics.MeasureString(FormatNumber(Val(txtAdv.Text.Replace(",", "")) + Val(txtCard.Text.Replace(",", "")), 2), bFont).Width, stm + 20)
                 e.Graphics.DrawString("Balance", bFont, Brushes.Black, 80, stm + 40)
                 e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 280 - e.Graphics.MeasureString(TxtBalance.Text, bFont).Width, stm + 40)
                 stm = stm + 60
@@ -200,7 +200,7 @@ Partial Public Class customer1
             y = tMargin + 160
             If DGW1.RowCount < 6 Then
                 TotHt = 25
-            ElseIf DGW1.RowCount > 6 And DGW1.RowCount < 10 Then
+            ElseIf DGW1.RowCount >= 6 And DGW1.RowCount < 10 Then
                 TotHt = 18
             ElseIf DGW1.RowCount > 10 And DGW1.RowCount < 17 Then
                 TotHt = 15
@@ -219,7 +219,7 @@ Partial Public Class customer1
                 e.Graphics.DrawString(FormatNumber(DGW1.Rows(i).Cells(4).Value - DGW1.Rows(i).Cells(3).Value, 2), pFont, Brushes.Black, 670 - (e.Graphics.MeasureString(FormatNumber(DGW1.Rows(i).Cells(4).Value - DGW1.Rows(i).Cells(3).Value, 2), pFont)).Width, y)
                 e.Graphics.DrawString(DGW1.Rows(i).Cells(4).Value, pFont, Brushes.Black, 580 - (e.Graphics.MeasureString(DGW1.Rows(i).Cells(4).Value, pFont)).Width, y)
 
-                If count > 16 Then
+                If count > 16 And i < DGW1.RowCount - 1 Then
                     count = 0
                     StartTest = i + 1
                     e.HasMorePages = True
@@ -231,26 +231,26 @@ Partial Public Class customer1
             y = 470
             e.Graphics.DrawString(mdiform.Total, bFont, Brushes.Black, 430, y)
 
-            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtTotal.Text, pFont)).Width, y)
-            e.Graphics.DrawString(tMRate.Text, bFont, Brushes.Black, 580 - (e.Graphics.MeasureString(tMRate.Text, pFont)).Width, y)
-            e.Graphics.DrawString(FormatNumber(tMRate.Text - TxtTotal.Text, 2), bFont, Brushes.Black, 670 - (e.Graphics.MeasureString(FormatNumber(tMRate.Text - TxtTotal.Text, 2), pFont)).Width, y)
+            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtTotal.Text, bFont)).Width, y)
+            e.Graphics.DrawString(tMRate.Text, bFont, Brushes.Black, 580 - (e.Graphics.MeasureString(tMRate.Text, bFont)).Width, y)
+            e.Graphics.DrawString(FormatNumber(tMRate.Text - TxtTotal.Text, 2), bFont, Brushes.Black, 670 - (e.Graphics.MeasureString(FormatNumber(tMRate.Text - TxtTotal.Text, 2), bFont)).Width, y)
             If Val(TxtDiscount.Text) > 0 Then
                 e.Graphics.DrawString("Special Discount", bFont, Brushes.Black, 540, y + 20)
-                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtDiscount.Text, pFont)).Width, y + 20)
+                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtDiscount.Text, bFont)).Width, y + 20)
                 e.Graphics.DrawString(mdiform.GTotal, bFont, Brushes.Black, 430, y + 40)
-                e.Graphics.DrawString(GTotal.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(GTotal.Text, pFont)).Width, y + 40)
+                e.Graphics.DrawString(GTotal.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(GTotal.Text, bFont)).Width, y + 40)
                 e.Graphics.DrawString(mdiform.Advance, bFont, Brushes.Black, 150, y + 20)
-                e.Graphics.DrawString(Paid, bFont, Brushes.Black, 360 - (e.Graphics.MeasureString(Paid, pFont)).Width, y + 20)
+                e.Graphics.DrawString(Paid, bFont, Brushes.Black, 360 - (e.Graphics.MeasureString(Paid, bFont)).Width, y + 20)
                 e.Graphics.DrawString(mdiform.Balance, bFont, Brushes.Black, 150, y + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 360 - (e.Graphics.MeasureString(TxtBalance.Text, pFont)).Width, y + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 360 - (e.Graphics.MeasureString(TxtBalance.Text, bFont)).Width, y + 40)
 
                 e.Graphics.DrawLine(Pens.Black, 260, 460, 260, 540)
                 e.Graphics.DrawLine(Pens.Black, 380, 460, 380, 540)
             Else
                 e.Graphics.DrawString(mdiform.Advance, bFont, Brushes.Black, 430, y + 20)
-                e.Graphics.DrawString(Paid, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(Paid, pFont)).Width, y + 20)
+                e.Graphics.DrawString(Paid, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(Paid, bFont)).Width, y + 20)
                 e.Graphics.DrawString(mdiform.Balance, bFont, Brushes.Black, 430, y + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtBalance.Text, pFont)).Width, y + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, 750 - (e.Graphics.MeasureString(TxtBalance.Text, bFont)).Width, y + 40)
             End If
 
             If mdiform.PrintTechInBill.ToLower = "yes" Then
