@@ -19,7 +19,9 @@ Partial Public Class customer1
                 ' A lab name wider than 500 units replaces NFont with a bold font at FontSize + 4.
                 ' The replacement stays in effect for later pages.
                 If FontWidth > 500 Then
+                    Dim OldFont As Font = NFont
                     NFont = New Font(HFontName, FontSize + 4, FontStyle.Bold)
+                    If Not IsNothing(OldFont) Then OldFont.Dispose()
                 End If
                 cSize = e.Graphics.MeasureString(mdiform.LabName.Replace("|", " "), NFont)
                 ' Centres the text on x = lMargin + 292. For example, text 200 wide starts at
@@ -36,7 +38,9 @@ Partial Public Class customer1
             ElseIf mdiform.BillHeader = "image" Then
                 SetHeaderNFooter()
                 If Not IsNothing(Header) Then
-                    e.Graphics.DrawImage(System.Drawing.Image.FromStream(Header), lMargin + 40, 20, 480, tMargin + 50)
+                    Using HeaderImage As System.Drawing.Image = System.Drawing.Image.FromStream(Header)
+                        e.Graphics.DrawImage(HeaderImage, lMargin + 40, 20, 480, tMargin + 50)
+                    End Using
                 End If
             Else
                 ' Only this branch reads the configured top margin. With a text or image header,
@@ -56,7 +60,9 @@ Partial Public Class customer1
             ElseIf mdiform.BillFooter = "image" Then
                 SetHeaderNFooter()
                 If Not IsNothing(Footer) Then
-                    e.Graphics.DrawImage(System.Drawing.Image.FromStream(Footer), lMargin + 40, 740, 480, 50)
+                    Using FooterImage As System.Drawing.Image = System.Drawing.Image.FromStream(Footer)
+                        e.Graphics.DrawImage(FooterImage, lMargin + 40, 740, 480, 50)
+                    End Using
                 End If
             Else
                 BMargin = Val(mdiform.BillBottomMargin)
@@ -124,13 +130,13 @@ Partial Public Class customer1
             e.Graphics.DrawString(mdiform.Amount, bFont, Brushes.Black, lMargin + 440, tMargin + 145)
             e.Graphics.DrawLine(Pens.Black, lMargin + 40, tMargin + 170, lMargin + 520, tMargin + 170)
             Dim SN As Integer, count As Integer, height As Integer = tMargin + 160, lheight As Integer
-            ' Counts 7 to 9 use 18 units per row and 11 to 29 use 15. Every other count uses 25,
-            ' including 6, 10 and 30 or more.
+            ' Counts 7 to 9 use 18 units per row and 11 or more use 15. Every other count uses 25,
+            ' including 6 and 10.
             If DGW1.RowCount < 6 Then
                 lheight = 25
             ElseIf DGW1.RowCount > 6 And DGW1.RowCount < 10 Then
                 lheight = 18
-            ElseIf DGW1.RowCount > 10 And DGW1.RowCount < 30 Then
+            ElseIf DGW1.RowCount > 10 Then
                 lheight = 15
             Else
                 lheight = 25
@@ -146,9 +152,10 @@ Partial Public Class customer1
                 ' The amount is right-aligned so that it ends at x = lMargin + 500.
                 e.Graphics.DrawString(DGW1.Rows(count).Cells(3).Value, pFont, Brushes.Black, lMargin + 500 - e.Graphics.MeasureString(DGW1.Rows(count).Cells(3).Value, pFont).Width, height)
 
-                ' The break comes after the 31st row on the page. The next PrintPage call resumes
+                ' The break comes after the 31st row on the page, or when the next row would reach
+                ' the totals line at 677 - BMargin, if rows remain. The next PrintPage call resumes
                 ' at count + 1, and the totals below are still drawn on this page.
-                If SN > 30 Then
+                If (SN > 30 OrElse height + 2 * lheight > 677 - BMargin) And count < DGW1.RowCount - 1 Then
                     SN = 0
                     StartTest = count + 1
                     e.HasMorePages = True
@@ -159,26 +166,26 @@ Partial Public Class customer1
             e.Graphics.DrawLine(Pens.Black, lMargin + 40, 677 - BMargin, lMargin + 520, 677 - BMargin)
             height = 680 - BMargin
             e.Graphics.DrawString(mdiform.Total, bFont, Brushes.Black, lMargin + 320, height)
-            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, lMargin + 500 - e.Graphics.MeasureString(TxtTotal.Text, pFont).Width, height)
+            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, lMargin + 500 - e.Graphics.MeasureString(TxtTotal.Text, bFont).Width, height)
             ' With a discount, advance and balance move to a left column right-aligned at lMargin
             ' + 280. Without one, they take the discount and grand-total slots.
             If Val(TxtDiscount.Text) > 0 Then
                 e.Graphics.DrawString(mdiform.Discount, bFont, Brushes.Black, lMargin + 320, height + 20) 'Discount
-                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, lMargin + 500 - e.Graphics.MeasureString(TxtDiscount.Text, pFont).Width, height + 20) 'Discount
+                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, lMargin + 500 - e.Graphics.MeasureString(TxtDiscount.Text, bFont).Width, height + 20) 'Discount
                 e.Graphics.DrawString(mdiform.GTotal, bFont, Brushes.Black, lMargin + 320, height + 40)
-                e.Graphics.DrawString(GTotal.Text, bFont, Brushes.Black, lMargin + 500 - e.Graphics.MeasureString(GTotal.Text, pFont).Width, height + 40)
+                e.Graphics.DrawString(GTotal.Text, bFont, Brushes.Black, lMargin + 500 - e.Graphics.MeasureString(GTotal.Text, bFont).Width, height + 40)
                 e.Graphics.DrawString(mdiform.Advance, bFont, Brushes.Black, lMargin + 100, height + 20) 'Advance
                 ' Commas are stripped because Val stops at the first non-numeric character, so
                 ' "1,500" would read as 1. The printed advance is cash plus card with two
                 ' decimals: "1,500" plus "250" gives 1750.
-                e.Graphics.DrawString(FormatNumber(Val(txtAdv.Text.Replace(",", "")) + Val(txtCard.Text.Replace(",", "")), 2), bFont, Brushes.Black, lMargin + 280 - e.Graphics.MeasureString(FormatNumber(Val(txtAdv.Text.Replace(",", "")) + Val(txtCard.Text.Replace(",", "")), 2), pFont).Width, height + 20) 'Advance
+                e.Graphics.DrawString(FormatNumber(Val(txtAdv.Text.Replace(",", "")) + Val(txtCard.Text.Replace(",", "")), 2), bFont, Brushes.Black, lMargin + 280 - e.Graphics.MeasureString(FormatNumber(Val(txtAdv.Text.Replace(",", "")) + Val(txtCard.Text.Replace(",", "")), 2), bFont).Width, height + 20) 'Advance
                 e.Graphics.DrawString(mdiform.Balance, bFont, Brushes.Black, lMargin + 100, height + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, lMargin + 280 - e.Graphics.MeasureString(TxtBalance.Text, pFont).Width, height + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, lMargin + 280 - e.Graphics.MeasureString(TxtBalance.Text, bFont).Width, height + 40)
             Else
                 e.Graphics.DrawString(mdiform.Advance, bFont, Brushes.Black, lMargin + 320, height + 20) 'Advance
-                e.Graphics.DrawString(FormatNumber(Val(txtAdv.Text.Replace(",", "")) + Val(txtCard.Text.Replace(",", "")), 2), bFont, Brushes.Black, lMargin + 500 - e.Graphics.MeasureString(FormatNumber(Val(txtAdv.Text.Replace(",", "")) + Val(txtCard.Text.Replace(",", "")), 2), pFont).Width, height + 20) 'Advance
+                e.Graphics.DrawString(FormatNumber(Val(txtAdv.Text.Replace(",", "")) + Val(txtCard.Text.Replace(",", "")), 2), bFont, Brushes.Black, lMargin + 500 - e.Graphics.MeasureString(FormatNumber(Val(txtAdv.Text.Replace(",", "")) + Val(txtCard.Text.Replace(",", "")), 2), bFont).Width, height + 20) 'Advance
                 e.Graphics.DrawString(mdiform.Balance, bFont, Brushes.Black, lMargin + 320, height + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, lMargin + 500 - e.Graphics.MeasureString(TxtBalance.Text, pFont).Width, height + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, lMargin + 500 - e.Graphics.MeasureString(TxtBalance.Text, bFont).Width, height + 40)
             End If
             ' This setting is compared case-insensitively, unlike BillHeader and BillFooter, which
             ' must match exactly.
