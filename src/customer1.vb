@@ -13,12 +13,12 @@ Partial Public Class customer1
         Me.Top = 0
         pnlEdit.Left = 0
         pnlEdit.Top = 188
-        Me.DataGridView1.DefaultCellStyle.Font = New Font(Me.DataGridView1.DefaultCellStyle.Font.Size, Me.Font.Size.ToString("9"))
-        Me.DataGridView1.ColumnHeadersDefaultCellStyle.Font = New Font(Me.DataGridView1.ColumnHeadersDefaultCellStyle.Font.Size, Me.Font.Size.ToString("9"))
-        Me.DGW1.DefaultCellStyle.Font = New Font(Me.DGW1.DefaultCellStyle.Font.Size, Me.Font.Size.ToString("9"))
-        Me.DGW1.ColumnHeadersDefaultCellStyle.Font = New Font(Me.DGW1.ColumnHeadersDefaultCellStyle.Font.Size, Me.Font.Size.ToString("9"))
-        Me.DgwTests.DefaultCellStyle.Font = New Font(Me.DgwTests.DefaultCellStyle.Font.Size, Me.Font.Size.ToString("9"))
-        Me.DgwTests.ColumnHeadersDefaultCellStyle.Font = New Font(Me.DgwTests.ColumnHeadersDefaultCellStyle.Font.Size, Me.Font.Size.ToString("9"))
+        Me.DataGridView1.DefaultCellStyle.Font = New Font(Me.DataGridView1.DefaultCellStyle.Font.FontFamily, Me.Font.Size.ToString("9"))
+        Me.DataGridView1.ColumnHeadersDefaultCellStyle.Font = New Font(Me.DataGridView1.ColumnHeadersDefaultCellStyle.Font.FontFamily, Me.Font.Size.ToString("9"))
+        Me.DGW1.DefaultCellStyle.Font = New Font(Me.DGW1.DefaultCellStyle.Font.FontFamily, Me.Font.Size.ToString("9"))
+        Me.DGW1.ColumnHeadersDefaultCellStyle.Font = New Font(Me.DGW1.ColumnHeadersDefaultCellStyle.Font.FontFamily, Me.Font.Size.ToString("9"))
+        Me.DgwTests.DefaultCellStyle.Font = New Font(Me.DgwTests.DefaultCellStyle.Font.FontFamily, Me.Font.Size.ToString("9"))
+        Me.DgwTests.ColumnHeadersDefaultCellStyle.Font = New Font(Me.DgwTests.ColumnHeadersDefaultCellStyle.Font.FontFamily, Me.Font.Size.ToString("9"))
         ' Features "1" and "2" force showIpOp to "no", so this block must stay before the showIpOp
         ' check further down. Feature 3 leaves showIpOp unchanged, so that later check can still
         ' hide txtIP and lblIP again.
@@ -464,6 +464,7 @@ Partial Public Class customer1
 
     Private Sub SetHeaderNFooter()
         Query = "SELECT `Header`, `Footer` FROM `" & mdiform.ClientID & "`.`Client` WHERE `ID` ='A01';"
+        Dim retry As Boolean = False
         Try
             cn.Open()
             Dim cmd As New MySqlCommand(Query, cn)
@@ -478,10 +479,11 @@ Partial Public Class customer1
             End If
             cn.Close()
         Catch myerror As MySqlException
-            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+            If MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation) = DialogResult.Retry Then retry = True
         Finally
             cn.Dispose()
         End Try
+        If retry Then SetHeaderNFooter()
     End Sub
 
 End Class
