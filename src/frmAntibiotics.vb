@@ -64,6 +64,7 @@ Public Class frmAntibiotics
             ' A row left in edit (the grid's current row) keeps its change from da.Update until this ends it.
             BindingContext(DT).EndCurrentEdit()
             For Each r As DataRow In DT.Rows
+                If r.RowState = DataRowState.Deleted Then Continue For
                 For Each c As DataColumn In DT.Columns
                     ' Empty cells are saved as "" for text columns and 0 for all other columns.
                     If r.IsNull(c) Then
@@ -87,6 +88,7 @@ Public Class frmAntibiotics
     End Sub
 
     Private Sub BtnDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnDelete.Click
+        If DGW1.CurrentRow Is Nothing OrElse DGW1.CurrentRow.IsNewRow OrElse IsDBNull(DGW1.CurrentRow.Cells(0).Value) Then Exit Sub
         Dim SelectedID As String = Str(DGW1.CurrentRow.Cells(0).Value)
         Query = "Delete from  `" + mdiform.ClientID + "`.`Antibiotics` where `ID`=@ID; "
         Try
