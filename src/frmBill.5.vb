@@ -19,7 +19,9 @@ Partial Public Class FrmBill
                 sizeOfString = e.Graphics.MeasureString(mdiform.LabName.Replace("|", " "), NFont)
                 Pwidth = Convert.ToSingle(sizeOfString.Width)
                 If Pwidth > 500 Then
+                    Dim OldFont As Font = NFont
                     NFont = New Font(HFontName, FontSize + 4, FontStyle.Bold)
+                    If Not IsNothing(OldFont) Then OldFont.Dispose()
                 End If
                 sizeOfString = e.Graphics.MeasureString(mdiform.LabName.Replace("|", " "), NFont)
                 Pwidth = Convert.ToSingle(292 - (sizeOfString.Width / 2))
@@ -33,7 +35,9 @@ Partial Public Class FrmBill
             ElseIf mdiform.BillHeader = "image" Then
                 SetHeaderNFooter()
                 If Not IsNothing(Header) Then
-                    e.Graphics.DrawImage(Image.FromStream(Header), (LeftMargin + 40), 20, 480, tMargin + 50)
+                    Using HeaderImage As Image = Image.FromStream(Header)
+                        e.Graphics.DrawImage(HeaderImage, (LeftMargin + 40), 20, 480, tMargin + 50)
+                    End Using
                 End If
             Else
                 ' With no header, the top margin comes from settings. Val reads only a leading
@@ -52,7 +56,9 @@ Partial Public Class FrmBill
             ElseIf mdiform.BillFooter = "image" Then
                 SetHeaderNFooter()
                 If Not IsNothing(Footer) Then
-                    e.Graphics.DrawImage(Image.FromStream(Footer), (LeftMargin + 40), 740, 480, 50)
+                    Using FooterImage As Image = Image.FromStream(Footer)
+                        e.Graphics.DrawImage(FooterImage, (LeftMargin + 40), 740, 480, 50)
+                    End Using
                 End If
             Else
                 ' With no footer, the bottom margin comes from settings. Otherwise BMargin keeps
@@ -97,12 +103,12 @@ Partial Public Class FrmBill
             e.Graphics.DrawLine(Pens.Black, LeftMargin + 40, tMargin + 170, LeftMargin + 520, tMargin + 170)
             Dim y As Integer = tMargin + 160, rowCount As Integer, TestNo As Integer
             ' Row spacing depends on the number of tests: under 6 gives 25, 7 to 9 gives 18, and
-            ' 11 to 29 gives 15. Counts of exactly 6 or 10, or 30 and more, fall through to 25.
+            ' 11 and more gives 15. Counts of exactly 6 or 10 fall through to 25.
             If DGW1.RowCount < 6 Then
                 rowCount = 25
             ElseIf DGW1.RowCount > 6 And DGW1.RowCount < 10 Then
                 rowCount = 18
-            ElseIf DGW1.RowCount > 10 And DGW1.RowCount < 30 Then
+            ElseIf DGW1.RowCount > 10 Then
                 rowCount = 15
             Else
                 rowCount = 25
@@ -118,9 +124,9 @@ Partial Public Class FrmBill
                 ' The amount is right-aligned at LeftMargin + 500 by subtracting its measured
                 ' width.
                 e.Graphics.DrawString(DGW1.Rows(n).Cells(3).Value, pFont, Brushes.Black, (LeftMargin + 500) - e.Graphics.MeasureString(DGW1.Rows(n).Cells(3).Value, pFont).Width, y)
-                ' The page breaks after its 31st row. For example, starting at row 0, rows 0 to 30
-                ' are drawn and the next page starts at row 31.
-                If TestNo > 30 Then
+                ' The page breaks after its 31st row, or when the next row would reach the totals
+                ' line at 677 - BMargin, if rows remain; the next page starts at row n + 1.
+                If (TestNo > 30 OrElse y + 2 * rowCount > 677 - BMargin) AndAlso n < DGW1.RowCount - 1 Then
                     TestNo = 0
                     StartTest = n + 1
                     e.HasMorePages = True
@@ -132,23 +138,23 @@ Partial Public Class FrmBill
             e.Graphics.DrawLine(Pens.Black, LeftMargin + 40, 677 - BMargin, LeftMargin + 520, 677 - BMargin)
             y = 680 - BMargin
             e.Graphics.DrawString(mdiform.Total, bFont, Brushes.Black, LeftMargin + 320, y)
-            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, (LeftMargin + 500) - e.Graphics.MeasureString(TxtTotal.Text, pFont).Width, y)
+            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, (LeftMargin + 500) - e.Graphics.MeasureString(TxtTotal.Text, bFont).Width, y)
             ' When there is a discount, the discount and grand total take the right column.
             ' Advance and balance then move left and are right-aligned at LeftMargin + 280.
             If Val(TxtDiscount.Text) > 0 Then
                 e.Graphics.DrawString(mdiform.Discount, bFont, Brushes.Black, LeftMargin + 320, y + 20)
-                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, (LeftMargin + 500) - e.Graphics.MeasureString(TxtDiscount.Text, pFont).Width, y + 20)
+                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, (LeftMargin + 500) - e.Graphics.MeasureString(TxtDiscount.Text, bFont).Width, y + 20)
                 e.Graphics.DrawString(mdiform.GTotal, bFont, Brushes.Black, LeftMargin + 320, y + 40)
-                e.Graphics.DrawString(Gtotal.Text, bFont, Brushes.Black, (LeftMargin + 500) - e.Graphics.MeasureString(Gtotal.Text, pFont).Width, y + 40)
+                e.Graphics.DrawString(Gtotal.Text, bFont, Brushes.Black, (LeftMargin + 500) - e.Graphics.MeasureString(Gtotal.Text, bFont).Width, y + 40)
                 e.Graphics.DrawString(mdiform.Advance, bFont, Brushes.Black, LeftMargin + 100, y + 20)
-                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, (LeftMargin + 280) - e.Graphics.MeasureString(txtAdv.Text, pFont).Width, y + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, (LeftMargin + 280) - e.Graphics.MeasureString(txtAdv.Text, bFont).Width, y + 20)
                 e.Graphics.DrawString(mdiform.Balance, bFont, Brushes.Black, LeftMargin + 100, y + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, (LeftMargin + 280) - e.Graphics.MeasureString(TxtBalance.Text, pFont).Width, y + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, (LeftMargin + 280) - e.Graphics.MeasureString(TxtBalance.Text, bFont).Width, y + 40)
             Else
                 e.Graphics.DrawString(mdiform.Advance, bFont, Brushes.Black, LeftMargin + 320, y + 20)
-                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, (LeftMargin + 500) - e.Graphics.MeasureString(txtAdv.Text, pFont).Width, y + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, (LeftMargin + 500) - e.Graphics.MeasureString(txtAdv.Text, bFont).Width, y + 20)
                 e.Graphics.DrawString(mdiform.Balance, bFont, Brushes.Black, LeftMargin + 320, y + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, (LeftMargin + 500) - e.Graphics.MeasureString(TxtBalance.Text, pFont).Width, y + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, (LeftMargin + 500) - e.Graphics.MeasureString(TxtBalance.Text, bFont).Width, y + 40)
             End If
             If mdiform.PrintTechInBill.ToLower = "yes" Then e.Graphics.DrawString(mdiform.Technician, sFont, Brushes.Black, LeftMargin + 40, y + 55)
             e.Graphics.PageUnit = GraphicsUnit.Inch
@@ -169,7 +175,7 @@ Partial Public Class FrmBill
         ''' <summary>
         ''' CharSet Unicode makes these imports bind the wide-character spooler functions.
         ''' </summary>
-        <DllImport("winspool.drv", CharSet:=CharSet.Unicode)>
+        <DllImport("winspool.drv", CharSet:=CharSet.Unicode, SetLastError:=True)>
         Private Shared Function OpenPrinter(ByVal pPrinterName As String, ByRef phPrinter As IntPtr, ByVal pDefault As Int32) As Int64
         End Function
         <DllImport("winspool.drv", CharSet:=CharSet.Unicode)>
@@ -198,8 +204,8 @@ Partial Public Class FrmBill
             docInfo.OutputFile = Nothing
 
             ' The calls must run in this order, each End matching its Start. ClosePrinter releases
-            ' the handle opened here.
-            OpenPrinter(printerNameAsDescribedByPrintManager, nHandle, 0)
+            ' the handle opened here. A failed open raises a Win32Exception.
+            If (OpenPrinter(printerNameAsDescribedByPrintManager, nHandle, 0) And &HFFFFFFFFL) = 0 Then Throw New System.ComponentModel.Win32Exception(Marshal.GetLastWin32Error())
             ' Level 1 means the DOCINFO fields must stay in the order name, output file, data
             ' type.
             StartDocPrinter(nHandle, 1, docInfo)
