@@ -25,7 +25,8 @@ Partial Public Class frmDrBooking
             cn.Close()
 
         Catch myerror As MySqlException
-            ' On a database error the default "1" is still returned.
+            ' On a database error Nothing is returned.
+            NextTNO = Nothing
             MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning)
         Finally
             cn.Dispose()
@@ -52,9 +53,11 @@ Partial Public Class frmDrBooking
         End If
 
         Dim NextTocken As String = "1"
-        ' The token is computed on every save, but only the INSERT uses @TNO. Updates keep the
-        ' booking's existing token.
-        NextTocken = GetNextTocken(lblDID.Text, dtVDate.Value.ToString("dd-MMM-yyyy"))
+        ' The token is computed on every save. The INSERT uses @TNO; the reschedule UPDATE takes it
+        ' only when the day or doctor changes, otherwise (and in a patient-only update) the booking
+        ' keeps its token.
+        NextTocken = GetNextTocken(lblDID.Text, dtVDate.Value.ToString("dd-MMM-yyyy", System.Globalization.CultureInfo.InvariantCulture))
+        If NextTocken Is Nothing Then Exit Sub
         ' A filled token box means an existing booking, updated by lblBookingID. With chkToken
         ' checked only the patient changes. Otherwise the date, doctor and fee change.
         If txtTocken.Text <> "" Then
@@ -64,7 +67,7 @@ Partial Public Class frmDrBooking
                 Query = Query & " WHERE `ID` = @ID;"
             Else
                 CusName.Enabled = False
-                Query = "UPDATE `" & mdiform.ClientID & "`.`dbooking` SET `Date` =@Date, `DID`= @DID, `Fees`= @Fees"
+                Query = "UPDATE `" & mdiform.ClientID & "`.`dbooking` SET `TNO` = IF(date(`Date`) = date(@Date) AND `DID` = @DID, `TNO`, @TNO), `Date` =@Date, `DID`= @DID, `Fees`= @Fees"
                 Query = Query & " WHERE `ID` = @ID;"
             End If
             ' The log entry (110 update, 109 insert) is written before the statement runs,
@@ -78,8 +81,7 @@ Partial Public Class frmDrBooking
         Try
             cn.Open()
             Dim sqlcomm As New MySqlCommand(Query, cn)
-            ' The picker's time is stored as well, and btnCancel_Click matches on this same full
-            ' value.
+            ' The picker's time is stored as well.
             sqlcomm.Parameters.AddWithValue("@Date", Format(dtVDate.Value, "yyyy-MM-dd H:mm:ss"))
             sqlcomm.Parameters.AddWithValue("@TNO", NextTocken)
             sqlcomm.Parameters.AddWithValue("@CName", CusName.Text)
@@ -143,14 +145,15 @@ Partial Public Class frmDrBooking
     End Sub
 
     Private Sub btnCancel_Click(sender As System.Object, e As System.EventArgs) Handles btnCancel.Click
-        ' The row is matched on the picker's full date-time and the token. limit 1 removes at most
-        ' one row.
-        Query = "DELETE FROM `" & mdiform.ClientID & "`.`dbooking` WHERE `Date` =@Date and `TNO`= @TNO limit 1"
+        ' The row is matched on the shown booking ID. limit 1 removes at most one row.
+        If lblBookingID.Text = "" Or txtTocken.Text = "" Then Exit Sub
+        Query = "DELETE FROM `" & mdiform.ClientID & "`.`dbooking` WHERE `ID` =@ID limit 1"
         Try
             cn.Open()
             Dim sqlcomm As New MySqlCommand(Query, cn)
             sqlcomm.Parameters.AddWithValue("@Date", Format(dtVDate.Value, "yyyy-MM-dd H:mm:ss"))
             sqlcomm.Parameters.AddWithValue("@TNO", txtTocken.Text)
+            sqlcomm.Parameters.AddWithValue("@ID", lblBookingID.Text)
             Dim response As Integer = sqlcomm.ExecuteNonQuery
 
             If response > 0 Then
@@ -335,6 +338,7 @@ Partial Public Class frmDrBooking
     Private Sub SetHeaderNFooter()
         ' Header and footer images come from the client row 'A01'.
         Query1 = "SELECT `Header`, `Footer` FROM `" & mdiform.ClientID & "`.`Client` WHERE `ID` ='A01';"
+        Dim retry As Boolean = False
         Try
             cn1.Open()
             Dim sqlcomm As New MySqlCommand(Query1, cn1)
@@ -361,10 +365,11 @@ Partial Public Class frmDrBooking
             End If
             cn1.Close()
         Catch myerror As MySqlException
-            MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning)
+            If MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning) = DialogResult.Retry Then retry = True
         Finally
             cn1.Dispose()
         End Try
+        If retry Then SetHeaderNFooter()
     End Sub
 
     Private Sub PrintHeader(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
@@ -372,7 +377,9 @@ Partial Public Class frmDrBooking
         If Not IsNothing(Header) Then
             ' The image is stretched to 820 wide and tMargin − 20 high, so tMargin must exceed 20
             ' or the height is zero or negative.
-            e.Graphics.DrawImage(Drawing.Image.FromStream(Header), 0, 0, 820, tMargin - 20)
+            Using img As Drawing.Image = Drawing.Image.FromStream(Header)
+                e.Graphics.DrawImage(img, 0, 0, 820, tMargin - 20)
+            End Using
         Else
             Dim NX As Single
             ' Without a header image, the lab details are centred on x = 420. Pipes in the lab
@@ -391,7 +398,9 @@ Partial Public Class frmDrBooking
         'Print Footer
         If Not IsNothing(Footer) Then
             ' The footer image occupies the bottom BMargin units above y = 1140.
-            e.Graphics.DrawImage(Drawing.Image.FromStream(Footer), 0, 1140 - BMargin, 820, BMargin)
+            Using img As Drawing.Image = Drawing.Image.FromStream(Footer)
+                e.Graphics.DrawImage(img, 0, 1140 - BMargin, 820, BMargin)
+            End Using
         Else
             Dim NX As Single
             ' Only the text of LabTime before its first "|" is printed.
