@@ -12,7 +12,7 @@ Partial Public Class FrmMultiTests
             ' afterwards, so they hold whatever the save handler left in them.
             btnSavePDF.PerformClick()
             SaveOnly = True
-            If LocEmail <> "" Then
+            If LocEmail <> "" And PDFFileName <> "" Then
                 StatusPanel.Visible = True
                 StatusPanel.BringToFront()
                 ' Refresh paints the panel before the synchronous Send blocks the UI thread.

@@ -63,6 +63,7 @@ Partial Public Class FrmMultiTests
                 For Each itemChecked In lstBills.CheckedItems
                     ' The bill number is the list entry's text up to the first space.
                     ThisBillNo = itemChecked.ToString.Split(" ")(0)
+                    PageNo = 0
                     Dim sqlConn As MySqlConnection = New MySqlConnection("server=" & mdiform.IPAddress & ";Port=" & mdiform.MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD;database=labsoft_out")
                     Try
                         sqlConn.Open()
@@ -90,11 +91,15 @@ Partial Public Class FrmMultiTests
                                     ' The header fills the top band down to TMargin - 15. The
                                     ' footer starts at 850 - BMargin and is BMargin tall, so with
                                     ' BMargin = 60 it runs from 790 to 850.
-                                    gfx.DrawImage(Image.FromStream(Header), 0, 0, 600, TMargin - 15)
+                                    Using hImg As Image = Image.FromStream(Header)
+                                        gfx.DrawImage(hImg, 0, 0, 600, TMargin - 15)
+                                    End Using
 
                                 End If
                                 If Not IsNothing(Footer) Then
-                                    gfx.DrawImage(Image.FromStream(Footer), 0, 850 - BMargin, 600, BMargin)
+                                    Using fImg As Image = Image.FromStream(Footer)
+                                        gfx.DrawImage(fImg, 0, 850 - BMargin, 600, BMargin)
+                                    End Using
                                 End If
                             End If
 
@@ -145,14 +150,16 @@ Partial Public Class FrmMultiTests
                                 If rr("Next") = "NewPage" Or YPos > 740 - BMargin Then
                                     gfx.DrawImage(My.Resources.a_velnozo_sign, 450, 720, 120, 40)
                                     If Not IsNothing(TechSign) Then
-                                        gfx.DrawImage(Image.FromStream(TechSign), 25, 700, 100, 55)
+                                        Using sImg As Image = Image.FromStream(TechSign)
+                                            gfx.DrawImage(sImg, 25, 700, 100, 55)
+                                        End Using
 
                                     End If
 
                                     ' Because + binds tighter than & in VB, this prints "Page " &
                                     ' (PageNo + 1). Numbers are drawn only when a break closes a
-                                    ' page, and PageNo is declared outside the bill loop, so
-                                    ' numbering continues from one bill's report into the next.
+                                    ' page, and PageNo is reset for each bill, so each bill's
+                                    ' report numbers its pages from 1.
                                     gfx.DrawString("Page " & PageNo + 1, f8, XBrushes.Black, Convert.ToSingle(gfx.PageSize.Width / 2 - gfx.MeasureString("Page " & PageNo + 1, f8).Width / 2), 860 - BMargin)
                                     page = document.AddPage
                                     SectionName = ""
@@ -162,11 +169,15 @@ Partial Public Class FrmMultiTests
                                     If ShowHead = True Then
                                         SetHeaderNFooter()
                                         If Not IsNothing(Header) Then
-                                            gfx.DrawImage(Image.FromStream(Header), 0, 0, 600, TMargin - 15)
+                                            Using hImg As Image = Image.FromStream(Header)
+                                                gfx.DrawImage(hImg, 0, 0, 600, TMargin - 15)
+                                            End Using
 
                                         End If
                                         If Not IsNothing(Footer) Then
-                                            gfx.DrawImage(Image.FromStream(Footer), 0, 850 - BMargin, 600, BMargin)
+                                            Using fImg As Image = Image.FromStream(Footer)
+                                                gfx.DrawImage(fImg, 0, 850 - BMargin, 600, BMargin)
+                                            End Using
                                         End If
                                     End If
                                     gfx.DrawString("Ref. Number", f8b, XBrushes.Black, 35, +TMargin + 54)
@@ -229,7 +240,7 @@ Partial Public Class FrmMultiTests
                                             Next
 
 
-                                            YPos = YPos + 15
+                                            YPos = YPos + intrr * 15
                                             ALMaxH = AllHei + intrr * 15 + 10
                                         End If
 
@@ -321,7 +332,7 @@ Partial Public Class FrmMultiTests
                                             intrr = intrr + 1
                                         Next
 
-                                        YPos = YPos + 15
+                                        YPos = YPos + intrr * 15
                                         ALMaxH = AllHei + intrr * 15 + 10
                                     End If
                                     YPos = YPos + 10
@@ -332,7 +343,9 @@ Partial Public Class FrmMultiTests
                             End While
                             gfx.DrawImage(My.Resources.a_velnozo_sign, 450, 720, 120, 40)
                             If Not IsNothing(TechSign) Then
-                                gfx.DrawImage(Image.FromStream(TechSign), 25, 700, 100, 55)
+                                Using sImg As Image = Image.FromStream(TechSign)
+                                    gfx.DrawImage(sImg, 25, 700, 100, 55)
+                                End Using
 
                             End If
 
@@ -345,11 +358,18 @@ Partial Public Class FrmMultiTests
 
                         MsgBox(Exp.Message)
 
+                    Finally
+                        sqlConn.Dispose()
                     End Try
 
                 Next
             Finally
             End Try
+            If document.PageCount = 0 Then
+                PDFFileName = ""
+                MsgBox("No Results To Save")
+                Exit Sub
+            End If
             ' When SaveOnly is False the file goes to the program folder and is not opened.
             ' Otherwise it goes to the desktop and is opened in the default viewer.
             If SaveOnly = False Then

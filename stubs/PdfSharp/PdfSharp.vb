@@ -26,6 +26,12 @@ Namespace PdfSharp.Pdf
             End Get
         End Property
 
+        Public ReadOnly Property PageCount As Integer
+            Get
+                Return Core.PageCount
+            End Get
+        End Property
+
         Public Function AddPage() As PdfPage
             Return New PdfPage With {.Core = Core.AddPage()}
         End Function
