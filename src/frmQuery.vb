@@ -33,8 +33,9 @@ Public Class frmQuery
         DT.Columns.Clear()
         DGW1.DataSource = Nothing
 
-        If limit > 0 Then
-            Query = txtQuery.Text & " limit " & limit
+        Dim baseQuery As String = txtQuery.Text.Trim().TrimEnd(";"c).TrimEnd()
+        If limit > 0 AndAlso Not Regex.IsMatch(baseQuery, "\blimit\b", RegexOptions.IgnoreCase) Then
+            Query = baseQuery & " limit " & limit
         Else
             Query = txtQuery.Text
         End If
@@ -78,7 +79,7 @@ Public Class frmQuery
     End Sub
 
     Private Sub btnRUN_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRUN.Click
-        If txtQuery.Text.ToLower.Contains("delete") Or txtQuery.Text.ToLower.Contains("insert") Or txtQuery.Text.ToLower.Contains("update") Or txtQuery.Text.ToLower.Contains("drop") Or txtQuery.Text.ToLower.Contains("alter") Or txtQuery.Text.ToLower.Contains("add") Then
+        If Regex.IsMatch(txtQuery.Text, "(?<![A-Za-z_$])(delete|insert|update|drop|alter|add)(?![A-Za-z0-9_$])", RegexOptions.IgnoreCase) Then
             MsgBox("You Cannot use keywords like Delete, Insert, Update, Drop, Alter or Add", vbInformation)
         Else
             RunQuery(CInt(Val(txtLimit.Text)))
@@ -120,7 +121,7 @@ Public Class frmQuery
 
 
     Private Sub btnExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExport.Click
-        Dim ExcelPack As New OfficeOpenXml.ExcelPackage
+        Using ExcelPack As New OfficeOpenXml.ExcelPackage
         With ExcelPack.Workbook.Properties
             .Author = "Example Vendor"
             .Title = "EXPORTED Numbers"
@@ -165,5 +166,6 @@ Public Class frmQuery
 
 
         End If
+        End Using
     End Sub
 End Class
