@@ -58,6 +58,7 @@ Partial Public Class mdiform
 
         CBCcn = New MySqlConnection("server=" & IPAddress & ";Port=" & MySQLPort & ";user id=laboratory;password=YOUR_DB_PASSWORD")
         Query = "SELECT * FROM `" & ClientID & "`.`Settings` ;"
+        Dim RetryLoad As Boolean = False
         Try
             cn.Open()
             Dim cmd As MySqlCommand
@@ -88,11 +89,11 @@ Partial Public Class mdiform
                         ElseIf Trim(read("Item")) = "EntryStart" Then
                             CusStart = Trim(read("Value"))
                         ElseIf Trim(read("Item")) = "Screen Lock Interval" Then
-                            ' Minutes are scaled by 100000 ms, so a value of 3 gives 300000 ms
-                            ' (five minutes). A value below 1 makes Timer.Interval raise
+                            ' Minutes are scaled by 60000 ms, so a value of 3 gives 180000 ms
+                            ' (three minutes). A value of 0 or less makes Timer.Interval raise
                             ' ArgumentOutOfRangeException. That exception is not a MySqlException,
                             ' so it leaves this method after the Finally block runs.
-                            Timer1.Interval = Trim(read("Value")) * 100000
+                            Timer1.Interval = Trim(read("Value")) * 60000
                         ElseIf Trim(read("Item")) = "AutoRecieve" Then
                             AutoRecieve = Trim(read("Value"))
                         ElseIf Trim(read("Item")) = "PrintLock" Then
@@ -562,10 +563,10 @@ Partial Public Class mdiform
             If Clinic = "clinic only" Then
                 read.Close()
                 ' Only rows whose date, formatted by MySQL as %d-%b-%Y, equals the calendar date
-                ' formatted as dd-MMM-yyyy are returned. The two month abbreviations match only
-                ' when the current culture writes English month names. %h is the 12-hour clock
+                ' formatted as dd-MMM-yyyy are returned. The calendar date uses the invariant
+                ' culture so its English month names match MySQL's. %h is the 12-hour clock
                 ' with no AM/PM, so 14:30 shows as 02:30.
-                Query = "SELECT  BillNo, Name,Age,Status, date_format(`Date`,_utf8'%h:%i') as Time FROM `" & ClientID & "`.`clinic_dayview` where  date_format(`Date`, _utf8'%d-%b-%Y')='" & Calendar1.SelectionRange.Start.Date.ToString("dd-MMM-yyyy") & " ' "
+                Query = "SELECT  BillNo, Name,Age,Status, date_format(`Date`,_utf8'%h:%i') as Time FROM `" & ClientID & "`.`clinic_dayview` where  date_format(`Date`, _utf8'%d-%b-%Y')='" & Calendar1.SelectionRange.Start.Date.ToString("dd-MMM-yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' "
                 cmd = New MySqlCommand(Query, cn)
                 read = cmd.ExecuteReader
                 ' The grid is cleared even when the day has no rows. In that case LblStatus is not
@@ -619,7 +620,7 @@ Partial Public Class mdiform
                 read.Close()
                 ' This is the same listing as the clinic branch, but it reads the DayView table.
                 ' Any change to the status colours must be made in both branches.
-                Query = "SELECT  BillNo, Name,Age,Status, date_format(`Date`,_utf8'%h:%i') as Time FROM `" & ClientID & "`.`DayView` where  date_format(`Date`, _utf8'%d-%b-%Y')='" & Calendar1.SelectionRange.Start.Date.ToString("dd-MMM-yyyy") & " ' "
+                Query = "SELECT  BillNo, Name,Age,Status, date_format(`Date`,_utf8'%h:%i') as Time FROM `" & ClientID & "`.`DayView` where  date_format(`Date`, _utf8'%d-%b-%Y')='" & Calendar1.SelectionRange.Start.Date.ToString("dd-MMM-yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' "
                 cmd = New MySqlCommand(Query, cn)
                 read = cmd.ExecuteReader
                 DGW1.Rows.Clear()
@@ -679,15 +680,20 @@ Partial Public Class mdiform
                 MsgBox("Please open the Software again")
                 End
             Else
-                ' For other database errors the message is shown and the method carries on, using
-                ' only the settings read before the error.
-                MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning)
+                ' For other database errors the message is shown. Retry runs this method again
+                ' once this connection is released; Cancel carries on with only the settings read
+                ' before the error.
+                RetryLoad = (MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning) = DialogResult.Retry)
             End If
         Finally
             ' Runs on success and on error, so the connection is released either way. cn is
             ' created anew at the start of every call, so disposing it here is expected.
             cn.Dispose()
         End Try
+        If RetryLoad Then
+            LoadSettings()
+            Return
+        End If
 
         ' Removes the default highlight left on the first row after the grid is refilled.
         DGW1.ClearSelection()
