@@ -19,6 +19,7 @@ Partial Public Class mdiform
         ' space, so a TechID of 7 is sent as ' 7' inside quotes.
         LogQuery = "INSERT INTO  `" + ClientID + "`.`Logs`(`Item`,`Date`,`TechId`,`Trans`)" & _
                 "VALUES(@Item,'" & Format(Now, "yyyy/MM/dd HH:mm:ss") & "','" & Str(TechID) & "','" & Str(Trans) & "')"
+        Dim RetryLog As Boolean = False
         Try
             LogCn.Open()
             Dim LogCMD As New MySqlCommand(LogQuery, LogCn)
@@ -34,14 +35,17 @@ Partial Public Class mdiform
             End If
             LogCn.Close()
         Catch er As MySql.Data.MySqlClient.MySqlException
-            ' Only MySqlException is caught here; any other exception reaches the caller. The
-            ' pressed button is not read, so the sub returns either way.
-            MessageBox.Show("Cannot connect to database: " & er.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning)
+            ' Only MySqlException is caught here; any other exception reaches the caller. Pressing
+            ' Retry writes the entry again once this connection has been released.
+            RetryLog = (MessageBox.Show("Cannot connect to database: " & er.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning) = DialogResult.Retry)
         Finally
             ' Runs even when Open or ExecuteNonQuery throws, so the connection is released on
             ' every path.
             LogCn.Dispose()
         End Try
+        If RetryLog Then
+            UpdateLog(Item, TechID, Trans)
+        End If
     End Sub
 
     ''' <summary>A key or mouse message restarts the screen-lock timer.</summary>
@@ -230,7 +234,7 @@ Partial Public Class mdiform
         Try
             cn1.Open()
             Dim cmd As New MySqlCommand(Query1, cn1)
-            cmd.Parameters.AddWithValue("@Day", Calendar1.SelectionRange.Start.ToString("yyyy-MM-dd"))
+            cmd.Parameters.AddWithValue("@Day", Calendar1.SelectionRange.Start.ToString("yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture))
             read1 = cmd.ExecuteReader
             DGW1.Rows.Clear()
             Dim Remark As String
@@ -533,7 +537,7 @@ Partial Public Class mdiform
             cn.Open()
             Dim cmd As New MySqlCommand(Query, cn)
             read = cmd.ExecuteReader
-            Dim xlApp As New OfficeOpenXml.ExcelPackage
+            Using xlApp As New OfficeOpenXml.ExcelPackage
             xlApp.Workbook.Properties.Title = "PRICE LIST"
             xlApp.Workbook.Properties.Created = Date.Now
             Dim xlWorkSheet1 As OfficeOpenXml.ExcelWorksheet = xlApp.Workbook.Worksheets.Add("Price List")
@@ -569,6 +573,7 @@ Partial Public Class mdiform
                     MsgBox("No File Name Selected")
                 End If
             End If
+            End Using
             cn.Close()
         Catch myerror As MySqlException
             MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning)
