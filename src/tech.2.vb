@@ -65,11 +65,15 @@ Partial Public Class tech
                     ' The header image fills the top band and stops 15 points above TMargin,
                     ' where the patient block begins. Example: TMargin 130 gives an image 115
                     ' points high.
-                    gfx.DrawImage(Image.FromStream(Header), 0, 0, 600, TMargin - 15)
+                    Using headImg As Image = Image.FromStream(Header)
+                        gfx.DrawImage(headImg, 0, 0, 600, TMargin - 15)
+                    End Using
                 End If
                 If Not IsNothing(Footer) Then
                     ' The footer image is BMargin high, with its bottom edge at 850.
-                    gfx.DrawImage(Image.FromStream(Footer), 0, 850 - BMargin, 600, BMargin)
+                    Using footImg As Image = Image.FromStream(Footer)
+                        gfx.DrawImage(footImg, 0, 850 - BMargin, 600, BMargin)
+                    End Using
                 End If
             End If
 
@@ -324,7 +328,9 @@ Partial Public Class tech
                                 ' prints no signatures.
                                 If mdiform.PrintTechDetails = "endofpage" Then
                                     If Not IsNothing(LeftSignature) Then
-                                        gfx.DrawImage(Image.FromStream(LeftSignature), LMargin + mdiform.PDFTestPosition, 770 - BMargin, 100, 55)
+                                        Using SignImage As Image = Image.FromStream(LeftSignature)
+                                            gfx.DrawImage(SignImage, LMargin + mdiform.PDFTestPosition, 770 - BMargin, 100, 55)
+                                        End Using
                                         ' When the details hold more than one line they must
                                         ' hold at least three, because part 2 is read. A
                                         ' single-line value prints the image alone.
@@ -348,7 +354,9 @@ Partial Public Class tech
                                         ' The middle signature sits at a fixed LMargin + 205,
                                         ' unlike the technician signature, which moves with
                                         ' tPos.
-                                        gfx.DrawImage(Image.FromStream(MidSignature), LMargin + 205, 770 - BMargin, 100, 55)
+                                        Using SignImage As Image = Image.FromStream(MidSignature)
+                                            gfx.DrawImage(SignImage, LMargin + 205, 770 - BMargin, 100, 55)
+                                        End Using
                                         If MidDetails.Split(vbCr).Count > 1 Then
                                             If mdiform.PrintTechBold = "yes" Then
                                                 gfx.DrawString(MidDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + 205, 825 - BMargin)
@@ -362,7 +370,9 @@ Partial Public Class tech
                                         End If
                                     End If
                                     If Not IsNothing(TechSign) Then
-                                        gfx.DrawImage(Image.FromStream(TechSign), tPos, 770 - BMargin, 100, 55)
+                                        Using SignImage As Image = Image.FromStream(TechSign)
+                                            gfx.DrawImage(SignImage, tPos, 770 - BMargin, 100, 55)
+                                        End Using
                                         If TechDetails.Split(vbCr).Count > 1 Then
                                             If mdiform.PrintTechBold = "yes" Then
                                                 gfx.DrawString(TechDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, tPos, 825 - BMargin)
@@ -377,7 +387,9 @@ Partial Public Class tech
                                     End If
                                 ElseIf mdiform.PrintTechDetails = "aftertests" Then
                                     If Not IsNothing(LeftSignature) Then
-                                        gfx.DrawImage(Image.FromStream(LeftSignature), LMargin + mdiform.PDFTestPosition, topos + 30, 100, 55)
+                                        Using SignImage As Image = Image.FromStream(LeftSignature)
+                                            gfx.DrawImage(SignImage, LMargin + mdiform.PDFTestPosition, topos + 30, 100, 55)
+                                        End Using
                                         If LeftDetails.Split(vbCr).Count > 1 Then
                                             If mdiform.PrintTechBold = "yes" Then
                                                 gfx.DrawString(LeftDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + mdiform.PDFTestPosition, topos + 85)
@@ -392,7 +404,9 @@ Partial Public Class tech
                                         End If
                                     End If
                                     If Not IsNothing(MidSignature) Then
-                                        gfx.DrawImage(Image.FromStream(MidSignature), LMargin + 205, topos + 30, 100, 55)
+                                        Using SignImage As Image = Image.FromStream(MidSignature)
+                                            gfx.DrawImage(SignImage, LMargin + 205, topos + 30, 100, 55)
+                                        End Using
                                         If MidDetails.Split(vbCr).Count > 1 Then
 
                                             If mdiform.PrintTechBold = "yes" Then
@@ -407,7 +421,9 @@ Partial Public Class tech
                                         End If
                                     End If
                                     If Not IsNothing(TechSign) Then
-                                        gfx.DrawImage(Image.FromStream(TechSign), tPos, topos + 30, 100, 55)
+                                        Using SignImage As Image = Image.FromStream(TechSign)
+                                            gfx.DrawImage(SignImage, tPos, topos + 30, 100, 55)
+                                        End Using
                                         If TechDetails.Split(vbCr).Count > 1 Then
                                             If mdiform.PrintTechBold = "yes" Then
                                                 gfx.DrawString(TechDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, tPos, topos + 85)
@@ -446,7 +462,9 @@ Partial Public Class tech
 
                                 If mdiform.PrintTechDetails = "endofpage" Then
                                     If Not IsNothing(LeftSignature) Then
-                                        gfx.DrawImage(Image.FromStream(LeftSignature), LMargin + mdiform.PDFTestPosition, 770 - BMargin, 100, 55)
+                                        Using SignImage As Image = Image.FromStream(LeftSignature)
+                                            gfx.DrawImage(SignImage, LMargin + mdiform.PDFTestPosition, 770 - BMargin, 100, 55)
+                                        End Using
                                         If LeftDetails.Split(vbCr).Count > 1 Then
                                             If mdiform.PrintTechBold = "yes" Then
                                                 gfx.DrawString(LeftDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + mdiform.PDFTestPosition, 825 - BMargin)
@@ -461,7 +479,9 @@ Partial Public Class tech
                                         End If
                                     End If
                                     If Not IsNothing(MidSignature) Then
-                                        gfx.DrawImage(Image.FromStream(MidSignature), LMargin + 205, 770 - BMargin, 100, 55)
+                                        Using SignImage As Image = Image.FromStream(MidSignature)
+                                            gfx.DrawImage(SignImage, LMargin + 205, 770 - BMargin, 100, 55)
+                                        End Using
                                         If MidDetails.Split(vbCr).Count > 1 Then
                                             If mdiform.PrintTechBold = "yes" Then
                                                 gfx.DrawString(MidDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + 205, 825 - BMargin)
@@ -475,7 +495,9 @@ Partial Public Class tech
                                         End If
                                     End If
                                     If Not IsNothing(TechSign) Then
-                                        gfx.DrawImage(Image.FromStream(TechSign), tPos, 770 - BMargin, 100, 55)
+                                        Using SignImage As Image = Image.FromStream(TechSign)
+                                            gfx.DrawImage(SignImage, tPos, 770 - BMargin, 100, 55)
+                                        End Using
                                         If TechDetails.Split(vbCr).Count > 1 Then
                                             If mdiform.PrintTechBold = "yes" Then
                                                 gfx.DrawString(TechDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, tPos, 825 - BMargin)
@@ -490,7 +512,9 @@ Partial Public Class tech
                                     End If
                                 ElseIf mdiform.PrintTechDetails = "aftertests" Then
                                     If Not IsNothing(LeftSignature) Then
-                                        gfx.DrawImage(Image.FromStream(LeftSignature), LMargin + mdiform.PDFTestPosition, topos + 30, 100, 55)
+                                        Using SignImage As Image = Image.FromStream(LeftSignature)
+                                            gfx.DrawImage(SignImage, LMargin + mdiform.PDFTestPosition, topos + 30, 100, 55)
+                                        End Using
                                         If LeftDetails.Split(vbCr).Count > 1 Then
                                             If mdiform.PrintTechBold = "yes" Then
                                                 gfx.DrawString(LeftDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + mdiform.PDFTestPosition, topos + 85)
@@ -505,7 +529,9 @@ Partial Public Class tech
                                         End If
                                     End If
                                     If Not IsNothing(MidSignature) Then
-                                        gfx.DrawImage(Image.FromStream(MidSignature), LMargin + 205, topos + 30, 100, 55)
+                                        Using SignImage As Image = Image.FromStream(MidSignature)
+                                            gfx.DrawImage(SignImage, LMargin + 205, topos + 30, 100, 55)
+                                        End Using
                                         If MidDetails.Split(vbCr).Count > 1 Then
                                             If mdiform.PrintTechBold = "yes" Then
                                                 gfx.DrawString(MidDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + 205, topos + 85)
@@ -519,7 +545,9 @@ Partial Public Class tech
                                         End If
                                     End If
                                     If Not IsNothing(TechSign) Then
-                                        gfx.DrawImage(Image.FromStream(TechSign), tPos, topos + 30, 100, 55)
+                                        Using SignImage As Image = Image.FromStream(TechSign)
+                                            gfx.DrawImage(SignImage, tPos, topos + 30, 100, 55)
+                                        End Using
                                         If TechDetails.Split(vbCr).Count > 1 Then
                                             If mdiform.PrintTechBold = "yes" Then
                                                 gfx.DrawString(TechDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, tPos, topos + 85)
@@ -608,7 +636,9 @@ Partial Public Class tech
                             If Not IsNothing(LeftSignature) Then
                                 ' Only the "endofpage" layout moves up for page notes. The
                                 ' "aftertests" layout below hangs from topos and ignores them.
-                                gfx.DrawImage(Image.FromStream(LeftSignature), LMargin + mdiform.PDFTestPosition, 770 - (BMargin + pnotesLinesNum), 100, 55)
+                                Using SignImage As Image = Image.FromStream(LeftSignature)
+                                    gfx.DrawImage(SignImage, LMargin + mdiform.PDFTestPosition, 770 - (BMargin + pnotesLinesNum), 100, 55)
+                                End Using
                                 If LeftDetails.Split(vbCr).Count > 1 Then
                                     If mdiform.PrintTechBold = "yes" Then
                                         gfx.DrawString(LeftDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + mdiform.PDFTestPosition, 825 - (BMargin + pnotesLinesNum))
@@ -623,7 +653,9 @@ Partial Public Class tech
                                 End If
                             End If
                             If Not IsNothing(MidSignature) Then
-                                gfx.DrawImage(Image.FromStream(MidSignature), LMargin + 205, 770 - (BMargin + pnotesLinesNum), 100, 55)
+                                Using SignImage As Image = Image.FromStream(MidSignature)
+                                    gfx.DrawImage(SignImage, LMargin + 205, 770 - (BMargin + pnotesLinesNum), 100, 55)
+                                End Using
                                 If MidDetails.Split(vbCr).Count > 1 Then
                                     If mdiform.PrintTechBold = "yes" Then
                                         gfx.DrawString(MidDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + 205, 825 - (BMargin + pnotesLinesNum))
@@ -637,7 +669,9 @@ Partial Public Class tech
                                 End If
                             End If
                             If Not IsNothing(TechSign) Then
-                                gfx.DrawImage(Image.FromStream(TechSign), tPos, 770 - (BMargin + pnotesLinesNum), 100, 55)
+                                Using SignImage As Image = Image.FromStream(TechSign)
+                                    gfx.DrawImage(SignImage, tPos, 770 - (BMargin + pnotesLinesNum), 100, 55)
+                                End Using
                                 If TechDetails.Split(vbCr).Count > 1 Then
                                     If mdiform.PrintTechBold = "yes" Then
                                         gfx.DrawString(TechDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, tPos, 825 - (BMargin + pnotesLinesNum))
@@ -652,7 +686,9 @@ Partial Public Class tech
                             End If
                         ElseIf mdiform.PrintTechDetails = "aftertests" Then
                             If Not IsNothing(LeftSignature) Then
-                                gfx.DrawImage(Image.FromStream(LeftSignature), LMargin + mdiform.PDFTestPosition, topos + 30, 100, 55)
+                                Using SignImage As Image = Image.FromStream(LeftSignature)
+                                    gfx.DrawImage(SignImage, LMargin + mdiform.PDFTestPosition, topos + 30, 100, 55)
+                                End Using
                                 If LeftDetails.Split(vbCr).Count > 1 Then
                                     If mdiform.PrintTechBold = "yes" Then
                                         gfx.DrawString(LeftDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + mdiform.PDFTestPosition, topos + 85)
@@ -667,7 +703,9 @@ Partial Public Class tech
                                 End If
                             End If
                             If Not IsNothing(MidSignature) Then
-                                gfx.DrawImage(Image.FromStream(MidSignature), LMargin + 205, topos + 30, 100, 55)
+                                Using SignImage As Image = Image.FromStream(MidSignature)
+                                    gfx.DrawImage(SignImage, LMargin + 205, topos + 30, 100, 55)
+                                End Using
                                 If MidDetails.Split(vbCr).Count > 1 Then
                                     If mdiform.PrintTechBold = "yes" Then
                                         gfx.DrawString(MidDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + 205, topos + 85)
@@ -681,7 +719,9 @@ Partial Public Class tech
                                 End If
                             End If
                             If Not IsNothing(TechSign) Then
-                                gfx.DrawImage(Image.FromStream(TechSign), tPos, topos + 30, 100, 55)
+                                Using SignImage As Image = Image.FromStream(TechSign)
+                                    gfx.DrawImage(SignImage, tPos, topos + 30, 100, 55)
+                                End Using
                                 If TechDetails.Split(vbCr).Count > 1 Then
                                     If mdiform.PrintTechBold = "yes" Then
                                         gfx.DrawString(TechDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, tPos, topos + 85)
@@ -720,10 +760,14 @@ Partial Public Class tech
                         ' The header and footer images are redrawn from the same streams on
                         ' every page.
                         If Not IsNothing(Header) Then
-                            gfx.DrawImage(Image.FromStream(Header), 0, 0, 600, TMargin - 15)
+                            Using headImg As Image = Image.FromStream(Header)
+                                gfx.DrawImage(headImg, 0, 0, 600, TMargin - 15)
+                            End Using
                         End If
                         If Not IsNothing(Footer) Then
-                            gfx.DrawImage(Image.FromStream(Footer), 0, 850 - BMargin, 600, BMargin)
+                            Using footImg As Image = Image.FromStream(Footer)
+                                gfx.DrawImage(footImg, 0, 850 - BMargin, 600, BMargin)
+                            End Using
                         End If
                     End If
 
@@ -866,11 +910,11 @@ Partial Public Class tech
                             Dim im As Integer = 0
                             For Each row In NotesDetailsSplit
                                 ' Group notes print 15 points apart in the normal font, and
-                                ' topos moves down only one tGap after them.
+                                ' topos moves past all of them.
                                 gfx.DrawString(row.Replace(vbCr, ""), fontNormal, Brushes.Black, LMargin + mdiform.PDFTestPosition, topos + (im * 15))
                                 im = im + 1
                             Next
-                            topos = topos + tGap
+                            topos = topos + tGap + (im - 1) * 15
                         End If
                         topos = topos + 10
                     End If
@@ -1122,7 +1166,9 @@ Partial Public Class tech
                     If Not IsNothing(LeftSignature) Then
                         ' The signatures are shifted up by both note heights. Each height
                         ' stays 0 when its notes are not printed.
-                        gfx.DrawImage(Image.FromStream(LeftSignature), LMargin + mdiform.PDFTestPosition, 770 - (BMargin + pnotesLinesNum + tnotesLinesNum), 100, 55)
+                        Using SignImage As Image = Image.FromStream(LeftSignature)
+                            gfx.DrawImage(SignImage, LMargin + mdiform.PDFTestPosition, 770 - (BMargin + pnotesLinesNum + tnotesLinesNum), 100, 55)
+                        End Using
                         If LeftDetails.Split(vbCr).Count > 1 Then
                             If mdiform.PrintTechBold = "yes" Then
                                 gfx.DrawString(LeftDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + mdiform.PDFTestPosition, 825 - (BMargin + pnotesLinesNum + tnotesLinesNum))
@@ -1137,7 +1183,9 @@ Partial Public Class tech
                         End If
                     End If
                     If Not IsNothing(MidSignature) Then
-                        gfx.DrawImage(Image.FromStream(MidSignature), LMargin + 205, 770 - (BMargin + pnotesLinesNum + tnotesLinesNum), 100, 55)
+                        Using SignImage As Image = Image.FromStream(MidSignature)
+                            gfx.DrawImage(SignImage, LMargin + 205, 770 - (BMargin + pnotesLinesNum + tnotesLinesNum), 100, 55)
+                        End Using
                         If MidDetails.Split(vbCr).Count > 1 Then
                             If mdiform.PrintTechBold = "yes" Then
                                 gfx.DrawString(MidDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + 205, 825 - (BMargin + pnotesLinesNum + tnotesLinesNum))
@@ -1151,7 +1199,9 @@ Partial Public Class tech
                         End If
                     End If
                     If Not IsNothing(TechSign) Then
-                        gfx.DrawImage(Image.FromStream(TechSign), tPos, 770 - (BMargin + pnotesLinesNum + tnotesLinesNum), 100, 55)
+                        Using SignImage As Image = Image.FromStream(TechSign)
+                            gfx.DrawImage(SignImage, tPos, 770 - (BMargin + pnotesLinesNum + tnotesLinesNum), 100, 55)
+                        End Using
                         If TechDetails.Split(vbCr).Count > 1 Then
                             If mdiform.PrintTechBold = "yes" Then
                                 gfx.DrawString(TechDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, tPos, 825 - (BMargin + pnotesLinesNum + tnotesLinesNum))
@@ -1211,9 +1261,20 @@ Partial Public Class tech
                         End If
                     End If
 
+                    If TechDetails.Split(vbCr).Count > 1 Then
+                        If gfx.MeasureString(TechDetails.Split(vbCr)(0), fontNormal).Width > gfx.MeasureString(TechDetails.Split(vbCr)(1), fontNormal).Width Then
+                            tPos = LMargin + 485 - gfx.MeasureString(TechDetails.Split(vbCr)(0), fontNormal).Width
+                        Else
+                            tPos = LMargin + 485 - gfx.MeasureString(TechDetails.Split(vbCr)(1), fontNormal).Width
+                        End If
+                        If tPos > 440 Then tPos = 440
+                    End If
+
                     ' The "aftertests" signatures hang from topos and ignore the note heights.
                     If Not IsNothing(LeftSignature) Then
-                        gfx.DrawImage(Image.FromStream(LeftSignature), LMargin + mdiform.PDFTestPosition, topos + 30, 100, 55)
+                        Using SignImage As Image = Image.FromStream(LeftSignature)
+                            gfx.DrawImage(SignImage, LMargin + mdiform.PDFTestPosition, topos + 30, 100, 55)
+                        End Using
                         If LeftDetails.Split(vbCr).Count > 1 Then
                             If mdiform.PrintTechBold = "yes" Then
                                 gfx.DrawString(LeftDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + mdiform.PDFTestPosition, topos + 85)
@@ -1228,7 +1289,9 @@ Partial Public Class tech
                         End If
                     End If
                     If Not IsNothing(MidSignature) Then
-                        gfx.DrawImage(Image.FromStream(MidSignature), LMargin + 205, topos + 30, 100, 55)
+                        Using SignImage As Image = Image.FromStream(MidSignature)
+                            gfx.DrawImage(SignImage, LMargin + 205, topos + 30, 100, 55)
+                        End Using
                         If MidDetails.Split(vbCr).Count > 1 Then
                             If mdiform.PrintTechBold = "yes" Then
                                 gfx.DrawString(MidDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + 205, topos + 85)
@@ -1242,7 +1305,9 @@ Partial Public Class tech
                         End If
                     End If
                     If Not IsNothing(TechSign) Then
-                        gfx.DrawImage(Image.FromStream(TechSign), tPos, topos + 30, 100, 55)
+                        Using SignImage As Image = Image.FromStream(TechSign)
+                            gfx.DrawImage(SignImage, tPos, topos + 30, 100, 55)
+                        End Using
                         If TechDetails.Split(vbCr).Count > 1 Then
                             If mdiform.PrintTechBold = "yes" Then
                                 gfx.DrawString(TechDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, tPos, topos + 85)
@@ -1277,7 +1342,9 @@ Partial Public Class tech
 
                 If mdiform.PrintTechDetails = "endofpage" Then
                     If Not IsNothing(LeftSignature) Then
-                        gfx.DrawImage(Image.FromStream(LeftSignature), LMargin + mdiform.PDFTestPosition, 770 - BMargin, 100, 55)
+                        Using SignImage As Image = Image.FromStream(LeftSignature)
+                            gfx.DrawImage(SignImage, LMargin + mdiform.PDFTestPosition, 770 - BMargin, 100, 55)
+                        End Using
                         If LeftDetails.Split(vbCr).Count > 1 Then
                             If mdiform.PrintTechBold = "yes" Then
                                 gfx.DrawString(LeftDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + mdiform.PDFTestPosition, 825 - BMargin)
@@ -1292,7 +1359,9 @@ Partial Public Class tech
                         End If
                     End If
                     If Not IsNothing(MidSignature) Then
-                        gfx.DrawImage(Image.FromStream(MidSignature), LMargin + 205, 770 - BMargin, 100, 55)
+                        Using SignImage As Image = Image.FromStream(MidSignature)
+                            gfx.DrawImage(SignImage, LMargin + 205, 770 - BMargin, 100, 55)
+                        End Using
                         If MidDetails.Split(vbCr).Count > 1 Then
                             If mdiform.PrintTechBold = "yes" Then
                                 gfx.DrawString(MidDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + 205, 825 - BMargin)
@@ -1306,7 +1375,9 @@ Partial Public Class tech
                         End If
                     End If
                     If Not IsNothing(TechSign) Then
-                        gfx.DrawImage(Image.FromStream(TechSign), tPos, 770 - BMargin, 100, 55)
+                        Using SignImage As Image = Image.FromStream(TechSign)
+                            gfx.DrawImage(SignImage, tPos, 770 - BMargin, 100, 55)
+                        End Using
                         If TechDetails.Split(vbCr).Count > 1 Then
                             If mdiform.PrintTechBold = "yes" Then
                                 gfx.DrawString(TechDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, tPos, 825 - BMargin)
@@ -1321,7 +1392,9 @@ Partial Public Class tech
                     End If
                 ElseIf mdiform.PrintTechDetails = "aftertests" Then
                     If Not IsNothing(LeftSignature) Then
-                        gfx.DrawImage(Image.FromStream(LeftSignature), LMargin + mdiform.PDFTestPosition, topos + 30, 100, 55)
+                        Using SignImage As Image = Image.FromStream(LeftSignature)
+                            gfx.DrawImage(SignImage, LMargin + mdiform.PDFTestPosition, topos + 30, 100, 55)
+                        End Using
                         If LeftDetails.Split(vbCr).Count > 1 Then
                             If mdiform.PrintTechBold = "yes" Then
                                 gfx.DrawString(LeftDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + mdiform.PDFTestPosition, topos + 85)
@@ -1336,7 +1409,9 @@ Partial Public Class tech
                         End If
                     End If
                     If Not IsNothing(MidSignature) Then
-                        gfx.DrawImage(Image.FromStream(MidSignature), LMargin + 205, topos + 30, 100, 55)
+                        Using SignImage As Image = Image.FromStream(MidSignature)
+                            gfx.DrawImage(SignImage, LMargin + 205, topos + 30, 100, 55)
+                        End Using
                         If MidDetails.Split(vbCr).Count > 1 Then
                             If mdiform.PrintTechBold = "yes" Then
                                 gfx.DrawString(MidDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, LMargin + 205, topos + 85)
@@ -1350,7 +1425,9 @@ Partial Public Class tech
                         End If
                     End If
                     If Not IsNothing(TechSign) Then
-                        gfx.DrawImage(Image.FromStream(TechSign), tPos, topos + 30, 100, 55)
+                        Using SignImage As Image = Image.FromStream(TechSign)
+                            gfx.DrawImage(SignImage, tPos, topos + 30, 100, 55)
+                        End Using
                         If TechDetails.Split(vbCr).Count > 1 Then
                             If mdiform.PrintTechBold = "yes" Then
                                 gfx.DrawString(TechDetails.Split(vbCr)(0).Replace(vbCr, "").Replace(vbLf, ""), fontBold, Brushes.Black, tPos, topos + 85)
