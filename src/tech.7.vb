@@ -23,6 +23,7 @@ Partial Public Class tech
         LblUpload.Visible = True
         Dim cmdWeb As New MySqlCommand
         Dim cmdWeb2 As New MySqlCommand
+        Dim StageFailed As Boolean = False
         mdiform.UploadStatus.Text = "Uploading Reports of BillNo: " & TxtSid.Text
         ' The analyser stage runs only for bills that CheckCBCBill accepts. Its result stays in
         ' UploadStatus unless the tests stage below writes over it.
@@ -71,6 +72,7 @@ Partial Public Class tech
                                     Else
                                         mdiform.UploadStatus.Text = "Error Uploading CBC Reports of BillNo: " & TxtSid.Text
                                         UploadStatus = False
+                                        StageFailed = True
                                     End If
                                 End If
                             Else
@@ -95,6 +97,7 @@ Partial Public Class tech
                                     Else
                                         mdiform.UploadStatus.Text = "Error Uploading CBC Reports of BillNo: " & TxtSid.Text
                                         UploadStatus = False
+                                        StageFailed = True
                                     End If
                                 End If
                             End If
@@ -168,7 +171,8 @@ Partial Public Class tech
                     End While
                     If True Then cnWeb.Close()
                 Catch myerror As MySqlException
-                    MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning)
+                    StageFailed = True
+                    MessageBox.Show("Cannot connect to database: " & myerror.Message, "Error Connection", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Finally
                     cnWeb.Dispose()
                 End Try
@@ -181,6 +185,7 @@ Partial Public Class tech
             cn1.Dispose()
         End Try
         'Read From Bill Table
+        If StageFailed Then UploadStatus = False
         If UploadStatus = True Then
             ' UploadStatus is reset so that only the bill-details write decides whether the
             ' customer stage runs.
