@@ -16,7 +16,8 @@ Partial Public Class tech
         Dim cmd2 As MySqlCommand
         Dim read2 As MySqlDataReader
         Dim Query2, Tests2 As String
-        Dim Tests(), TestBio() As String
+        Dim Tests() As String = {}
+        Dim TestBio() As String
         Try
             con2.Open()
             ' Only the ID is bound as a parameter. The schema name comes from mdiform.ClientID and
@@ -232,7 +233,9 @@ Partial Public Class tech
         If Not IsNothing(Header) Then
             ' The image is stretched to 820 wide and to TMargin-20 high. Image.FromStream needs
             ' the stream left open while the image is in use.
-            e.Graphics.DrawImage(Image.FromStream(Header), 0, 0, 820, TMargin - 20)
+            Using HeaderImage As Image = Image.FromStream(Header)
+                e.Graphics.DrawImage(HeaderImage, 0, 0, 820, TMargin - 20)
+            End Using
         Else
             ' Text is centred on x = 420. For example, a name 300 wide starts at 270.
             Dim Xern As Single = 420 - (e.Graphics.MeasureString(mdiform.LabName.Replace("|", " "), NFont).Width / 2)
@@ -247,7 +250,9 @@ Partial Public Class tech
     Private Sub PrintFooter(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         If Not IsNothing(Footer) Then
             ' The footer image ends at y = 1140 and is BMargin high.
-            e.Graphics.DrawImage(Image.FromStream(Footer), 0, 1140 - BMargin, 820, BMargin)
+            Using FooterImage As Image = Image.FromStream(Footer)
+                e.Graphics.DrawImage(FooterImage, 0, 1140 - BMargin, 820, BMargin)
+            End Using
         Else
             ' Only the text before the first "|" of LabTime is printed. It sits below a rule 10
             ' higher.
@@ -472,7 +477,9 @@ Partial Public Class tech
     Private Sub PrintSign(ByVal e As System.Drawing.Printing.PrintPageEventArgs, ByVal Sign As MemoryStream, ByVal Details As String, ByVal x As Single, ByVal y As Single)
         ' Without a signature image nothing prints; a one-line caption prints the image alone.
         If IsNothing(Sign) Then Exit Sub
-        e.Graphics.DrawImage(Image.FromStream(Sign), x, y, 140, 75)
+        Using SignImage As Image = Image.FromStream(Sign)
+            e.Graphics.DrawImage(SignImage, x, y, 140, 75)
+        End Using
         If Details.Split(vbCr).Count > 1 Then
             If mdiform.PrintTechBold = "yes" Then
                 e.Graphics.DrawString(Details, bFont, Brushes.Black, x, y + 75)
