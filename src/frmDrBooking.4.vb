@@ -90,6 +90,7 @@ Partial Public Class frmDrBooking
     End Sub
 
     Private Sub DataGridView1_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellClick
+        If e.RowIndex < 0 Then Exit Sub
 
         CusID.Text = ""
         CusName.Text = ""
