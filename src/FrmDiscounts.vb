@@ -272,6 +272,7 @@ Public Class FrmDiscounts
     End Sub
 
     Private Sub BtnDelete_Click(sender As System.Object, e As System.EventArgs) Handles BtnDelete.Click
+        If DGW1.CurrentRow Is Nothing OrElse DGW1.CurrentRow.IsNewRow OrElse IsDBNull(DGW1.CurrentRow.Cells(0).Value) Then Exit Sub
         Query = "Delete from  `" & mdiform.ClientID & "`.`Discounts` where `ID`=@ID; "
         Try
             cn.Open()
