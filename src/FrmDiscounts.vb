@@ -303,7 +303,7 @@ Public Class FrmDiscounts
             read = com1.ExecuteReader
             ' With no rows at all, no dialog or message is shown.
             If read.HasRows Then
-                Dim xlApp As New OfficeOpenXml.ExcelPackage
+                Using xlApp As New OfficeOpenXml.ExcelPackage
                 xlApp.Workbook.Properties.Author = "Fabrikam Labware"
                 xlApp.Workbook.Properties.Title = "EXPORTED Discounts"
                 xlApp.Workbook.Properties.Subject = "FABRIKAM LABWARE"
@@ -357,6 +357,7 @@ Public Class FrmDiscounts
                         MsgBox("No File Name Selected")
                     End If
                 End If
+                End Using
             End If
             cn.Close()
         Catch ex As MySqlException
