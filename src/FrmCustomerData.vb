@@ -209,7 +209,7 @@ Public Class FrmCustomerData
     End Sub
 
     Private Sub btnXL_Click(sender As Object, e As EventArgs) Handles btnXL.Click
-        Dim xlPackage As New OfficeOpenXml.ExcelPackage
+        Using xlPackage As New OfficeOpenXml.ExcelPackage
         xlPackage.Workbook.Properties.Author = "Contoso Systems"
         xlPackage.Workbook.Properties.Title = "EXPORTED Numbers"
         xlPackage.Workbook.Properties.Subject = "CONTOSO SYSTEMS"
@@ -269,5 +269,6 @@ Public Class FrmCustomerData
                 MsgBox("No File Name Selected")
             End If
         End If
+        End Using
     End Sub
 End Class
