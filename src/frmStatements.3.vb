@@ -31,6 +31,21 @@ Partial Public Class FrmStatements
         For i = x To DataGridView1.Rows.Count - 1
             yPos += 18
 
+            ' The row that reaches 1020 gets no text or box on this page; x keeps its index, so
+            ' the next page starts with that row.
+            If yPos >= 1020.0F Then
+
+                x = i
+                e.HasMorePages = True
+                Return
+            Else
+                ' This runs for every row that fits, so the last row sets the value that ends the
+                ' print job.
+                e.HasMorePages = False
+            End If
+
+            If pFont IsNot Nothing Then pFont.Dispose()
+
             ' The row's back colour marks its kind. DimGray and AliceBlue rows print bold and
             ' shaded, and every other row prints plain inside a box.
             If DataGridView1.Rows(i).DefaultCellStyle.BackColor = Color.DimGray Then
@@ -48,19 +63,6 @@ Partial Public Class FrmStatements
             Else
                 pFont = New Font(FontName, FontSize)
                 e.Graphics.DrawRectangle(Pens.Black, 20.0F, (yPos - 2.0F), 740.0F, (18.0F))
-            End If
-
-            ' The row that reaches 1020 gets no text on this page; x keeps its index, so the next
-            ' page starts with that row.
-            If yPos >= 1020.0F Then
-
-                x = i
-                e.HasMorePages = True
-                Return
-            Else
-                ' This runs for every row that fits, so the last row sets the value that ends the
-                ' print job.
-                e.HasMorePages = False
             End If
 
             ' Only grid columns 0 to 7 are printed; any others are skipped.
@@ -138,7 +140,7 @@ Partial Public Class FrmStatements
 
     End Sub
     Private Sub btnXL_Click(sender As System.Object, e As System.EventArgs) Handles btnXL.Click
-        Dim pck As New OfficeOpenXml.ExcelPackage
+        Using pck As New OfficeOpenXml.ExcelPackage
         With pck.Workbook.Properties
             .Author = "Contoso Labs"
             .Title = "EXPORTED Numbers"
@@ -266,6 +268,7 @@ Partial Public Class FrmStatements
                 MsgBox("No File Name Selected")
             End If
         End If
+        End Using
     End Sub
     Private Sub btnOpBalance_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpBalance.Click
         Dim query1 As String
@@ -288,9 +291,14 @@ Partial Public Class FrmStatements
                 ' while date and amount go in as parameters.
                 Query = "UPDATE `" & mdiform.ClientID & "`.`opbalance` set `Amount` = @Amount WHERE `Date` = @Date Limit 1;"
             Else
-                ' Convert.ToDecimal throws on non-numeric text, and this line sits outside the
-                ' Try. Str adds a leading space to positive numbers, for example " 1500".
-                amount = Str(Convert.ToDecimal(TxtOpBalance.Text))
+                ' Non-numeric text is refused here and the box stays in edit mode. Str adds a
+                ' leading space to positive numbers, for example " 1500".
+                Dim OpAmount As Decimal
+                If Not Decimal.TryParse(TxtOpBalance.Text, OpAmount) Then
+                    MsgBox("Enter a valid amount", MsgBoxStyle.OkOnly)
+                    Return
+                End If
+                amount = Str(OpAmount)
                 Query = "INSERT INTO  `" & mdiform.ClientID & "`.`opbalance`(`Date`,`Amount`)VALUES(@Date,@Amount)"
             End If
             Try
