@@ -73,8 +73,24 @@ Public Class BillDetailsTests
         f = Open("940304")
         Ui.Run(Sub() AddTest(f, "CHOL", "TOTAL CHOLESTEROL"))
         Assert.Contains("Cannot Modify Old Bills", Ui.TakeMessages())
+        ' Enter on the single match of the search.
+        Ui.Run(Sub()
+                   f.TxtTests.Text = "TOTAL CH"
+                   Raise(f.TxtTests, "OnKeyUp", New KeyEventArgs(Keys.End))
+                   Raise(f.TxtTests, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+               End Sub)
+        Assert.Contains("Cannot Modify Old Bills", Ui.TakeMessages())
+        Assert.Equal(0, Ui.Run(Function() f.DGW1.Rows.Count))
         f = Open("940301")
         Ui.Run(Sub() AddTest(f, "HGB", "HAEMOGLOBIN"))
+        Assert.Contains("The Test already added before", Ui.TakeMessages())
+        ' Enter with the match chosen in the search.
+        Ui.Run(Sub()
+                   f.TxtTests.Text = "HGB"
+                   Raise(f.TxtTests, "OnKeyUp", New KeyEventArgs(Keys.End))
+                   f.DgwTests.CurrentCell = f.DgwTests.Rows(0).Cells(0)
+                   Raise(f.TxtTests, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+               End Sub)
         Assert.Contains("The Test already added before", Ui.TakeMessages())
         Assert.Equal(2, Ui.Run(Function() f.DGW1.Rows.Count))
         f = Open("940305")
@@ -160,6 +176,12 @@ Public Class BillDetailsTests
         Assert.Equal("1,417", Ui.Scalar("SELECT GROUP_CONCAT(TestID ORDER BY `Order`) FROM tests WHERE BillNo = 940306"))
         Assert.Equal("1|300.00|0.00", Ui.Scalar("SELECT CONCAT(COUNT(*),'|',MAX(Recieved),'|',MAX(Balance)) FROM billreceipt WHERE BillNo = 940306"))
         Assert.Equal(Color.Green, Ui.Run(Function() MyProject.Forms.mdiform.DGW1.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(0).Value) = "940306").Cells(0).Style.ForeColor))
+        ' A cleared discount box is saved as no discount.
+        Ui.Run(Sub()
+                   f.TxtDiscount.Text = ""
+                   f.BtnSave.PerformClick()
+               End Sub)
+        Assert.Equal("0.00", Ui.Scalar("SELECT Discount FROM bill WHERE BillNo = 940306"))
     End Sub
 
     <Fact>

@@ -82,6 +82,15 @@ Public Class ClinicBillingTests
                End Sub)
         Assert.Contains("The Email ID entered Seems Wrong", Ui.TakeMessages())
         Assert.Equal(0L, Convert.ToInt64(Ui.Scalar("SELECT COUNT(*) FROM customer WHERE NAME = 'LEELA DAS'")))
+        ' A three-digit age asks to go on; a Yes there must not let the bad email through.
+        Ui.Answer(DialogResult.OK, DialogResult.Yes)
+        Ui.Run(Sub()
+                   f.CusAge.Text = "100"
+                   f.BtnSave.PerformClick()
+                   f.CusAge.Text = "34"
+               End Sub)
+        Assert.Contains("The Email ID entered Seems Wrong", Ui.TakeMessages())
+        Assert.Equal(0L, Convert.ToInt64(Ui.Scalar("SELECT COUNT(*) FROM customer WHERE NAME = 'LEELA DAS'")))
         Ui.Run(Sub()
                    f.CusEmail.Text = "leela@localhost"
                    f.BtnSave.PerformClick()
@@ -128,6 +137,29 @@ Public Class ClinicBillingTests
                    f.txtAdv.Text = "200"
                End Sub)
         Assert.Equal("50|500.00|300.00", f.TxtDiscount.Text & "|" & f.GTotal.Text & "|" & f.TxtBalance.Text)
+    End Sub
+
+    <Fact>
+    Public Sub AnEmptiedBillShowsNoAmountAndItsKeysAndCellsTakeOddInput()
+        Dim f = Open()
+        Ui.Run(Sub()
+                   ' Escape in the item list before the bill has an item.
+                   f.TxtTests.Text = "ECG"
+                   Raise(f.TxtTests, "OnKeyUp", New KeyEventArgs(Keys.A))
+                   Raise(f.DgwTests, "OnKeyDown", New KeyEventArgs(Keys.Escape))
+                   f.TxtDiscount.Text = ""
+                   AddItem(f, "ECG")
+                   f.DGW1.CurrentCell = f.DGW1.Rows(0).Cells(3)
+                   f.DGW1.Rows(0).Cells(3).Value = "abc"
+                   Raise(f.DGW1, "OnCellEndEdit", New DataGridViewCellEventArgs(3, 0))
+               End Sub)
+        Assert.Equal("0.00|0.00", f.DGW1.Rows(0).Cells(3).Value & "|" & f.GTotal.Text)
+        Ui.Run(Sub()
+                   f.DGW1.CurrentCell = f.DGW1.Rows(0).Cells(2)
+                   Raise(f.DGW1, "OnKeyDown", New KeyEventArgs(Keys.Delete))
+                   Raise(f.DGW1, "OnKeyDown", New KeyEventArgs(Keys.Delete))
+               End Sub)
+        Assert.Equal("0|0.00|0.00", f.DGW1.Rows.Count & "|" & f.GTotal.Text & "|" & f.TxtBalance.Text)
     End Sub
 
     <Fact>
@@ -239,6 +271,18 @@ Public Class ClinicBillingTests
         Ui.Run(Sub() b.BtnSave.PerformClick())
         Assert.Equal("1", Ui.Scalar("SELECT Status FROM clinic_bill WHERE BillNo = 940002"))
         Assert.Equal("800.00|0.00", Convert.ToString(Ui.Scalar("SELECT CONCAT(Recieved, '|', Balance) FROM clinic_billreceipt WHERE BillNo = 940002")))
+    End Sub
+
+    <Fact>
+    Public Sub ClinicBillsRefusesAnItemOnAnOldBill()
+        Dim b = OpenBill("940001")
+        Ui.Run(Sub()
+                   b.TxtTests.Text = "USG ABD"
+                   Raise(b.TxtTests, "OnKeyUp", New KeyEventArgs(Keys.A))
+                   Raise(b.TxtTests, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+               End Sub)
+        Assert.Contains("Cannot Modify Old Bills", Ui.TakeMessages())
+        Assert.Equal(2, Ui.Run(Function() b.DGW1.Rows.Count))
     End Sub
 
     <Fact>

@@ -107,6 +107,28 @@ Public Class DoctorBookingTests
     End Sub
 
     <Fact>
+    Public Sub RescheduleTakesTheNewDaysNextTokenAndCancelTakesOnlyThePickedBooking()
+        ' Another doctor (99) has the same time and token as JOHN MATHEW's booking on 5 Aug.
+        Ui.Exec("INSERT INTO dbooking (Date, TNO, CNAME, CID, DID, Fees, Status) VALUES ('2025-08-05 09:00', 1, 'JOHN MATHEW', 930002, 99, 300, 'N'), ('2025-08-05 09:00', 1, 'JOHN MATHEW', 930002, 1, 300, 'N'), ('2025-08-04 10:00', 1, 'MEERA NAIR', 930001, 1, 300, 'N');")
+        Dim f = Open(#8/4/2025 9:00:00 AM#)
+        Ui.Run(Sub()
+                   PickRow(f, 0)
+                   f.dtVDate.Value = #8/5/2025 10:00:00 AM#
+                   f.btnBook.PerformClick()
+               End Sub)
+        Assert.Equal("2", Convert.ToString(Ui.Scalar("SELECT TNO FROM dbooking WHERE CID = 930001 AND date(Date) = '2025-08-05'")))
+        Ui.Run(Sub()
+                   f.dtVDate.Value = #8/5/2025 9:00:00 AM#
+                   f.chkDate.Checked = False
+                   f.chkDate.Checked = True
+                   PickRow(f, 0)
+                   f.btnCancel.PerformClick()
+               End Sub)
+        Assert.Contains("Booking Has Been Cancelled", Ui.TakeMessages())
+        Assert.Equal("99", Convert.ToString(Ui.Scalar("SELECT GROUP_CONCAT(DID) FROM dbooking WHERE CID = 930002 AND date(Date) = '2025-08-05'")))
+    End Sub
+
+    <Fact>
     Public Sub PrintsTheChartTheTokenSlipAndTheOpCardOnlyWithTheFeature()
         Dim f = Open(#7/1/2025 9:00:00 AM#)
         Dim logged As Func(Of Integer, Long) = Function(trans) Convert.ToInt64(Ui.Scalar("SELECT COUNT(*) FROM logs WHERE Trans = " & trans))

@@ -107,6 +107,13 @@ Public Class MasterDataTests
                    f.BtnSave.PerformClick()
                End Sub)
         Assert.Equal(75D, CDec(Ui.Scalar("SELECT Rate FROM clinicitems WHERE Name = 'DRESSING'")))
+        ' Delete on the blank new row deletes nothing.
+        Ui.Answer("YES")
+        Ui.Run(Sub()
+                   f.DGW2.CurrentCell = f.DGW2.Rows(f.DGW2.NewRowIndex).Cells(1)
+                   f.BtnDeleteItem.PerformClick()
+                   f.DGW2.CurrentCell = f.DGW2.Rows(0).Cells(1)
+               End Sub)
         Ui.Answer("no")
         Ui.Run(Sub() f.BtnDeleteItem.PerformClick())
         Assert.Equal(1L, Ui.Scalar("SELECT count(*) FROM clinicitems WHERE Name = 'DRESSING'"))
@@ -275,6 +282,12 @@ Public Class MasterDataTests
                    f.btnRUN.PerformClick()
                End Sub)
         Assert.Equal(1, Ui.Run(Function() f.DGW1.Rows.Count))
+        ' A query ending in ";" takes the limit too.
+        Ui.Run(Sub()
+                   f.txtQuery.Text = "select * from `labsoft`.`antibiotics` where TestName like 'QUERY%';"
+                   f.btnRUN.PerformClick()
+               End Sub)
+        Assert.Equal("1|QUERY ONE", Ui.Run(Function() f.DGW1.Rows.Count & "|" & f.DGW1(1, 0).Value.ToString))
 
         Dim xlsx As String = TempFile("query.xlsx")
         Ui.Answer(xlsx)

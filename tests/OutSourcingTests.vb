@@ -133,6 +133,16 @@ Public Class OutSourcingTests
         Ui.Run(Sub() f.btnSavePDF.PerformClick())
         Assert.Contains("Please Select a The LAB Name", Ui.TakeMessages())
         Ui.Run(Sub() f.Close())
+        ' A bill with no result yet gives no report.
+        AddBill(700701, #2030-07-10#, "NO RESULT")
+        Ui.Exec("UPDATE labsoft_out.tests SET Value = '' WHERE BillNo = 700701")
+        f = OpenFor(#2030-07-10#)
+        Check(f, 700701)
+        Ui.TakeMessages()
+        Ui.Answer(DialogResult.Yes)
+        Ui.Run(Sub() f.btnSavePDF.PerformClick())
+        Assert.Contains("No Results To Save", Ui.TakeMessages())
+        Ui.Run(Sub() f.Close())
     End Sub
 
     <Fact>

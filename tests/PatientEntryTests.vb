@@ -170,6 +170,28 @@ Public Class PatientEntryTests
         Assert.Equal("45|405.00", Ui.Run(Function() f.TxtDiscount.Text & "|" & f.GTotal.Text))
     End Sub
 
+    <Fact>
+    Public Sub AnEmptiedBillShowsNoAmountAndItsKeysAndCellsTakeOddInput()
+        Dim f = Open()
+        Ui.Run(Sub()
+                   ' Escape in the test list before the bill has a test.
+                   f.TxtTests.Text = "HGB"
+                   Raise(f.TxtTests, "OnKeyUp", New KeyEventArgs(Keys.End))
+                   Raise(f.DgwTests, "OnKeyDown", New KeyEventArgs(Keys.Escape))
+                   AddTest(f, "HGB", "HAEMOGLOBIN")
+                   f.DGW1.CurrentCell = f.DGW1.Rows(0).Cells(3)
+                   f.DGW1.Rows(0).Cells(3).Value = "abc"
+                   Raise(f.DGW1, "OnCellEndEdit", New DataGridViewCellEventArgs(3, 0))
+               End Sub)
+        Assert.Equal("0.00|0.00", Ui.Run(Function() f.DGW1.Rows(0).Cells(3).Value & "|" & f.GTotal.Text))
+        Ui.Run(Sub()
+                   f.DGW1.CurrentCell = f.DGW1.Rows(0).Cells(2)
+                   Raise(f.DGW1, "OnKeyDown", New KeyEventArgs(Keys.Delete))
+                   Raise(f.DGW1, "OnKeyDown", New KeyEventArgs(Keys.Delete))
+               End Sub)
+        Assert.Equal("0|0.00|0.00", Ui.Run(Function() f.DGW1.Rows.Count & "|" & f.GTotal.Text & "|" & f.TxtBalance.Text))
+    End Sub
+
     ''' <summary>Counts the pages each of the form's bill and request documents prints.</summary>
     Private Function Watch(ByVal f As customer1) As List(Of String)
         Dim printed As New List(Of String)

@@ -166,13 +166,17 @@ Public Class StatementsTests
         Ui.Run(Sub()
                    f.DtpFromDate.Value = Date.Today
                    f.btnOpBalance.PerformClick()
+                   f.TxtOpBalance.Text = "abc"
+                   f.btnOpBalance.PerformClick()
                    f.TxtOpBalance.Text = "2500.75"
                    f.btnOpBalance.PerformClick()
                    f.btnOpBalance.PerformClick()
                    f.TxtOpBalance.Text = "3000"
                    f.btnOpBalance.PerformClick()
                End Sub)
-        Assert.Contains("Opening Balance is Successfully Updated", Ui.TakeMessages())
+        Dim shown As String = Ui.TakeMessages()
+        Assert.Contains("Enter a valid amount", shown)
+        Assert.Contains("Opening Balance is Successfully Updated", shown)
         Assert.True(f.TxtOpBalance.ReadOnly)
         Assert.Equal("1|3000.00", Ui.Scalar("SELECT CONCAT(COUNT(*), '|', MAX(Amount)) FROM clinic_opbalance WHERE Date = DATE_FORMAT(CURDATE(), '%Y-%m-01')"))
     End Sub
@@ -241,13 +245,17 @@ Public Class StatementsTests
         Dim f = Lab()
         Ui.Run(Sub()
                    f.btnOpBalance.PerformClick()
+                   f.TxtOpBalance.Text = "abc"
+                   f.btnOpBalance.PerformClick()
                    f.TxtOpBalance.Text = "1000"
                    f.btnOpBalance.PerformClick()
                    f.btnOpBalance.PerformClick()
                    f.TxtOpBalance.Text = "1500"
                    f.btnOpBalance.PerformClick()
                End Sub)
-        Assert.Contains("Opening Balance is Successfully Updated", Ui.TakeMessages())
+        Dim shown As String = Ui.TakeMessages()
+        Assert.Contains("Enter a valid amount", shown)
+        Assert.Contains("Opening Balance is Successfully Updated", shown)
         Assert.Equal("1|1500.00", Ui.Scalar("SELECT CONCAT(COUNT(*), '|', MAX(Amount)) FROM opbalance WHERE Date = '2025-03-01'"))
     End Sub
 

@@ -175,6 +175,15 @@ Public Class TestResultsTests
     End Sub
 
     <Fact>
+    Public Sub ViewsACultureWhoseGroupIsGoneFromTheMasters()
+        Ui.Exec("INSERT INTO bill (BillNo, cID, Date, RepDate, Doctor, Status) VALUES (710090, 710001, '2024-03-05 09:00', '2024-03-05 09:00', 'DR. A KUMAR', '3');" &
+                "INSERT INTO tests (BillNo, TestID, TestName, Section, `Order`, Value) VALUES (710090, 'G40', 'URINE CULTURE', 'MICROBIOLOGY', 1, ''), (710090, '5', 'ORGANISM', 'MICROBIOLOGY', 2, 'E. COLI'), (710090, '6', 'COLONY COUNT', 'MICROBIOLOGY', 3, '');")
+        Dim f = View("710090")
+        Assert.StartsWith("Page 1", Ui.Run(Function() f.lblPages.Text))
+        Ui.Run(Sub() f.Button6.PerformClick())
+    End Sub
+
+    <Fact>
     Public Sub ApprovesWithTheReportDateAndABackupPdf()
         Dim folder As String = Path.Combine(Path.GetTempPath(), "easylab-backup")
         Ui.Exec("UPDATE bill SET Status = '2' WHERE BillNo = 710006")
