@@ -295,6 +295,7 @@ Partial Public Class tech
     Private Sub SetHeaderNFooter()
         ' Header and footer images always come from the Client row with the fixed ID 'A01'.
         Query1 = "SELECT `Header`, `Footer` FROM `" + mdiform.ClientID + "`.`Client` WHERE `ID` ='A01';"
+        Dim retry As Boolean = False
         Try
             cn1.Open()
             Dim cmd As New MySqlCommand(Query1, cn1)
@@ -321,10 +322,11 @@ Partial Public Class tech
 
             cn1.Close()
         Catch ex As MySqlException
-            MessageBox.Show("Cannot connect to database: " & ex.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation)
+            If MessageBox.Show("Cannot connect to database: " & ex.Message, "Error Connection", MessageBoxButtons.RetryCancel, MessageBoxIcon.Exclamation) = DialogResult.Retry Then retry = True
         Finally
             cn1.Dispose()
         End Try
+        If retry Then SetHeaderNFooter()
     End Sub
 
     Private Sub TxtSid_TextChanged(sender As Object, e As EventArgs) Handles TxtSid.TextChanged
