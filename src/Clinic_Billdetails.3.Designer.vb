@@ -1,4 +1,0 @@
-Partial Class Clinic_Billdetails
-    Inherits System.Windows.Forms.Form
-
-End Class
