@@ -437,7 +437,7 @@ DROP TABLE IF EXISTS labs;
 CREATE TABLE labs LIKE labsoft.labs;
 
 -- ---------------------------------------------------------------- analyser stand-ins
--- h360: the CBC analyser samples (sid = bill number) and their values (GetCBCValues, tech.4.vb).
+-- h360: the CBC analyser samples (sid = bill number) and their values (GetCBCValues, tech.ResultEntry.vb).
 USE h360;
 DROP TABLE IF EXISTS sample;
 CREATE TABLE sample (
@@ -452,7 +452,7 @@ CREATE TABLE tests (
   Value VARCHAR(50) NOT NULL DEFAULT ''
 );
 
--- sysmex / mindray: the samples and values UpLoadResult copies to the web database (tech.7.vb).
+-- sysmex / mindray: the samples and values UpLoadResult copies to the web database (tech.UploadResult.vb).
 USE sysmex;
 DROP TABLE IF EXISTS sample;
 CREATE TABLE sample (
@@ -473,7 +473,7 @@ CREATE TABLE tests (
   `Order` INT NOT NULL DEFAULT 0
 );
 
--- ---------------------------------------------------------------- weblab_db: the web reporting database (tech.7.vb UpLoadResult)
+-- ---------------------------------------------------------------- weblab_db: the web reporting database (tech.UploadResult.vb UpLoadResult)
 USE weblab_db;
 DROP TABLE IF EXISTS bill;
 CREATE TABLE bill (

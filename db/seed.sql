@@ -59,7 +59,7 @@ INSERT INTO settings (Item, Value) VALUES
 ('LocationInReport', 'Yes'), ('BarcodeInReport', 'No'), ('PLocation', 'Location'), ('PBarcode', 'Barcode'),
 ('UploadURL', 'http://127.0.0.1:8081/'), ('SMSGateway', 'http://127.0.0.1:8082/');
 
--- Lab masters. Tech calculation: 138 = 417 / 238 (tech.4.vb BtnCalc), HAEMOGLOBIN is read from the CBC analyser.
+-- Lab masters. Tech calculation: 138 = 417 / 238 (tech.ResultEntry.vb BtnCalc), HAEMOGLOBIN is read from the CBC analyser.
 INSERT INTO testdetails (TestID, TestCode, Name, Section, Rate, MRate, Unit, `Range`, Methord, LowValue, HighValue, `Order`) VALUES
 (1, 'HGB', 'HAEMOGLOBIN', 'HAEMATOLOGY', 150.00, 200.00, 'g/dL', '12.0 - 16.0', 'Colorimetric', '12', '16', 1),
 (2, 'UCS', 'URINE CULTURE', 'MICROBIOLOGY', 500.00, 600.00, '', '', 'Culture', '', '', 2),
