@@ -98,28 +98,28 @@ Partial Public Class tech
     End Sub
 
     Private Sub BtnCalc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnCalc.Click
-        Dim HDL, LDL, VLDL, Totalchol, trig, creat, serc, BUN, bli, MAP, boh, ccre, Uric As Decimal
-        Dim alb, e2g, Total, glob, Wgt As Decimal
-        Dim AIG, AGR As Decimal, akii, ahdl As Decimal, agfr, psa As Decimal, hea As Decimal, ace As Decimal, ggt As Decimal
-        Dim acho1, achol, ahbam As Decimal, Anali1 As Decimal, Ekgc, EkgCa As Decimal, Ekgtt, Ekgcalb, Ekgrcal, sma As Decimal
-        Dim a As Decimal, cho, bil0, ach1, ach2 As Decimal, SUA As Decimal
+        Dim HeightCm, WeightKg, Trig, ccre, BUN As Decimal
+        Dim HDL, HbA1c, Creatinine As Decimal
+        Dim Albumin As Decimal, ace As Decimal, TotalChol As Decimal
+        Dim Globulin As Decimal
+        Dim LDL, bil0, ach1, TotalProtein As Decimal, VLDL As Decimal
         ' One pass in grid order: a derived row only sees inputs captured from rows above it, and
         ' an input row placed below its derived row leaves that input at zero.
         For v As Integer = 0 To DGW1.Rows.Count - 1
             ' Cells(9) holds the test code and Cells(2) the value. Val gives zero for zero or
             ' non-numeric text, which counts as false, so those entries are never captured.
             If DGW1.Rows(v).Cells(9).Value = "417" Then
-                If Val(DGW1.Rows(v).Cells(2).Value) Then ggt = DGW1.Rows(v).Cells(2).Value
+                If Val(DGW1.Rows(v).Cells(2).Value) Then TotalChol = DGW1.Rows(v).Cells(2).Value
             End If
             If DGW1.Rows(v).Cells(9).Value = "238" Then
-                If Val(DGW1.Rows(v).Cells(2).Value) Then alb = DGW1.Rows(v).Cells(2).Value
+                If Val(DGW1.Rows(v).Cells(2).Value) Then HDL = DGW1.Rows(v).Cells(2).Value
             End If
             If DGW1.Rows(v).Cells(9).Value = "232" Then
-                If Val(DGW1.Rows(v).Cells(2).Value) Then Total = DGW1.Rows(v).Cells(2).Value
+                If Val(DGW1.Rows(v).Cells(2).Value) Then HbA1c = DGW1.Rows(v).Cells(2).Value
             End If
             If DGW1.Rows(v).Cells(9).Value = "726" Then
-                ' Example: Total 6 gives 6 × 28.7 − 46.7 = 125.50.
-                If Val(Total) Then DGW1.Rows(v).Cells(2).Value = ((Total * 28.7) - 46.7).ToString("0.00")
+                ' Example: HbA1c 6 gives 6 × 28.7 − 46.7 = 125.50.
+                If Val(HbA1c) Then DGW1.Rows(v).Cells(2).Value = ((HbA1c * 28.7) - 46.7).ToString("0.00")
             End If
             If DGW1.Rows(v).Cells(9).Value = "45" Then
                 If Val(DGW1.Rows(v).Cells(2).Value) Then bil0 = DGW1.Rows(v).Cells(2).Value
@@ -134,33 +134,33 @@ Partial Public Class tech
             End If
             If DGW1.Rows(v).Cells(9).Value = "428" Then
                 If Val(DGW1.Rows(v).Cells(2).Value) Then
-                    MAP = DGW1.Rows(v).Cells(2).Value
-                    ' Example: MAP 100 gives SUA 20.
-                    If Val(MAP) Then SUA = MAP / 5
+                    Trig = DGW1.Rows(v).Cells(2).Value
+                    ' Example: Trig 100 gives VLDL 20.
+                    If Val(Trig) Then VLDL = Trig / 5
                 End If
             End If
-            ' An entered value here wins and SUA becomes ggt − alb − cho, replacing the MAP-based
-            ' SUA. Otherwise cho is derived instead: with ggt 140, alb 100 and MAP 100, SUA is 20
-            ' and cho is 20.0.
+            ' An entered value here wins and VLDL becomes TotalChol − HDL − LDL, replacing the Trig-based
+            ' VLDL. Otherwise LDL is derived instead: with TotalChol 140, HDL 100 and Trig 100, VLDL is 20
+            ' and LDL is 20.0.
             If DGW1.Rows(v).Cells(9).Value = "268" Then
                 If Val(DGW1.Rows(v).Cells(2).Value) Then
-                    cho = DGW1.Rows(v).Cells(2).Value
-                    SUA = (ggt - alb - cho)
+                    LDL = DGW1.Rows(v).Cells(2).Value
+                    VLDL = (TotalChol - HDL - LDL)
                 Else
-                    SUA = (MAP / 5)
-                    cho = (ggt - alb - SUA)
+                    VLDL = (Trig / 5)
+                    LDL = (TotalChol - HDL - VLDL)
                 End If
-                If Val(cho) Then DGW1.Rows(v).Cells(2).Value = cho.ToString("0.0")
+                If Val(LDL) Then DGW1.Rows(v).Cells(2).Value = LDL.ToString("0.0")
             End If
-            ' This row must sit below rows 428 and 268 in the grid to receive SUA.
+            ' This row must sit below rows 428 and 268 in the grid to receive VLDL.
             If DGW1.Rows(v).Cells(9).Value = "459" Then
-                If Val(SUA) Then DGW1.Rows(v).Cells(2).Value = SUA.ToString("0.0")
+                If Val(VLDL) Then DGW1.Rows(v).Cells(2).Value = VLDL.ToString("0.0")
             End If
             If DGW1.Rows(v).Cells(9).Value = "138" Then
-                If Val(ggt) <> 0 And Val(alb) <> 0 Then DGW1.Rows(v).Cells(2).Value = (ggt / alb).ToString("0.0")
+                If Val(TotalChol) <> 0 And Val(HDL) <> 0 Then DGW1.Rows(v).Cells(2).Value = (TotalChol / HDL).ToString("0.0")
             End If
             If DGW1.Rows(v).Cells(9).Value = "267" Then
-                If Val(cho) <> 0 And Val(alb) <> 0 Then DGW1.Rows(v).Cells(2).Value = (cho / alb).ToString("0.0")
+                If Val(LDL) <> 0 And Val(HDL) <> 0 Then DGW1.Rows(v).Cells(2).Value = (LDL / HDL).ToString("0.0")
             End If
             If DGW1.Rows(v).Cells(9).Value = "87" Then
                 If Val(DGW1.Rows(v).Cells(2).Value) Then
@@ -176,36 +176,36 @@ Partial Public Class tech
                 If Val(ace) <> 0 And Val(ach1) <> 0 Then DGW1.Rows(v).Cells(2).Value = (ach1 - ace).ToString("0.0")
             End If
             If DGW1.Rows(v).Cells(9).Value = "420" Then
-                If Val(DGW1.Rows(v).Cells(2).Value) Then ach2 = DGW1.Rows(v).Cells(2).Value
+                If Val(DGW1.Rows(v).Cells(2).Value) Then TotalProtein = DGW1.Rows(v).Cells(2).Value
             End If
             If DGW1.Rows(v).Cells(9).Value = "43" Then
-                If Val(DGW1.Rows(v).Cells(2).Value) Then hea = DGW1.Rows(v).Cells(2).Value
+                If Val(DGW1.Rows(v).Cells(2).Value) Then Albumin = DGW1.Rows(v).Cells(2).Value
             End If
             If DGW1.Rows(v).Cells(9).Value = "212" Then
                 ' Computed even when an input is missing, so a negative difference is written too;
                 ' only an exact zero leaves the cell alone.
-                acho1 = (ach2 - hea)
-                If Val(acho1) Then DGW1.Rows(v).Cells(2).Value = acho1.ToString("0.0")
+                Globulin = (TotalProtein - Albumin)
+                If Val(Globulin) Then DGW1.Rows(v).Cells(2).Value = Globulin.ToString("0.0")
             End If
             If DGW1.Rows(v).Cells(9).Value = "31" Then
-                If Val(hea) <> 0 And Val(acho1) <> 0 Then DGW1.Rows(v).Cells(2).Value = (hea / acho1).ToString("0.0")
+                If Val(Albumin) <> 0 And Val(Globulin) <> 0 Then DGW1.Rows(v).Cells(2).Value = (Albumin / Globulin).ToString("0.0")
             End If
             If DGW1.Rows(v).Cells(9).Value = "239" Then
-                If Val(DGW1.Rows(v).Cells(2).Value) Then creat = DGW1.Rows(v).Cells(2).Value
+                If Val(DGW1.Rows(v).Cells(2).Value) Then HeightCm = DGW1.Rows(v).Cells(2).Value
             End If
             If DGW1.Rows(v).Cells(9).Value = "462" Then
-                If Val(DGW1.Rows(v).Cells(2).Value) Then BUN = DGW1.Rows(v).Cells(2).Value
+                If Val(DGW1.Rows(v).Cells(2).Value) Then WeightKg = DGW1.Rows(v).Cells(2).Value
             End If
             If DGW1.Rows(v).Cells(9).Value = "106" Then
-                ' creat is divided by 100 and squared: creat 170 and BUN 70 give 70 / 2.89 = 24.2.
-                If Val(creat) <> 0 And Val(BUN) <> 0 Then DGW1.Rows(v).Cells(2).Value = (BUN / ((creat / 100) * (creat / 100))).ToString("0.0")
+                ' HeightCm is divided by 100 and squared: HeightCm 170 and WeightKg 70 give 70 / 2.89 = 24.2.
+                If Val(HeightCm) <> 0 And Val(WeightKg) <> 0 Then DGW1.Rows(v).Cells(2).Value = (WeightKg / ((HeightCm / 100) * (HeightCm / 100))).ToString("0.0")
             End If
             If DGW1.Rows(v).Cells(9).Value = "104" Then
                 ' Example: 30 / 2.1428 = 14.0.
-                If Val(DGW1.Rows(v).Cells(2).Value) Then Uric = Val(DGW1.Rows(v).Cells(2).Value) / 2.1428
+                If Val(DGW1.Rows(v).Cells(2).Value) Then BUN = Val(DGW1.Rows(v).Cells(2).Value) / 2.1428
             End If
             If DGW1.Rows(v).Cells(9).Value = "381" Then
-                If Val(DGW1.Rows(v).Cells(2).Value) Then Wgt = Val(DGW1.Rows(v).Cells(2).Value)
+                If Val(DGW1.Rows(v).Cells(2).Value) Then Creatinine = Val(DGW1.Rows(v).Cells(2).Value)
             End If
             ' cSex must be set, since ToUpper on Nothing throws, and caAge must convert to a
             ' number because it is used as an exponent. Any sex other than MALE, in any letter
@@ -213,24 +213,24 @@ Partial Public Class tech
             If DGW1.Rows(v).Cells(9).Value = "768" Then
                 If cSex.ToUpper = "MALE" Then
                     Dim Sc, Ss As Double
-                    Ss = Min(Wgt / 0.9, 1)
-                    Sc = Max(Wgt / 0.9, 1)
-                    ' With Wgt 0.9 both ratios are 1, so at caAge 0 the result is 141 × 1.159 =
+                    Ss = Min(Creatinine / 0.9, 1)
+                    Sc = Max(Creatinine / 0.9, 1)
+                    ' With Creatinine 0.9 both ratios are 1, so at caAge 0 the result is 141 × 1.159 =
                     ' 163.4.
                     DGW1.Rows(v).Cells(2).Value = (141 * Ss ^ -0.411 * Sc ^ -1.209 * 0.993 ^ caAge * 1.159).ToString("0.0")
                 Else
                     Dim Sc, Ss As Double
-                    Ss = Min(Wgt / 0.7, 1)
-                    Sc = Max(Wgt / 0.7, 1)
-                    ' With Wgt 0.7 and caAge 0: 141 × 1.018 × 1.159 = 166.4.
+                    Ss = Min(Creatinine / 0.7, 1)
+                    Sc = Max(Creatinine / 0.7, 1)
+                    ' With Creatinine 0.7 and caAge 0: 141 × 1.018 × 1.159 = 166.4.
                     DGW1.Rows(v).Cells(2).Value = (141 * Ss ^ -0.329 * Sc ^ -1.209 * 0.993 ^ caAge * 1.018 * 1.159).ToString("0.0")
                 End If
             End If
             If DGW1.Rows(v).Cells(9).Value = "105" Then
-                If Val(Uric) Then DGW1.Rows(v).Cells(2).Value = Uric.ToString("0.0")
+                If Val(BUN) Then DGW1.Rows(v).Cells(2).Value = BUN.ToString("0.0")
             End If
             If DGW1.Rows(v).Cells(9).Value = "112" Then
-                If Val(Uric) <> 0 And Val(Wgt) <> 0 Then DGW1.Rows(v).Cells(2).Value = (Uric / Wgt).ToString("0.0")
+                If Val(BUN) <> 0 And Val(Creatinine) <> 0 Then DGW1.Rows(v).Cells(2).Value = (BUN / Creatinine).ToString("0.0")
             End If
         Next
     End Sub
