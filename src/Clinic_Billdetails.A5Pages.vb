@@ -62,39 +62,39 @@ Partial Public Class Clinic_Billdetails
             e.Graphics.DrawString(mdiform.LabTime, bFont, Brushes.Black, CW, 750)
 
             Dim intA As Integer
-            Dim strLine As Integer = CInt(tMargin + 160)
+            Dim RowY As Integer = CInt(tMargin + 160)
 
 
-            Dim LineWidth As Integer
+            Dim RowHeight As Integer
             ' Row spacing shrinks as the row count grows so that more rows fit above the footer
             ' line at 677. For example, 8 rows at 18 each take 144 units.
             If DGW1.RowCount < 6 Then
-                LineWidth = 25
+                RowHeight = 25
             ElseIf DGW1.RowCount >= 6 And DGW1.RowCount < 10 Then
-                LineWidth = 18
+                RowHeight = 18
             ElseIf DGW1.RowCount >= 10 And DGW1.RowCount < 30 Then
-                LineWidth = 15
+                RowHeight = 15
             Else
-                LineWidth = 15
+                RowHeight = 15
             End If
 
-            Dim lntestcount As Integer = 0
+            Dim RowsOnPage As Integer = 0
             ' Rows are read from StartTest onward. Cells 1, 2 and 3 hold the serial number, test
             ' name and amount.
             For intA = StartTest To DGW1.RowCount - 1
-                lntestcount = lntestcount + 1
-                ' The first row lands at tMargin+160+LineWidth, which is below the header rule at
+                RowsOnPage = RowsOnPage + 1
+                ' The first row lands at tMargin+160+RowHeight, which is below the header rule at
                 ' tMargin+170.
-                strLine = strLine + LineWidth
-                e.Graphics.DrawString(DGW1.Rows(intA).Cells(1).Value, pFont, Brushes.Black, 50, strLine)
-                e.Graphics.DrawString(DGW1.Rows(intA).Cells(2).Value, pFont, Brushes.Black, 120, strLine)
+                RowY = RowY + RowHeight
+                e.Graphics.DrawString(DGW1.Rows(intA).Cells(1).Value, pFont, Brushes.Black, 50, RowY)
+                e.Graphics.DrawString(DGW1.Rows(intA).Cells(2).Value, pFont, Brushes.Black, 120, RowY)
                 ' The amount is right-aligned to x=500. An amount 40 wide starts at 460.
-                e.Graphics.DrawString(DGW1.Rows(intA).Cells(3).Value, pFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(DGW1.Rows(intA).Cells(3).Value, pFont).Width)), strLine)
+                e.Graphics.DrawString(DGW1.Rows(intA).Cells(3).Value, pFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(DGW1.Rows(intA).Cells(3).Value, pFont).Width)), RowY)
 
                 ' Each page takes 31 rows, because the check comes after the row is drawn. The
                 ' next page then resumes at the following row.
-                If lntestcount > 30 Then
-                    lntestcount = 0
+                If RowsOnPage > 30 Then
+                    RowsOnPage = 0
                     StartTest = intA + 1
                     e.HasMorePages = True
                     Exit For
@@ -106,33 +106,33 @@ Partial Public Class Clinic_Billdetails
             ' The totals block is drawn on every page, including continuation pages.
             e.Graphics.DrawLine(Pens.Black, 40, 677, 520, 677)
 
-            strLine = 680
+            RowY = 680
 
-            e.Graphics.DrawString("Total", bFont, Brushes.Black, 320, strLine)
-            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(TxtTotal.Text, bFont).Width)), strLine)
+            e.Graphics.DrawString("Total", bFont, Brushes.Black, 320, RowY)
+            e.Graphics.DrawString(TxtTotal.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(TxtTotal.Text, bFont).Width)), RowY)
 
 
             ' With a discount, Discount and G.Total take the right column, so Advance and Balance
             ' move left and are right-aligned to x=280. Val gives 0 for non-numeric text, which
             ' takes the Else branch.
             If Val(TxtDiscount.Text) > 0 Then
-                e.Graphics.DrawString("Discount", bFont, Brushes.Black, 320, strLine + 20)
-                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(TxtDiscount.Text, bFont).Width)), strLine + 20)
+                e.Graphics.DrawString("Discount", bFont, Brushes.Black, 320, RowY + 20)
+                e.Graphics.DrawString(TxtDiscount.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(TxtDiscount.Text, bFont).Width)), RowY + 20)
 
-                e.Graphics.DrawString("G.Total", bFont, Brushes.Black, 320, strLine + 40)
-                e.Graphics.DrawString(Gtotal.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(Gtotal.Text, bFont).Width)), strLine + 40)
+                e.Graphics.DrawString("G.Total", bFont, Brushes.Black, 320, RowY + 40)
+                e.Graphics.DrawString(Gtotal.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(Gtotal.Text, bFont).Width)), RowY + 40)
 
-                e.Graphics.DrawString("Advance", bFont, Brushes.Black, 100, strLine + 20)
-                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, CSng(280 - (e.Graphics.MeasureString(txtAdv.Text, bFont).Width)), strLine + 20)
+                e.Graphics.DrawString("Advance", bFont, Brushes.Black, 100, RowY + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, CSng(280 - (e.Graphics.MeasureString(txtAdv.Text, bFont).Width)), RowY + 20)
 
-                e.Graphics.DrawString("Balance", bFont, Brushes.Black, 100, strLine + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, CSng(280 - (e.Graphics.MeasureString(TxtBalance.Text, bFont).Width)), strLine + 40)
+                e.Graphics.DrawString("Balance", bFont, Brushes.Black, 100, RowY + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, CSng(280 - (e.Graphics.MeasureString(TxtBalance.Text, bFont).Width)), RowY + 40)
             Else
-                e.Graphics.DrawString("Advance", bFont, Brushes.Black, 320, strLine + 20)
-                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(txtAdv.Text, bFont).Width)), strLine + 20)
+                e.Graphics.DrawString("Advance", bFont, Brushes.Black, 320, RowY + 20)
+                e.Graphics.DrawString(txtAdv.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(txtAdv.Text, bFont).Width)), RowY + 20)
 
-                e.Graphics.DrawString("Balance", bFont, Brushes.Black, 320, strLine + 40)
-                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(TxtBalance.Text, bFont).Width)), strLine + 40)
+                e.Graphics.DrawString("Balance", bFont, Brushes.Black, 320, RowY + 40)
+                e.Graphics.DrawString(TxtBalance.Text, bFont, Brushes.Black, CSng(500 - (e.Graphics.MeasureString(TxtBalance.Text, bFont).Width)), RowY + 40)
             End If
             ' This is set after all drawing, so every coordinate above is in the page's default
             ' unit.

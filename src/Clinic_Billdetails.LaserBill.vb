@@ -121,9 +121,9 @@ Partial Public Class Clinic_Billdetails
             Else
                 rInc = 15
             End If
-            Dim ab As Integer = 0
+            Dim RowsOnPage As Integer = 0
             For i As Integer = StartTest To DGW1.RowCount - 1
-                ab += 1
+                RowsOnPage += 1
                 ystart += rInc
                 ' Cells 1, 2 and 3 are printed as three columns. The third is right-aligned to lm
                 ' + 500 by its measured width.
@@ -134,8 +134,8 @@ Partial Public Class Clinic_Billdetails
                 ' at 677 - BMargin, the loop stops if rows remain, and the next page starts at row
                 ' i + 1. The frame, column lines and totals after the loop are still drawn on every
                 ' page.
-                If (ab > 30 OrElse ystart + 2 * rInc > 677 - BMargin) AndAlso i < DGW1.RowCount - 1 Then
-                    ab = 0
+                If (RowsOnPage > 30 OrElse ystart + 2 * rInc > 677 - BMargin) AndAlso i < DGW1.RowCount - 1 Then
+                    RowsOnPage = 0
                     StartTest = i + 1
                     e.HasMorePages = True
                     Exit For

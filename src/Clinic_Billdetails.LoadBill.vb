@@ -279,10 +279,10 @@ Partial Public Class Clinic_Billdetails
                     txtIP.Text = Trim(read("WhatsApp"))
                     If (Trim(read("Sex"))) = True Then
                         LblAge.Text = AgeString & MonthString & "/Male"
-                        IsFemail = False
+                        IsFemale = False
                     Else
                         LblAge.Text = AgeString & MonthString & "/Female"
-                        IsFemail = True
+                        IsFemale = True
                     End If
                     lblLoc.Text = Trim(read("Location"))
                     ' The customer's referrer fills the doctor only for a new bill;

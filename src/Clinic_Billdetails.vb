@@ -31,7 +31,7 @@ Partial Public Class Clinic_Billdetails
     Public ActBillNumber As String
     Public NewBillNo As String
     Dim TOrder As Integer
-    Dim IsFemail As Boolean
+    Dim IsFemale As Boolean
     Dim IsChild As Boolean
     Dim TestsToRequest As String
     Dim CancelledBill As Boolean

@@ -472,7 +472,7 @@ Partial Public Class Clinic_Billing
         Me.Close()
     End Sub
 
-    Private Sub CusApp_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtIP.KeyDown
+    Private Sub txtIP_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtIP.KeyDown
         If e.KeyCode = Keys.Enter Then
             CusEmail.Focus()
         End If
@@ -551,7 +551,7 @@ Partial Public Class Clinic_Billing
 
     End Sub
 
-    Private Sub TxtSample_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtAdv.KeyPress
+    Private Sub txtAdv_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtAdv.KeyPress
         If Not Char.IsDigit(e.KeyChar) And Not Char.IsControl(e.KeyChar) Then
             e.Handled = True
         End If

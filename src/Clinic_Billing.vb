@@ -77,7 +77,7 @@ Partial Public Class Clinic_Billing
     Public newBill As Boolean = False
     Public ActBillNumber, NewBillNo As String
     Private TOrder As Integer
-    Private IsFemail, IsChild As Boolean
+    Private IsFemale, IsChild As Boolean
     Private CustomerName As String
     Private CustomerEdit As Boolean = False
     Private AutoEmail As New AutoCompleteStringCollection

@@ -81,18 +81,18 @@ Partial Public Class Clinic_Statement
                     DataGridView1.Rows(1).DefaultCellStyle.Font = New Drawing.Font("Microsoft Sans Serif", 10, FontStyle.Bold)
                     ' Both branches below set this on every row, so a value never carries over
                     ' from the previous row.
-                    Dim visierTHISBooking As Decimal = 0
+                    Dim ShownFee As Decimal = 0
                     Do While (read.Read())
                         If cboParty.Text <> "" Then
                             ' When CheckVisitHistory returns True the row shows a fee of 0.
                             ' Otherwise it shows the stored Fees.
                             docr = CheckVisitHistory(read("DID"), read("CID"), CDate(read("Date")), read("ID"), load_doctordetails(read("DID")))
                             If docr = True Then
-                                visierTHISBooking = 0
+                                ShownFee = 0
                             Else
-                                visierTHISBooking = CDec(read("Fees"))
+                                ShownFee = CDec(read("Fees"))
                             End If
-                            raw = {Format((read("Date")), "dd-MMM-yyyy"), CStr(read("TNO")), CStr(read("CID")), CStr(read("CNAME")), CStr(read("Status")), CStr(visierTHISBooking)}
+                            raw = {Format((read("Date")), "dd-MMM-yyyy"), CStr(read("TNO")), CStr(read("CID")), CStr(read("CNAME")), CStr(read("Status")), CStr(ShownFee)}
                             ' VB's And does not short-circuit, so CheckVisitHistory runs again
                             ' even for rows whose Status is not 'Y'. Only attended first visits
                             ' add to GTotal. Example: a first visit with Y at 200, a repeat visit
@@ -108,12 +108,12 @@ Partial Public Class Clinic_Statement
                         Else
                             docr = CheckVisitHistory(read("DID"), read("CID"), CDate(read("Date")), read("ID"), load_doctordetails(read("DID")))
                             If docr = True Then
-                                visierTHISBooking = 0
+                                ShownFee = 0
                             Else
-                                visierTHISBooking = CDec(read("Fees"))
+                                ShownFee = CDec(read("Fees"))
                             End If
                             ' load_doctorName is called once per row to fill the doctor column.
-                            raw = {Format((read("Date")), "dd-MMM-yyyy"), CStr(read("TNO")), CStr(read("CID")), CStr(read("CNAME")), CStr(read("Status")), load_doctorName(read("DID")), CStr(visierTHISBooking)}
+                            raw = {Format((read("Date")), "dd-MMM-yyyy"), CStr(read("TNO")), CStr(read("CID")), CStr(read("CNAME")), CStr(read("Status")), load_doctorName(read("DID")), CStr(ShownFee)}
                             docr = (read("Status") = "Y") And (CheckVisitHistory(read("DID"), read("CID"), CDate(read("Date")), read("ID"), load_doctordetails(read("DID"))) = False)
                             If docr = True Then
                                 GTotal = GTotal + read("Fees")
@@ -203,16 +203,16 @@ Partial Public Class Clinic_Statement
                     DataGridView1.Rows(1).DefaultCellStyle.BackColor = Color.AliceBlue
                     DataGridView1.Rows(1).DefaultCellStyle.ForeColor = Color.Black
                     DataGridView1.Rows(1).DefaultCellStyle.Font = New Drawing.Font("Microsoft Sans Serif", 10, FontStyle.Bold)
-                    Dim visierTHISBooking As Decimal = 0
+                    Dim ShownFee As Decimal = 0
                     Do While (read.Read())
                         If cboParty.Text <> "" Then
                             docr = CheckVisitHistory(read("DID"), read("CID"), CDate(read("Date")), read("ID"), load_doctordetails(read("DID")))
                             If docr = True Then
-                                visierTHISBooking = 0
+                                ShownFee = 0
                             Else
-                                visierTHISBooking = CDec(read("Fees"))
+                                ShownFee = CDec(read("Fees"))
                             End If
-                            raw = {Format((read("Date")), "dd-MMM-yyyy"), CStr(read("TNO")), CStr(read("CID")), CStr(read("CNAME")), CStr(read("Status")), CStr(visierTHISBooking)}
+                            raw = {Format((read("Date")), "dd-MMM-yyyy"), CStr(read("TNO")), CStr(read("CID")), CStr(read("CNAME")), CStr(read("Status")), CStr(ShownFee)}
                             ' The query already keeps only Status 'Y' rows, so here only the visit
                             ' history check decides whether Fees is added.
                             docr = (read("Status") = "Y") And (CheckVisitHistory(read("DID"), read("CID"), CDate(read("Date")), read("ID"), load_doctordetails(read("DID"))) = False)
@@ -225,11 +225,11 @@ Partial Public Class Clinic_Statement
                             ' doctor name added before Fees.
                             docr = CheckVisitHistory(read("DID"), read("CID"), CDate(read("Date")), read("ID"), load_doctordetails(read("DID")))
                             If docr = True Then
-                                visierTHISBooking = 0
+                                ShownFee = 0
                             Else
-                                visierTHISBooking = CDec(read("Fees"))
+                                ShownFee = CDec(read("Fees"))
                             End If
-                            raw = {Format((read("Date")), "dd-MMM-yyyy"), CStr(read("TNO")), CStr(read("CID")), CStr(read("CNAME")), CStr(read("Status")), load_doctorName(read("DID")), CStr(visierTHISBooking)}
+                            raw = {Format((read("Date")), "dd-MMM-yyyy"), CStr(read("TNO")), CStr(read("CID")), CStr(read("CNAME")), CStr(read("Status")), load_doctorName(read("DID")), CStr(ShownFee)}
                             docr = (read("Status") = "Y") And (CheckVisitHistory(read("DID"), read("CID"), CDate(read("Date")), read("ID"), load_doctordetails(read("DID"))) = False)
                             If docr = True Then
                                 GTotalTreated = GTotalTreated + read("Fees")
@@ -309,16 +309,16 @@ Partial Public Class Clinic_Statement
                     DataGridView1.Rows(1).DefaultCellStyle.BackColor = Color.AliceBlue
                     DataGridView1.Rows(1).DefaultCellStyle.ForeColor = Color.Black
                     DataGridView1.Rows(1).DefaultCellStyle.Font = New Drawing.Font("Microsoft Sans Serif", 10, FontStyle.Bold)
-                    Dim visierTHISBooking As Decimal = 0
+                    Dim ShownFee As Decimal = 0
                     Do While (read.Read())
                         If cboParty.Text <> "" Then
                             docr = CheckVisitHistory(read("DID"), read("CID"), CDate(read("Date")), read("ID"), load_doctordetails(read("DID")))
                             If docr = True Then
-                                visierTHISBooking = 0
+                                ShownFee = 0
                             Else
-                                visierTHISBooking = CDec(read("Fees"))
+                                ShownFee = CDec(read("Fees"))
                             End If
-                            raw = {Format((read("Date")), "dd-MMM-yyyy"), CStr(read("TNO")), CStr(read("CID")), CStr(read("CNAME")), CStr(read("Status")), CStr(visierTHISBooking)}
+                            raw = {Format((read("Date")), "dd-MMM-yyyy"), CStr(read("TNO")), CStr(read("CID")), CStr(read("CNAME")), CStr(read("Status")), CStr(ShownFee)}
                             ' This query keeps only Status 'N' rows, so the Status test is never
                             ' true. GTotalNotVisitted stays 0 and the total row shows 0.
                             docr = (read("Status") = "Y") And (CheckVisitHistory(read("DID"), read("CID"), CDate(read("Date")), read("ID"), load_doctordetails(read("DID"))) = False)
@@ -331,11 +331,11 @@ Partial Public Class Clinic_Statement
                             ' these rows add to the total.
                             docr = CheckVisitHistory(read("DID"), read("CID"), CDate(read("Date")), read("ID"), load_doctordetails(read("DID")))
                             If docr = True Then
-                                visierTHISBooking = 0
+                                ShownFee = 0
                             Else
-                                visierTHISBooking = CDec(read("Fees"))
+                                ShownFee = CDec(read("Fees"))
                             End If
-                            raw = {Format((read("Date")), "dd-MMM-yyyy"), CStr(read("TNO")), CStr(read("CID")), CStr(read("CNAME")), CStr(read("Status")), load_doctorName(read("DID")), CStr(visierTHISBooking)}
+                            raw = {Format((read("Date")), "dd-MMM-yyyy"), CStr(read("TNO")), CStr(read("CID")), CStr(read("CNAME")), CStr(read("Status")), load_doctorName(read("DID")), CStr(ShownFee)}
                             docr = (read("Status") = "Y") And (CheckVisitHistory(read("DID"), read("CID"), CDate(read("Date")), read("ID"), load_doctordetails(read("DID"))) = False)
                             If docr = True Then
                                 GTotalNotVisitted = GTotalNotVisitted + read("Fees")

@@ -562,10 +562,10 @@ Partial Public Class FrmBill
                 txtIP.Text = Trim(read("WhatsApp"))
                 If Trim(read("Sex")) = "True" Then
                     LblAge.Text = AgeString & MonthString & "/Male"
-                    IsFemail = False
+                    IsFemale = False
                 Else
                     LblAge.Text = AgeString & MonthString & "/Female"
-                    IsFemail = True
+                    IsFemale = True
                 End If
                 lblLoc.Text = Trim(read("Location"))
                 If newBill Then cbodr.Text = Trim(read("Referrer"))

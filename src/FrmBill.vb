@@ -115,7 +115,7 @@ Partial Public Class FrmBill
     Public ActBillNumber As String
     Public NewBillNo As String
     Dim TOrder As Integer
-    Dim IsFemail As Boolean
+    Dim IsFemale As Boolean
     Dim IsChild As Boolean
     Dim TestsToRequest As String
     Dim CancelledBill As Boolean

@@ -8,7 +8,7 @@ Imports PdfSharp.Pdf
 Partial Public Class FrmMultiTests
     Inherits System.Windows.Forms.Form
 
-    Private Sub btnPrint_Click(sender As System.Object, e As System.EventArgs) Handles btnSavePDF.Click
+    Private Sub btnSavePDF_Click(sender As System.Object, e As System.EventArgs) Handles btnSavePDF.Click
         ' A lab location must be chosen because its name starts every file name.
         If cboLoc.Text <> "" Then
             ' The question asks about saving without the header, so answering No turns the header
@@ -32,7 +32,7 @@ Partial Public Class FrmMultiTests
 
             ' Sizes are relative to the configured size. With FontSize = 10, f7, f7b, f8 and f8i
             ' are 8, the 9-named fonts are 10, and f10b is 14.
-            Dim f8b As XFont = New XFont(FontName, FontSize)
+            Dim fNormal As XFont = New XFont(FontName, FontSize)
             Dim f7 As XFont = New XFont(FontName, FontSize - 2)
             Dim f7b As XFont = New XFont(FontName, FontSize - 2, FontStyle.Bold)
 
@@ -106,24 +106,24 @@ Partial Public Class FrmMultiTests
                             ' Visual order from the top is Patient Name (TMargin), Referred By
                             ' (+18), Collected at (+36) and Ref. Number (+54), even though the
                             ' drawing order differs.
-                            gfx.DrawString("Ref. Number", f8b, XBrushes.Black, 35, +TMargin + 54)
-                            gfx.DrawString("Patient Name    ", f8b, XBrushes.Black, 35, +TMargin)
-                            gfx.DrawString("Collected at", f8b, XBrushes.Black, 35, TMargin + 36)
-                            gfx.DrawString("Referred By", f8b, XBrushes.Black, 35, TMargin + 18)
+                            gfx.DrawString("Ref. Number", fNormal, XBrushes.Black, 35, +TMargin + 54)
+                            gfx.DrawString("Patient Name    ", fNormal, XBrushes.Black, 35, +TMargin)
+                            gfx.DrawString("Collected at", fNormal, XBrushes.Black, 35, TMargin + 36)
+                            gfx.DrawString("Referred By", fNormal, XBrushes.Black, 35, TMargin + 18)
 
                             gfx.DrawString(":  " & RefNum, f9b, XBrushes.Black, 115, TMargin + 54)
                             gfx.DrawString(":  " & CustomerName & " (" & cAge & " / " & cSex & ")", f9b, XBrushes.Black, 115, TMargin)
-                            gfx.DrawString(":  " & LabName, f8b, XBrushes.Black, 115, TMargin + 36)
-                            gfx.DrawString(":  " & DoctorName, f8b, XBrushes.Black, 115, TMargin + 18)
+                            gfx.DrawString(":  " & LabName, fNormal, XBrushes.Black, 115, TMargin + 36)
+                            gfx.DrawString(":  " & DoctorName, fNormal, XBrushes.Black, 115, TMargin + 18)
 
                             ' Drawn 3 points above TMargin so the label sits over the barcode,
                             ' which starts at TMargin.
                             gfx.DrawString("Sample ID : " & ThisBillNo, f7b, XBrushes.Black, 450, TMargin - 3)
 
-                            gfx.DrawString("Received On", f8b, XBrushes.Black, 360, TMargin + 36)
-                            gfx.DrawString("Approved On", f8b, XBrushes.Black, 360, TMargin + 54)
-                            gfx.DrawString(":  " & RegDate, f8b, XBrushes.Black, 440, TMargin + 36)
-                            gfx.DrawString(":  " & ReportDate, f8b, XBrushes.Black, 440, TMargin + 54)
+                            gfx.DrawString("Received On", fNormal, XBrushes.Black, 360, TMargin + 36)
+                            gfx.DrawString("Approved On", fNormal, XBrushes.Black, 360, TMargin + 54)
+                            gfx.DrawString(":  " & RegDate, fNormal, XBrushes.Black, 440, TMargin + 36)
+                            gfx.DrawString(":  " & ReportDate, fNormal, XBrushes.Black, 440, TMargin + 54)
 
                             ' The barcode encodes the bill number with five zeros in front of it.
                             Bcc1.Data = "00000" & ThisBillNo
@@ -180,22 +180,22 @@ Partial Public Class FrmMultiTests
                                             End Using
                                         End If
                                     End If
-                                    gfx.DrawString("Ref. Number", f8b, XBrushes.Black, 35, +TMargin + 54)
-                                    gfx.DrawString("Patient Name    ", f8b, XBrushes.Black, 35, +TMargin)
-                                    gfx.DrawString("Collected at", f8b, XBrushes.Black, 35, TMargin + 36)
-                                    gfx.DrawString("Referred By", f8b, XBrushes.Black, 35, TMargin + 18)
+                                    gfx.DrawString("Ref. Number", fNormal, XBrushes.Black, 35, +TMargin + 54)
+                                    gfx.DrawString("Patient Name    ", fNormal, XBrushes.Black, 35, +TMargin)
+                                    gfx.DrawString("Collected at", fNormal, XBrushes.Black, 35, TMargin + 36)
+                                    gfx.DrawString("Referred By", fNormal, XBrushes.Black, 35, TMargin + 18)
 
                                     gfx.DrawString(":  " & RefNum, f9b, XBrushes.Black, 115, TMargin + 54)
                                     gfx.DrawString(":  " & CustomerName & " (" & cAge & " / " & cSex & ")", f9b, XBrushes.Black, 115, TMargin)
-                                    gfx.DrawString(":  " & LabName, f8b, XBrushes.Black, 115, TMargin + 36)
-                                    gfx.DrawString(":  " & DoctorName, f8b, XBrushes.Black, 115, TMargin + 18)
+                                    gfx.DrawString(":  " & LabName, fNormal, XBrushes.Black, 115, TMargin + 36)
+                                    gfx.DrawString(":  " & DoctorName, fNormal, XBrushes.Black, 115, TMargin + 18)
 
                                     gfx.DrawString("Sample ID : " & ThisBillNo, f7b, XBrushes.Black, 450, TMargin - 3)
 
-                                    gfx.DrawString("Received On", f8b, XBrushes.Black, 360, TMargin + 36)
-                                    gfx.DrawString("Approved On", f8b, XBrushes.Black, 360, TMargin + 54)
-                                    gfx.DrawString(":  " & RegDate, f8b, XBrushes.Black, 440, TMargin + 36)
-                                    gfx.DrawString(":  " & ReportDate, f8b, XBrushes.Black, 440, TMargin + 54)
+                                    gfx.DrawString("Received On", fNormal, XBrushes.Black, 360, TMargin + 36)
+                                    gfx.DrawString("Approved On", fNormal, XBrushes.Black, 360, TMargin + 54)
+                                    gfx.DrawString(":  " & RegDate, fNormal, XBrushes.Black, 440, TMargin + 36)
+                                    gfx.DrawString(":  " & ReportDate, fNormal, XBrushes.Black, 440, TMargin + 54)
 
                                     Bcc1.Data = "00000" & ThisBillNo
                                     img = Bcc1.GenerateImage
@@ -221,7 +221,7 @@ Partial Public Class FrmMultiTests
                                     If rr("Next") <> "HideThis" Then
                                         PreHeight = YPos
 
-                                        strsize1 = gfx.MeasureString(rr("TestName"), f8b)
+                                        strsize1 = gfx.MeasureString(rr("TestName"), fNormal)
 
                                         gfx.DrawString(rr("TestName"), f9u, XBrushes.Black, 40, YPos)
                                         YPos = YPos + 15
@@ -233,15 +233,15 @@ Partial Public Class FrmMultiTests
                                             ' removed. For example, "A,,B" draws "A" and then "B"
                                             ' 15 points lower.
                                             testllLines = CStr(rr("Comments").Replace(",,", vbLf & vbCr)).Split(vbLf)
-                                            Dim intrr As Integer = 0
+                                            Dim LineCount As Integer = 0
                                             For Each line In testllLines
-                                                gfx.DrawString(line.Replace(vbCr, ""), f8b, XBrushes.Black, 40, YPos + intrr * 15)
-                                                intrr = intrr + 1
+                                                gfx.DrawString(line.Replace(vbCr, ""), fNormal, XBrushes.Black, 40, YPos + LineCount * 15)
+                                                LineCount = LineCount + 1
                                             Next
 
 
-                                            YPos = YPos + intrr * 15
-                                            ALMaxH = AllHei + intrr * 15 + 10
+                                            YPos = YPos + LineCount * 15
+                                            ALMaxH = AllHei + LineCount * 15 + 10
                                         End If
 
                                         YPos = YPos + 10
@@ -250,14 +250,14 @@ Partial Public Class FrmMultiTests
                                 ElseIf rr("TestName") <> "" And rr("Next") <> "HideThis" Then
 
                                     PreHeight = YPos - 10
-                                    strsize1 = gfx.MeasureString(rr("TestName"), f8b)
-                                    strsize2 = gfx.MeasureString(rr("Value"), f8b)
-                                    strsize3 = gfx.MeasureString(rr("Range"), f8b)
+                                    strsize1 = gfx.MeasureString(rr("TestName"), fNormal)
+                                    strsize2 = gfx.MeasureString(rr("Value"), fNormal)
+                                    strsize3 = gfx.MeasureString(rr("Range"), fNormal)
 
                                     AllHei = Math.Max(strsize1.Height, strsize2.Height)
                                     AllHei = Math.Max(AllHei, strsize3.Height)
 
-                                    gfx.DrawString(rr("TestName"), f8b, XBrushes.Black, 40, YPos)
+                                    gfx.DrawString(rr("TestName"), fNormal, XBrushes.Black, 40, YPos)
                                     If rr("Methord") <> "" Then
                                         gfx.DrawString(rr("Methord"), f8, XBrushes.Black, 40, YPos + strsize1.Height)
                                     End If
@@ -279,7 +279,7 @@ Partial Public Class FrmMultiTests
 
                                         testllLines = myValue.Split(vbLf)
                                         For Each line In testllLines
-                                            gfx.DrawString(line.Replace(vbCr, ""), f8b, XBrushes.Black, 270, YPos)
+                                            gfx.DrawString(line.Replace(vbCr, ""), fNormal, XBrushes.Black, 270, YPos)
                                             YPos = YPos + 15
                                         Next
                                         YPos = YPos - 15
@@ -305,7 +305,7 @@ Partial Public Class FrmMultiTests
                                         valueLines = vUnit.Split(vbLf)
                                         unitw = 0
                                         For Each line In valueLines
-                                            gfx.DrawString(line.Replace(vbCr, ""), f8b, XBrushes.Black, 270 + strsize2.Width + 5, YPos + unitw * 15)
+                                            gfx.DrawString(line.Replace(vbCr, ""), fNormal, XBrushes.Black, 270 + strsize2.Width + 5, YPos + unitw * 15)
                                             unitw = unitw + 1
                                         Next
                                     End If
@@ -317,7 +317,7 @@ Partial Public Class FrmMultiTests
 
                                     testllLines = vRes.Split(vbLf)
                                     For Each line In testllLines
-                                        gfx.DrawString(line.Replace(vbCr, ""), f8b, XBrushes.Black, 380, YPos)
+                                        gfx.DrawString(line.Replace(vbCr, ""), fNormal, XBrushes.Black, 380, YPos)
                                         YPos = YPos + 15
                                     Next
                                     ALMaxH = AllHei + 10
@@ -326,14 +326,14 @@ Partial Public Class FrmMultiTests
 
                                         vz = rr("Comments").Replace(",,", vbLf & vbCr)
                                         Dim z As String() = vz.Split(vbLf)
-                                        Dim intrr As Integer = 0
+                                        Dim LineCount As Integer = 0
                                         For Each line In z
-                                            gfx.DrawString(line.Replace(vbCr, ""), f8i, XBrushes.Black, 40, YPos + intrr * 15)
-                                            intrr = intrr + 1
+                                            gfx.DrawString(line.Replace(vbCr, ""), f8i, XBrushes.Black, 40, YPos + LineCount * 15)
+                                            LineCount = LineCount + 1
                                         Next
 
-                                        YPos = YPos + intrr * 15
-                                        ALMaxH = AllHei + intrr * 15 + 10
+                                        YPos = YPos + LineCount * 15
+                                        ALMaxH = AllHei + LineCount * 15 + 10
                                     End If
                                     YPos = YPos + 10
 

@@ -127,7 +127,7 @@ Partial Class customer1
     Public ActBillNumber As String
     Public NewBillNo As String
     Private TOrder As Integer
-    Private IsFemail As Boolean
+    Private IsFemale As Boolean
     Private IsChild As Boolean
     Private CustomerName As String
     Private CustomerEdit As Boolean = False

@@ -376,7 +376,7 @@ Partial Public Class customer1
 
     End Sub
 
-    Private Sub CusApp_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CusMob.KeyDown
+    Private Sub CusMob_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CusMob.KeyDown
 
         If e.KeyCode = Keys.Enter Then
             CusEmail.Focus()
@@ -384,7 +384,7 @@ Partial Public Class customer1
 
     End Sub
 
-    Private Sub CusApp_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles CusMob.KeyPress
+    Private Sub CusMob_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles CusMob.KeyPress
 
         If Char.IsDigit(e.KeyChar) = False And Char.IsControl(e.KeyChar) = False Then
             e.Handled = True
@@ -465,7 +465,7 @@ Partial Public Class customer1
 
     End Sub
 
-    Private Sub TxtSample_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles CusAge.KeyPress
+    Private Sub CusAge_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles CusAge.KeyPress
         If Char.IsDigit(e.KeyChar) = False And Char.IsControl(e.KeyChar) = False Then
             e.Handled = True
         End If

@@ -161,7 +161,7 @@ Partial Public Class frmDrBooking
                 txtTel.Text = read1("Phone")
                 RegDate = Format(read1("Date"), "dd-MMM-yyyy")
                 CustAge = read1("AGE") & " " & read1("Month")
-                If read1("Sex") = "True" Then CusGenter = "Male" Else CusGenter = "Female"
+                If read1("Sex") = "True" Then CusGender = "Male" Else CusGender = "Female"
             End If
             cn1.Close()
         Catch myerror As MySqlException

@@ -127,7 +127,7 @@ Partial Public Class frmDrBooking
     Dim uFont As New Font(FontName, FontSize, FontStyle.Underline)
     Dim Header, Footer As System.IO.MemoryStream
     Dim CustAge As String 'Consist Pat Age
-    Dim CusGenter As String 'Consist Pat gender
+    Dim CusGender As String 'Consist Pat gender
     Dim RegDate As String 'Consist registration date
 
     Dim PageNumber As Integer 'New page number

@@ -609,17 +609,17 @@ Partial Public Class tech
                         ' 725, and the signatures below move up by 40. pnotesLinesNum stays 0
                         ' without notes, so the positions then match the other footers.
                         If mdiform.PageNotes <> "" Then
-                            Dim qw As String() = mdiform.PageNotes.Split(vbCr)
-                            pnotesLinesNum = 10 * qw.Count + 10
+                            Dim NoteLines As String() = mdiform.PageNotes.Split(vbCr)
+                            pnotesLinesNum = 10 * NoteLines.Count + 10
                             ' The line runs from x 0 to 800, across the full page width, so it
                             ' needs no margin arithmetic.
                             gfx.DrawLine(Pens.Silver, 0, 850 - (BMargin + pnotesLinesNum), 800, 850 - (BMargin + pnotesLinesNum))
-                            ' kj is an Integer, so the start is rounded to a whole point; each
+                            ' NoteY is an Integer, so the start is rounded to a whole point; each
                             ' note line is 10 points below the last.
-                            Dim kj As Integer = 865 - (BMargin + pnotesLinesNum)
-                            For Each rowww As String In qw
-                                gfx.DrawString(rowww.Replace(vbCr, "").Replace(vbLf, ""), fontNormalPage, Brushes.Black, LMargin, kj)
-                                kj = kj + 10
+                            Dim NoteY As Integer = 865 - (BMargin + pnotesLinesNum)
+                            For Each NoteLine As String In NoteLines
+                                gfx.DrawString(NoteLine.Replace(vbCr, "").Replace(vbLf, ""), fontNormalPage, Brushes.Black, LMargin, NoteY)
+                                NoteY = NoteY + 10
                             Next
                         End If
 
@@ -1103,20 +1103,20 @@ Partial Public Class tech
                     Dim tnotesLinesNum As Single = 0.0
 
                     If mdiform.FinalNotes <> "" Then
-                        Dim qw As String() = mdiform.FinalNotes.Split(vbCr)
+                        Dim NoteLines As String() = mdiform.FinalNotes.Split(vbCr)
                         ' Final notes take 10 points per line plus 10. Their own separator is
                         ' drawn only when PrintBothNotes is "no" or there are no page notes.
                         ' When both sets of notes print, the page-note separator above covers
                         ' them both.
-                        tnotesLinesNum = 10 * qw.Count + 10
+                        tnotesLinesNum = 10 * NoteLines.Count + 10
                         If mdiform.PrintBothNotes = "no" Or mdiform.PageNotes = "" Then
                             gfx.DrawLine(Pens.Silver, 0, 850 - (BMargin + tnotesLinesNum), 800, 850 - (BMargin + tnotesLinesNum))
                         End If
 
-                        Dim kj As Integer = 865 - (BMargin + tnotesLinesNum)
-                        For Each rowww As String In qw
-                            gfx.DrawString(rowww.Replace(vbCr, "").Replace(vbLf, ""), fontNormalPage, Brushes.Black, LMargin + mdiform.PDFTestPosition, kj)
-                            kj = kj + 10
+                        Dim NoteY As Integer = 865 - (BMargin + tnotesLinesNum)
+                        For Each NoteLine As String In NoteLines
+                            gfx.DrawString(NoteLine.Replace(vbCr, "").Replace(vbLf, ""), fontNormalPage, Brushes.Black, LMargin + mdiform.PDFTestPosition, NoteY)
+                            NoteY = NoteY + 10
                         Next
                     End If
 
@@ -1138,18 +1138,18 @@ Partial Public Class tech
                         End If
 
                         If printpnotes = True Then
-                            Dim qw As String() = mdiform.PageNotes.Split(vbCr)
+                            Dim NoteLines As String() = mdiform.PageNotes.Split(vbCr)
                             If tnotesLinesNum > 0 Then
-                                pnotesLinesNum = 10 * qw.Count
+                                pnotesLinesNum = 10 * NoteLines.Count
                             Else
-                                pnotesLinesNum = 10 * qw.Count + 10
+                                pnotesLinesNum = 10 * NoteLines.Count + 10
                             End If
 
                             gfx.DrawLine(Pens.Silver, 0, 850 - (BMargin + pnotesLinesNum + tnotesLinesNum), 800, 850 - (BMargin + pnotesLinesNum + tnotesLinesNum))
-                            Dim kj As Integer = 865 - (BMargin + pnotesLinesNum + tnotesLinesNum)
-                            For Each rowww As String In qw
-                                gfx.DrawString(rowww.Replace(vbCr, "").Replace(vbLf, ""), fontNormalPage, Brushes.Black, LMargin + mdiform.PDFTestPosition, kj)
-                                kj = kj + 10
+                            Dim NoteY As Integer = 865 - (BMargin + pnotesLinesNum + tnotesLinesNum)
+                            For Each NoteLine As String In NoteLines
+                                gfx.DrawString(NoteLine.Replace(vbCr, "").Replace(vbLf, ""), fontNormalPage, Brushes.Black, LMargin + mdiform.PDFTestPosition, NoteY)
+                                NoteY = NoteY + 10
                             Next
                         End If
                     End If
@@ -1219,16 +1219,16 @@ Partial Public Class tech
                     Dim tnotesLinesNum As Single = 0.0
 
                     If mdiform.FinalNotes <> "" Then
-                        Dim qw As String() = mdiform.FinalNotes.Split(vbCr)
-                        tnotesLinesNum = 10 * qw.Count + 10
+                        Dim NoteLines As String() = mdiform.FinalNotes.Split(vbCr)
+                        tnotesLinesNum = 10 * NoteLines.Count + 10
                         If mdiform.PrintBothNotes = "no" Or mdiform.PageNotes = "" Then
                             gfx.DrawLine(Pens.Silver, 0, 850 - (BMargin + tnotesLinesNum), 800, 850 - (BMargin + tnotesLinesNum))
                         End If
 
-                        Dim kj As Integer = 865 - (BMargin + tnotesLinesNum)
-                        For Each rowww As String In qw
-                            gfx.DrawString(rowww.Replace(vbCr, "").Replace(vbLf, ""), fontNormalPage, Brushes.Black, LMargin + mdiform.PDFTestPosition, kj)
-                            kj = kj + 10
+                        Dim NoteY As Integer = 865 - (BMargin + tnotesLinesNum)
+                        For Each NoteLine As String In NoteLines
+                            gfx.DrawString(NoteLine.Replace(vbCr, "").Replace(vbLf, ""), fontNormalPage, Brushes.Black, LMargin + mdiform.PDFTestPosition, NoteY)
+                            NoteY = NoteY + 10
                         Next
                     End If
 
@@ -1245,18 +1245,18 @@ Partial Public Class tech
                         End If
 
                         If printpnotes = True Then
-                            Dim qw As String() = mdiform.PageNotes.Split(vbCr)
+                            Dim NoteLines As String() = mdiform.PageNotes.Split(vbCr)
                             If tnotesLinesNum > 0 Then
-                                pnotesLinesNum = 10 * qw.Count
+                                pnotesLinesNum = 10 * NoteLines.Count
                             Else
-                                pnotesLinesNum = 10 * qw.Count + 10
+                                pnotesLinesNum = 10 * NoteLines.Count + 10
                             End If
 
                             gfx.DrawLine(Pens.Silver, 0, 850 - (BMargin + pnotesLinesNum + tnotesLinesNum), 800, 850 - (BMargin + pnotesLinesNum + tnotesLinesNum))
-                            Dim kj As Integer = 865 - (BMargin + pnotesLinesNum + tnotesLinesNum)
-                            For Each rowww As String In qw
-                                gfx.DrawString(rowww.Replace(vbCr, "").Replace(vbLf, ""), fontNormalPage, Brushes.Black, LMargin + mdiform.PDFTestPosition, kj)
-                                kj = kj + 10
+                            Dim NoteY As Integer = 865 - (BMargin + pnotesLinesNum + tnotesLinesNum)
+                            For Each NoteLine As String In NoteLines
+                                gfx.DrawString(NoteLine.Replace(vbCr, "").Replace(vbLf, ""), fontNormalPage, Brushes.Black, LMargin + mdiform.PDFTestPosition, NoteY)
+                                NoteY = NoteY + 10
                             Next
                         End If
                     End If
