@@ -62,7 +62,7 @@ Partial Public Class Clinic_Billdetails
             e.Graphics.DrawString(mdiform.LabTime, bFont, Brushes.Black, CW, 750)
 
             Dim intA As Integer
-            Dim RowY As Integer = CInt(tMargin + 160)
+            Dim RowY As Integer = tMargin + 160
 
 
             Dim RowHeight As Integer

@@ -196,7 +196,7 @@ Partial Public Class FrmBill
             Dim bytesWritten As Int32
             Dim docInfo As New DOCINFO
 
-            bytesWritten = CInt(0)
+            bytesWritten = 0
 
             docInfo.DocumentName = printerJobName
             ' A null data type lets the spooler use the printer's default data type.

@@ -31,7 +31,7 @@ Partial Public Class FrmMultiTests
             Dim PageNo As Integer = 0
 
             ' Sizes are relative to the configured size. With FontSize = 10, f7, f7b, f8 and f8i
-            ' are 8, the 9-named fonts are 10, and f10b is 14.
+            ' are 8, and the 9-named fonts are 10.
             Dim fNormal As XFont = New XFont(FontName, FontSize)
             Dim f7 As XFont = New XFont(FontName, FontSize - 2)
             Dim f7b As XFont = New XFont(FontName, FontSize - 2, FontStyle.Bold)
@@ -45,7 +45,6 @@ Partial Public Class FrmMultiTests
             Dim f9i As XFont = New XFont(FontName, FontSize, FontStyle.Italic)
 
 
-            Dim f10b As XFont = New XFont(FontName, FontSize + 4)
             Dim PreHeight As Integer
 
             Dim AllHei As Integer

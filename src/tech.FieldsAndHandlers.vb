@@ -296,11 +296,11 @@ Partial Public Class tech
             ' Without Ctrl the wheel scrolls the preview. Scroll code 3 is sent for wheel down and
             ' code 2 for wheel up, and code 8 after either ends the scroll.
             If e.Delta < 0 Then
-                SendMessage(PrintPreviewControl1.Handle, WM_VSCROLL, 3, IntPtr.Zero)
+                SendMessage(PrintPreviewControl1.Handle, WM_VSCROLL, SB_PAGEDOWN, IntPtr.Zero)
             Else
-                SendMessage(PrintPreviewControl1.Handle, WM_VSCROLL, 2, IntPtr.Zero)
+                SendMessage(PrintPreviewControl1.Handle, WM_VSCROLL, SB_PAGEUP, IntPtr.Zero)
             End If
-            SendMessage(PrintPreviewControl1.Handle, WM_VSCROLL, 8, IntPtr.Zero)
+            SendMessage(PrintPreviewControl1.Handle, WM_VSCROLL, SB_ENDSCROLL, IntPtr.Zero)
         End If
     End Sub
 

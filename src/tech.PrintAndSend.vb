@@ -462,10 +462,8 @@ Partial Public Class tech
     ''' 4/3 of the file size, so 300 KB becomes about 400 KB.
     ''' </summary>
     Private Function GetFContent(ByVal FileName As String) As String
-        Dim strFile As String = FileName
-
-        If System.IO.File.Exists(strFile) Then
-            Return System.Convert.ToBase64String(System.IO.File.ReadAllBytes(strFile))
+        If System.IO.File.Exists(FileName) Then
+            Return System.Convert.ToBase64String(System.IO.File.ReadAllBytes(FileName))
         Else
             Return Nothing
         End If

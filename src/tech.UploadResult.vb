@@ -47,7 +47,7 @@ Partial Public Class tech
                         QueryWeb = "DELETE FROM `weblab_db`.`cbc-sysmex` WHERE `BillNo`=@BillNo"
                         cmdWeb2 = New MySqlCommand(QueryWeb, cnWeb)
                         cmdWeb2.Parameters.AddWithValue("@BillNo", TxtSid.Text)
-                        Dim intu2 As Integer = cmdWeb2.ExecuteNonQuery
+                        cmdWeb2.ExecuteNonQuery()
                         While read1.Read
                             ' The listed codes are sent whenever their text value is non-empty.
                             ' Every other code must pass the numeric test below.
@@ -137,7 +137,7 @@ Partial Public Class tech
                     QueryWeb = "DELETE FROM `weblab_db`.`tests` WHERE `BillNo`=@BillNo"
                     cmdWeb2 = New MySqlCommand(QueryWeb, cnWeb)
                     cmdWeb2.Parameters.AddWithValue("@BillNo", TxtSid.Text)
-                    Dim intu2 As Integer = cmdWeb2.ExecuteNonQuery
+                    cmdWeb2.ExecuteNonQuery()
                     While read1.Read
                         ' Rows marked "HideThis" stay in the local database but are never sent
                         ' online.
