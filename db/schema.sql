@@ -424,15 +424,12 @@ CREATE VIEW testsngroups AS
   SELECT ID, GroupCode, GroupName, Rate, MRate, 'Group' FROM testgroup;
 
 -- ---------------------------------------------------------------- labsoft_out: the outsourcing lab database
--- (FrmMultiTests reads its tests and login, FrmDiscounts exports its discounts, the same tables as in labsoft)
+-- (FrmMultiTests reads its tests and login, the same tables as in labsoft)
 USE labsoft_out;
 DROP TABLE IF EXISTS tests;
 CREATE TABLE tests LIKE labsoft.tests;
 DROP TABLE IF EXISTS login;
 CREATE TABLE login LIKE labsoft.login;
--- discounts: the rates FrmDiscounts writes to labsoft.Discounts, which its export reads from here.
-DROP TABLE IF EXISTS discounts;
-CREATE OR REPLACE VIEW discounts AS SELECT * FROM labsoft.discounts;
 DROP TABLE IF EXISTS labs;
 CREATE TABLE labs LIKE labsoft.labs;
 

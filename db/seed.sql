@@ -86,7 +86,7 @@ INSERT INTO clinicitems (Name, Descriptions, Rate, Section) VALUES ('CONSULTATIO
 INSERT INTO cdoctors (Name, Fees, VDays, Timing, Room, FCDays, Department, Degree, RegNo)
 VALUES ('DR. B MENON', 300.00, 'MON-SAT', '10 AM - 1 PM', 'ROOM 1', 7, 'GENERAL MEDICINE', 'MBBS, MD', 'REG 1001');
 
--- The outsourcing lab database: the same lab (its discounts view shows labsoft rates).
+-- The outsourcing lab database: the same lab.
 USE labsoft_out;
 INSERT INTO labs (Name, Agent, Email) VALUES ('CITY REFERENCE LAB', 'CITY AGENT', 'citylab@localhost');
 INSERT INTO login (User, Password, Mode, UserName, Designation, Department)

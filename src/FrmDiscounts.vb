@@ -180,6 +180,7 @@ Public Class FrmDiscounts
 
     Private Sub BtnAddTest_Click(sender As System.Object, e As System.EventArgs) Handles BtnAddTest.Click
         Dim TestID As String
+        If DgwTests.CurrentRow Is Nothing Then Exit Sub
         ' Group codes get a "G" prefix so a group and a test with the same numeric ID stay
         ' distinct in Discounts. For example, group 12 is stored as "G12" and test 12 as "12". The
         ' duplicate check must receive the prefixed code.
@@ -243,6 +244,7 @@ Public Class FrmDiscounts
     ''' </summary>
     Private Sub BtnSave_Click(sender As System.Object, e As System.EventArgs) Handles BtnSave.Click
         Try
+            If da Is Nothing Then Exit Sub
             DGW1.EndEdit()
             ' A row left in edit (the grid's current row) keeps its change from da.Update until this ends it.
             BindingContext(DT).EndCurrentEdit()
@@ -298,7 +300,7 @@ Public Class FrmDiscounts
             cn.Open()
             ' The export covers every lab's discounts, not just the selected one. Rows with an
             ' empty TestCode are skipped.
-            Query = "SELECT * FROM labsoft_out.discounts where `TestCode` <> '' order by Doctor Asc;"
+            Query = "SELECT * FROM `" & mdiform.ClientID & "`.`Discounts` where `TestCode` <> '' order by Doctor Asc;"
             Dim com1 As New MySqlCommand(Query, cn)
             read = com1.ExecuteReader
             ' With no rows at all, no dialog or message is shown.
@@ -390,9 +392,9 @@ Public Class FrmDiscounts
     End Sub
 
     Private Sub btnImportDone_Click(sender As System.Object, e As System.EventArgs) Handles btnImportDone.Click
-        ' The panel closes even when no source lab was chosen.
+        ' The panel closes even when no source lab was chosen, or when the source is the destination.
         pnlImport.Visible = False
-        If Not IsNothing(cboImport.SelectedItem) Then
+        If Not IsNothing(cboImport.SelectedItem) AndAlso cboImport.SelectedItem.ToString <> CboDr.SelectedItem.ToString Then
             Dim iResp As MsgBoxResult
             ' Confirmation is needed because CopyRates first deletes every existing rate of the
             ' destination lab.
@@ -406,8 +408,7 @@ Public Class FrmDiscounts
     End Sub
     ''' <summary>
     ''' The destination's rows are deleted before the source is read, so a failure while copying
-    ''' leaves the destination empty. Choosing the same lab as source and destination empties it,
-    ''' because nothing is left to read back.
+    ''' leaves the destination empty. The caller never passes the destination as the source.
     ''' </summary>
     Private Sub CopyRates(ByVal LabName As String)
         ' At most 10000 rows are removed per copy.

@@ -157,6 +157,8 @@ Partial Public Class FrmMultiTests
                     If Not IsDBNull(read1("Signature")) Then
                         Dim bytes() As Byte = read1("Signature")
                         TechSign = New System.IO.MemoryStream(bytes)
+                    Else
+                        TechSign = Nothing
                     End If
                 End While
             Else

@@ -79,7 +79,7 @@ Public Class frmQuery
     End Sub
 
     Private Sub btnRUN_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRUN.Click
-        If Regex.IsMatch(txtQuery.Text, "(?<![A-Za-z_$])(delete|insert|update|drop|alter|add)(?![A-Za-z0-9_$])", RegexOptions.IgnoreCase) Then
+        If Regex.IsMatch(txtQuery.Text, "(?<![A-Za-z_$])(delete|insert|update|drop|alter|add|truncate|create|rename|replace(?!\s*\()|grant|revoke|load|call|set|lock|prepare|into)(?![A-Za-z0-9_$])", RegexOptions.IgnoreCase) Then
             MsgBox("You Cannot use keywords like Delete, Insert, Update, Drop, Alter or Add", vbInformation)
         Else
             RunQuery(CInt(Val(txtLimit.Text)))

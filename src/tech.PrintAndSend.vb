@@ -277,8 +277,11 @@ Partial Public Class tech
             MsgBox("   This Advanced Feature Not Availiable." & vbNewLine & "   Please Upgrade The Software To Get This Feature" & vbNewLine & vbNewLine & "   Contact : 5550 10 00 01, 5550 100 002", MsgBoxStyle.Exclamation, "FEATURE NOT ACTIVATED")
             Exit Sub
         End If
+        ' The patient's address is read afresh, even after a doctor e-mail that stopped early.
+        ReptoDr = False
+        EmailID = ""
         SetEmailID()
-        ' If no row matched, EmailID keeps whatever value it held before this call.
+        ' If no row matched, EmailID stays empty.
         If Not EmailID = "" Then
             StatusPanel.Visible = True
             stsEmail.Visible = True

@@ -38,10 +38,10 @@ Partial Public Class tech
                         While read.Read()
                             If AutoBold = True Then
                                 ' Val reads only the leading number, so a limit of 0, blank or
-                                ' non-numeric turns off the low check. For a pair such as "0|12",
-                                ' Val stops at the pipe and gives 0, which skips both sexes.
+                                ' non-numeric turns off the low check. The pipe is dropped for this
+                                ' test, so a pair such as "0|12" is still checked for the other sex.
                                 If Not IsDBNull(read("LowValue")) Then
-                                    If Val(read("LowValue").replace(",", "")) <> 0 Then
+                                    If Val(read("LowValue").replace(",", "").replace("|", "")) <> 0 Then
                                         ' A pipe marks a sex-specific pair. The first part applies
                                         ' when cSex is exactly "Male", and the second part applies
                                         ' to every other value.
@@ -110,8 +110,9 @@ Partial Public Class tech
                                     End If
 
                                 End If
-                                ' The high limit follows the same rules as the low one: 0 or blank
-                                ' means no check, and "male|other" pairs split on the pipe.
+                                ' The high limit follows the low one's rules: 0 or blank means no
+                                ' check, and "male|other" pairs split on the pipe. A pair whose male
+                                ' part is 0 is not checked at all.
                                 If Not IsDBNull(read("HighValue")) Then
                                     If Val(read("HighValue").replace(",", "")) <> 0 Then
                                         If (read("HighValue").ToString().Split("|").Count > 1) Then

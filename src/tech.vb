@@ -61,12 +61,13 @@ Partial Public Class tech
                         ' joined one per line to form the signatory caption.
                         LeftDetails = Trim(read1("UserName")) + vbNewLine + Trim(read1("Designation")) + vbNewLine + Trim(read1("Department"))
 
-                        ' A NULL Signature leaves LeftSignature holding whatever stream it had
-                        ' before this call, so a stale image can remain.
+                        ' A NULL Signature clears LeftSignature, so no earlier image is kept.
                         If Not IsDBNull(read1("Signature")) Then
                             Dim barr() As Byte
                             barr = read1("Signature")
                             LeftSignature = New MemoryStream(barr)
+                        Else
+                            LeftSignature = Nothing
                         End If
 
                     Loop
@@ -115,6 +116,8 @@ Partial Public Class tech
                             Dim barr() As Byte
                             barr = read1("Signature")
                             LeftSignature = New MemoryStream(barr)
+                        Else
+                            LeftSignature = Nothing
                         End If
 
                     Loop
@@ -150,6 +153,8 @@ Partial Public Class tech
                             Dim barr() As Byte
                             barr = read1("Signature")
                             MidSignature = New MemoryStream(barr)
+                        Else
+                            MidSignature = Nothing
                         End If
 
                     Loop
@@ -195,6 +200,8 @@ Partial Public Class tech
                             Dim barr() As Byte
                             barr = read1("Signature")
                             MidSignature = New MemoryStream(barr)
+                        Else
+                            MidSignature = Nothing
                         End If
 
                     Loop
@@ -229,6 +236,8 @@ Partial Public Class tech
                             Dim barr() As Byte
                             barr = read1("Signature")
                             TechSign = New MemoryStream(barr)
+                        Else
+                            TechSign = Nothing
                         End If
 
                     Loop
@@ -274,6 +283,8 @@ Partial Public Class tech
                             Dim barr() As Byte
                             barr = read1("Signature")
                             TechSign = New MemoryStream(barr)
+                        Else
+                            TechSign = Nothing
                         End If
 
                     Loop

@@ -176,7 +176,15 @@ Public Class MasterDataTests
         Ui.Exec("INSERT INTO labs (Name) VALUES ('RATES LAB');" &
                 "INSERT INTO discounts (Doctor, TestName, Rate, TestCode) VALUES ('RATES LAB', 'ZINC', 80, NULL);")
         Dim f As FrmDiscounts = Open(Of FrmDiscounts)(Function(m) m.tlsOutSource)
+        ' Save with no lab chosen, and Add with no test found, do nothing.
+        Ui.Run(Sub() f.BtnSave.PerformClick())
         Ui.Run(Sub() f.CboDr.SelectedItem = "RATES LAB")
+        Ui.Run(Sub()
+                   f.TxtTests.Text = "NO SUCH TEST"
+                   f.BtnAdd.PerformClick()
+                   f.BtnAddTest.PerformClick()
+               End Sub)
+        Assert.Equal(1L, Ui.Scalar("SELECT count(*) FROM discounts WHERE Doctor = 'RATES LAB'"))
         AddRate(f, "HAEMOGLOBIN")
         Assert.Equal("1|150.00", Ui.Scalar("SELECT concat_ws('|', TestCode, Rate) FROM discounts WHERE Doctor = 'RATES LAB' AND TestName = 'HAEMOGLOBIN'"))
         Ui.TakeMessages()
@@ -219,6 +227,15 @@ Public Class MasterDataTests
                    f.cboImport.SelectedItem = "SOURCE LAB"
                    f.btnImportDone.PerformClick()
                End Sub)
+        Assert.Equal("HDL CHOLESTEROL|238|180.00", Ui.Scalar("SELECT group_concat(concat_ws('|', TestName, TestCode, Rate)) FROM discounts WHERE Doctor = 'DEST LAB'"))
+        ' A lab copied onto itself keeps its rates.
+        Ui.Answer(DialogResult.Yes)
+        Ui.Run(Sub()
+                   f.btnCopy.PerformClick()
+                   f.cboImport.SelectedItem = "DEST LAB"
+                   f.btnImportDone.PerformClick()
+               End Sub)
+        Ui.TakeMessages()
         Assert.Equal("HDL CHOLESTEROL|238|180.00", Ui.Scalar("SELECT group_concat(concat_ws('|', TestName, TestCode, Rate)) FROM discounts WHERE Doctor = 'DEST LAB'"))
         Ui.Run(Sub() f.BtnClose.PerformClick())
     End Sub
@@ -297,12 +314,14 @@ Public Class MasterDataTests
         End Using
 
         Ui.TakeMessages()
-        Ui.Run(Sub()
-                   f.txtQuery.Text = "delete from `labsoft`.`antibiotics`"
-                   f.btnRUN.PerformClick()
-               End Sub)
-        Assert.Contains("You Cannot use keywords", Ui.TakeMessages())
-        Assert.Equal(2L, Ui.Scalar("SELECT count(*) FROM antibiotics WHERE TestName LIKE 'QUERY%'"))
+        For Each statement As String In {"delete from `labsoft`.`antibiotics`", "truncate table `labsoft`.`antibiotics`"}
+            Ui.Run(Sub()
+                       f.txtQuery.Text = statement
+                       f.btnRUN.PerformClick()
+                   End Sub)
+            Assert.Contains("You Cannot use keywords", Ui.TakeMessages())
+            Assert.Equal(2L, Ui.Scalar("SELECT count(*) FROM antibiotics WHERE TestName LIKE 'QUERY%'"))
+        Next
         Ui.Run(Sub() f.Close())
     End Sub
 

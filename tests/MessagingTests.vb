@@ -44,11 +44,19 @@ Public Class MessagingTests
                                            Ui.Run(Sub() f.BtnEmail.PerformClick())
                                            Ui.Answer(DialogResult.Yes)
                                            Ui.Run(Sub() f.btnDrEmail.PerformClick())
+                                           ' A doctor with no address stops that e-mail, and the patient's still goes.
+                                           Ui.Exec("INSERT INTO doctors (Name) VALUES ('DR. NO MAIL');" &
+                                                   "INSERT INTO bill (BillNo, cID, Date, RepDate, Doctor) VALUES (710033, 710001, '2024-03-06 09:00', '2024-03-06 09:00', 'DR. NO MAIL');" &
+                                                   "INSERT INTO tests (BillNo, TestID, TestName, Section, `Order`, Value) VALUES (710033, '1', 'HAEMOGLOBIN', 'HAEMATOLOGY', 1, '13.0');")
+                                           Dim g = ViewWithSms("710033", "3")
+                                           Ui.Run(Sub() g.btnDrEmail.PerformClick())
+                                           Ui.Run(Sub() g.BtnEmail.PerformClick())
                                        End Sub)
         Assert.DoesNotContain("Exception", Ui.TakeMessages())
         Dim mails = Directory.GetFiles(Path.Combine(RunDir, "mail", "new")).Select(Function(m) File.ReadAllText(m)).Where(Function(m) m.Contains("Mr. RAVI KUMAR_Report_710010")).ToList()
         Assert.Contains(mails, Function(m) m.Contains("To: ravi@localhost") AndAlso m.Contains("Mr. RAVI KUMAR_710010.pdf"))
         Assert.Contains(mails, Function(m) m.Contains("To: doctor@localhost"))
+        Assert.Contains(Directory.GetFiles(Path.Combine(RunDir, "mail", "new")).Select(Function(m) File.ReadAllText(m)), Function(m) m.Contains("Mr. RAVI KUMAR_Report_710033") AndAlso m.Contains("To: ravi@localhost"))
         Assert.False(File.Exists(easyLAB1.My.MyProject.Computer.FileSystem.SpecialDirectories.MyDocuments & "\Mr. RAVI KUMAR_710010.pdf"))
     End Sub
 

@@ -123,6 +123,16 @@ Public Class TestResultsTests
         Assert.Contains("TOTAL CHOLESTEROL = 250 is Very High", messages)
         Assert.Contains("Have No Values :" & vbCrLf & "URINE CULTURE", messages)
         Assert.Equal("10.5|Bold|5.0|2", Ui.Scalar("SELECT CONCAT(t.Value, '|', t.Next, '|', r.Value, '|', b.Status) FROM tests t JOIN tests r ON r.BillNo = t.BillNo AND r.TestID = '138' JOIN bill b ON b.BillNo = t.BillNo WHERE t.BillNo = 710003 AND t.TestID = '1'"))
+        ' A low limit with no male part still checks a female patient.
+        Ui.Exec("UPDATE testdetails SET LowValue = '0|14' WHERE TestID = 1")
+        Try
+            Dim asha = Open("710002")
+            Ui.Answer(DialogResult.No)
+            Ui.Run(Sub() asha.BtnSave.PerformClick())
+            Assert.Contains("HAEMOGLOBIN = 13.0 is Very Low", Ui.TakeMessages())
+        Finally
+            Ui.Exec("UPDATE testdetails SET LowValue = '12' WHERE TestID = 1")
+        End Try
     End Sub
 
     <Fact>
@@ -137,6 +147,22 @@ Public Class TestResultsTests
                           Assert.Contains("710000 - ", Ui.Run(Function() String.Join("|", f.LstHistory.Items.Cast(Of String)).Split("|").Single(Function(i) i.EndsWith("Value = 11.0"))))
 
                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ASignatoryWithoutASignatureShowsNoEarlierOne()
+        Dim png As New IO.MemoryStream()
+        Using sign As New Bitmap(4, 4)
+            sign.Save(png, Imaging.ImageFormat.Png)
+        End Using
+        Ui.Exec("INSERT INTO login (ID, User, UserName, Signature) VALUES (710031, 'signs', 'SIGNS', x'" & BitConverter.ToString(png.ToArray()).Replace("-", "") & "'), (710032, 'signsnot', 'SIGNS NOT', NULL);" &
+                "INSERT INTO bill (BillNo, cID, Date, RepDate, Status, Tech) VALUES (710031, 710001, '2024-03-06 09:00', '2024-03-06 09:00', '3', '710031'), (710032, 710001, '2024-03-06 09:00', '2024-03-06 09:00', '3', '710032');" &
+                "INSERT INTO tests (BillNo, TestID, TestName, Section, `Order`, Value) VALUES (710031, '1', 'HAEMOGLOBIN', 'HAEMATOLOGY', 1, '13.0'), (710032, '1', 'HAEMOGLOBIN', 'HAEMATOLOGY', 1, '13.0');")
+        Dim signature = GetType(tech).GetField("LeftSignature", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim f = View("710031")
+        Assert.NotNull(Ui.Run(Function() signature.GetValue(f)))
+        View("710032")
+        Assert.Null(Ui.Run(Function() signature.GetValue(f)))
     End Sub
 
     <Fact>
