@@ -58,6 +58,7 @@ Public Class MessagingTests
         Assert.Contains(mails, Function(m) m.Contains("To: doctor@localhost"))
         Assert.Contains(Directory.GetFiles(Path.Combine(RunDir, "mail", "new")).Select(Function(m) File.ReadAllText(m)), Function(m) m.Contains("Mr. RAVI KUMAR_Report_710033") AndAlso m.Contains("To: ravi@localhost"))
         Assert.False(File.Exists(easyLAB1.My.MyProject.Computer.FileSystem.SpecialDirectories.MyDocuments & "\Mr. RAVI KUMAR_710010.pdf"))
+        Ui.Exec("DELETE FROM tests WHERE BillNo = 710033; DELETE FROM bill WHERE BillNo = 710033; DELETE FROM doctors WHERE Name = 'DR. NO MAIL';")
     End Sub
 
     <Fact>

@@ -163,6 +163,7 @@ Public Class TestResultsTests
         Assert.NotNull(Ui.Run(Function() signature.GetValue(f)))
         View("710032")
         Assert.Null(Ui.Run(Function() signature.GetValue(f)))
+        Ui.Exec("DELETE FROM tests WHERE BillNo IN (710031, 710032); DELETE FROM bill WHERE BillNo IN (710031, 710032); DELETE FROM login WHERE ID IN (710031, 710032);")
     End Sub
 
     <Fact>
